@@ -8,7 +8,7 @@ using System.Threading;
 using System.Web;
 using System.Windows.Forms;
 using System.Xml;
-using JoinNowEntities;
+using JoinNow.Entities;
 
 public class JoinNowFileTransfer
 {
@@ -56,7 +56,7 @@ public class JoinNowFileTransfer
 
             Environment = oEnvironment;
             m_sTempPath = GetJoinNowTempPath(oEnvironment);
-            FileKey = JoinNow.Common.Odma2Decos(sOdmaKey, oEnvironment);
+            FileKey = JoinNow.Common.Odma2Dorneno(sOdmaKey, oEnvironment);
             if (bServerConnectionNeeded)
             {
                 Server = Environment.NewServerConnection(sUser);
@@ -91,7 +91,7 @@ public class JoinNowFileTransfer
     {
         // An empty TempPath setting falls back to a folder named after the environment key under
         // the system temp folder.
-        string sJoinNowTempPath = Environment.DecosConfig(JoinNow.RegSettingKey.TempPath, string.Empty);
+        string sJoinNowTempPath = Environment.DornenoConfig(JoinNow.RegSettingKey.TempPath, string.Empty);
         if (sJoinNowTempPath.Length == 0)
         {
             sJoinNowTempPath = Path.Combine(Path.GetTempPath(), oEnvironment.EnvironmentKey);
@@ -116,7 +116,7 @@ public class JoinNowFileTransfer
 
     public string TempPath()
     {
-        return Environment.DecosConfig(JoinNow.RegSettingKey.TempPath, string.Empty);
+        return Environment.DornenoConfig(JoinNow.RegSettingKey.TempPath, string.Empty);
     }
 
     public void GetRTFMergeFile(string sItemKey, string sTemplate)
@@ -140,7 +140,7 @@ public class JoinNowFileTransfer
             }
 
             //Delete file that we want to download, in case it already exists. If the file is open, display error message.
-            string sTempFile = System.IO.DecosTempFile.GetTempFileName(m_sTempPath);
+            string sTempFile = System.IO.DornenoTempFile.GetTempFileName(m_sTempPath);
             // The target must be gone first because streamed downloads append to FilePath; a
             // leftover file would be extended instead of replaced.
             if (!DeleteExistingFile())
@@ -193,7 +193,7 @@ public class JoinNowFileTransfer
             // moved to ExtendedWebClient to handle Expect.Continue header
             using (WebClient request = GetStreamingWebClient(sDDCInfo))
             {
-                sPath = JoinNow.Common.AssembleURL(Environment.DecosWebLocation, "DDCStream.axd");
+                sPath = JoinNow.Common.AssembleURL(Environment.DornenoWebLocation, "DDCStream.axd");
 
                 string cookieHeader = ServerConn.CookieJar.GetCookieHeader(new Uri(sPath));
                 Trace.WriteLine(string.Format("CookieHeader: {0} characters", cookieHeader == null ? 0 : cookieHeader.Length));
@@ -225,7 +225,7 @@ public class JoinNowFileTransfer
             // moved to ExtendedWebClient to handle Expect.Continue header
             using (WebClient request = GetStreamingWebClient(sDDCInfo, new FileInfo(sFileOnClient).Length))
             {
-                sPath = JoinNow.Common.AssembleURL(Environment.DecosWebLocation, "DDCStream.axd");
+                sPath = JoinNow.Common.AssembleURL(Environment.DornenoWebLocation, "DDCStream.axd");
 
                 string cookieHeader = ServerConn.CookieJar.GetCookieHeader(new Uri(sPath));
                 Trace.WriteLine(string.Format("CookieHeader: {0} characters", cookieHeader == null ? 0 : cookieHeader.Length));
@@ -366,7 +366,7 @@ public class JoinNowFileTransfer
             {
                 using (Stream responseStream = request.OpenRead(sUrl))
                 {
-                    string sTempFile = System.IO.DecosTempFile.GetTempFileName();
+                    string sTempFile = System.IO.DornenoTempFile.GetTempFileName();
 
                     using (var outStr = new FileStream(sTempFile, FileMode.Create, FileAccess.Write, FileShare.None))
                     {
@@ -375,7 +375,7 @@ public class JoinNowFileTransfer
 
                     // The fetched file is extracted into FilePath; on failure the temporary
                     // download is left on disk and EndFileDownload is not called.
-                    if (!Decos.DecosSec.ExtractFile(sTempFile, FilePath))
+                    if (!Dorneno.DornenoSec.ExtractFile(sTempFile, FilePath))
                     {
                         return false;
                     }
@@ -407,7 +407,7 @@ public class JoinNowFileTransfer
         // changed from 25600 to new configurable parameter
         // 2019-06-07
 
-        Byte[] buffer = new Byte[Int32.Parse(Environment.DecosConfig(JoinNow.RegSettingKey.BlockSize, DefaultBlockSize.ToString()))];
+        Byte[] buffer = new Byte[Int32.Parse(Environment.DornenoConfig(JoinNow.RegSettingKey.BlockSize, DefaultBlockSize.ToString()))];
         int iRead;
 
         while ((iRead = strInput.Read(buffer, 0, buffer.Length)) != 0)
@@ -539,7 +539,7 @@ public class JoinNowFileTransfer
                 }
             }
 
-            sFileOnClient = System.IO.DecosTempFile.GetTempFileName(m_sTempPath, System.IO.Path.GetExtension(FilePath));
+            sFileOnClient = System.IO.DornenoTempFile.GetTempFileName(m_sTempPath, System.IO.Path.GetExtension(FilePath));
             Trace.Write("UploadFileInternally: sFileOnClient=" + sFileOnClient);
 
             if (RegisterOrWaitForFileUpload(FileKey))
@@ -567,7 +567,7 @@ public class JoinNowFileTransfer
                 else
                 {
                     // compress the doc/rtf into a ZipFile
-                    sZipFile = System.IO.DecosTempFile.GetTempFileName(m_sTempPath, ".ddz");
+                    sZipFile = System.IO.DornenoTempFile.GetTempFileName(m_sTempPath, ".ddz");
                     Trace.Write("UploadFileInternally: sCompressedFile=" + sFileOnClient);
                     if (JoinNow.Common.Compress(sFileOnClient, sZipFile))
                     {
@@ -619,7 +619,7 @@ public class JoinNowFileTransfer
     {
         // changed from 25600 to new configurable parameter
         // 2019-06-07
-        int iBlockSize = Int32.Parse(Environment.DecosConfig(JoinNow.RegSettingKey.BlockSize, DefaultBlockSize.ToString()));
+        int iBlockSize = Int32.Parse(Environment.DornenoConfig(JoinNow.RegSettingKey.BlockSize, DefaultBlockSize.ToString()));
         bool bResult = false;
 
         try
@@ -788,7 +788,7 @@ public class JoinNowFileTransfer
     {
         string sDDConvertFileName = null;
 
-        if (!JoinNow.DecosOdmaClass.ActiveInOpenOffice)
+        if (!JoinNow.DornenoOdmaClass.ActiveInOpenOffice)
         {
             string sFileExtension = System.IO.Path.GetExtension(this.FilePath);
             System.Windows.Forms.Application.DoEvents();
@@ -956,7 +956,7 @@ public class JoinNowFileTransfer
         try
         {
             this.Properties.LocalPath = this.FilePath;
-            this.Properties.OdmaKey = JoinNow.Common.Decos2Odma(this.FileKey, JoinNow.Common.ActiveEnvironment, string.Empty, string.Empty);
+            this.Properties.OdmaKey = JoinNow.Common.Dorneno2Odma(this.FileKey, JoinNow.Common.ActiveEnvironment, string.Empty, string.Empty);
 
             XmlDocument oXML = new XmlDocument();
             string sDoc = null;
@@ -989,7 +989,7 @@ public class JoinNowFileTransfer
                         case "URL":
                             // The item link is the configured web location plus "/item.aspx?i="
                             // and the node text.
-                            this.Properties.Url = Environment.DecosConfig("DecosWebLocation", string.Empty);
+                            this.Properties.Url = Environment.DornenoConfig("DornenoWebLocation", string.Empty);
                             this.Properties.Url = this.Properties.Url + "/item.aspx?i=" + oNode.InnerText;
                             break;
 

@@ -632,7 +632,7 @@ namespace JoinNow
                             }
                             catch (Exception ex)
                             {
-                                System.Diagnostics.Trace.WriteLine("Could not delete item from mailbox: " + ex.Message, TraceLevel.Error);
+                                System.Diagnostics.Trace.WriteLine("Could not delete item from mailbox: " + ex.Message, System.Diagnostics.TraceLevel.Error.ToString());
                             }
                         }
                     }

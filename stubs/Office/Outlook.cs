@@ -1,0 +1,433 @@
+// Stand-in for the Office object model (no host program): Microsoft.Office.Interop.Outlook session side.
+// There is no mail store and no Exchange server: folders, recipients and attachments live in memory.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+
+namespace Microsoft.Office.Interop.Outlook
+{
+    public enum OlItemType
+    {
+        olMailItem = 0,
+        olAppointmentItem = 1,
+        olContactItem = 2,
+    }
+
+    public enum OlDefaultFolders
+    {
+        olFolderDeletedItems = 3,
+        olFolderSentMail = 5,
+        olFolderInbox = 6,
+        olFolderContacts = 10,
+    }
+
+    public enum OlSaveAsType
+    {
+        olMSG = 3,
+    }
+
+    public enum OlInspectorClose
+    {
+        olSave = 0,
+        olDiscard = 1,
+        olPromptForSave = 2,
+    }
+
+    public enum OlAttachmentType
+    {
+        olByValue = 1,
+    }
+
+    public enum OlAddressEntryUserType
+    {
+        olExchangeUserAddressEntry = 0,
+        olExchangeDistributionListAddressEntry = 1,
+        olExchangeRemoteUserAddressEntry = 5,
+        olSmtpAddressEntry = 30,
+    }
+
+    [System.Runtime.InteropServices.ProgId("Outlook.Application")]
+    public class Application
+    {
+        private Explorer m_Explorer;
+
+        public Application()
+        {
+            Session = new NameSpace();
+        }
+
+        public NameSpace Session { get; }
+
+        public object CreateItem(OlItemType ItemType)
+        {
+            switch (ItemType)
+            {
+                case OlItemType.olMailItem:
+                    return new MailItem(this);
+                case OlItemType.olAppointmentItem:
+                    return new AppointmentItem(this);
+                case OlItemType.olContactItem:
+                    return new ContactItem(this);
+            }
+            throw new ArgumentOutOfRangeException("ItemType", ItemType, "This item type cannot be created.");
+        }
+
+        /// <summary>The one explorer of the session; it starts on the Inbox.</summary>
+        public Explorer ActiveExplorer()
+        {
+            if (m_Explorer == null)
+            {
+                m_Explorer = new Explorer(Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox));
+            }
+            return m_Explorer;
+        }
+
+        /// <summary>No inspector is ever open, so the active window is the explorer.</summary>
+        public object ActiveWindow()
+        {
+            return ActiveExplorer();
+        }
+    }
+
+    public class NameSpace
+    {
+        private readonly Dictionary<OlDefaultFolders, MAPIFolder> m_Folders = new Dictionary<OlDefaultFolders, MAPIFolder>();
+
+        internal NameSpace()
+        {
+        }
+
+        public Recipient CreateRecipient(string RecipientName)
+        {
+            return new Recipient(RecipientName);
+        }
+
+        public MAPIFolder GetDefaultFolder(OlDefaultFolders FolderType)
+        {
+            MAPIFolder oFolder;
+            if (!m_Folders.TryGetValue(FolderType, out oFolder))
+            {
+                string sName;
+                switch (FolderType)
+                {
+                    case OlDefaultFolders.olFolderDeletedItems: sName = "Deleted Items"; break;
+                    case OlDefaultFolders.olFolderSentMail: sName = "Sent Items"; break;
+                    case OlDefaultFolders.olFolderInbox: sName = "Inbox"; break;
+                    case OlDefaultFolders.olFolderContacts: sName = "Contacts"; break;
+                    default: throw new ArgumentOutOfRangeException("FolderType", FolderType, "There is no such default folder.");
+                }
+                oFolder = new MAPIFolder(this, sName);
+                m_Folders.Add(FolderType, oFolder);
+            }
+            return oFolder;
+        }
+    }
+
+    public class Explorer
+    {
+        internal Explorer(MAPIFolder oFolder)
+        {
+            CurrentFolder = oFolder;
+        }
+
+        public MAPIFolder CurrentFolder { get; set; }
+    }
+
+    /// <summary>What a folder needs to know of the items it holds.</summary>
+    internal interface IFolderItem
+    {
+        MAPIFolder Parent { get; set; }
+        string Subject { get; }
+    }
+
+    public class MAPIFolder
+    {
+        internal MAPIFolder(NameSpace oSession, string sName)
+        {
+            Session = oSession;
+            Name = sName;
+            Items = new Items(this);
+        }
+
+        public string Name { get; set; }
+
+        public NameSpace Session { get; }
+
+        public Items Items { get; }
+
+        /// <summary>
+        /// Moves an item to Deleted Items of the application's session; an item already there, or
+        /// one without an application, is dropped for good.
+        /// </summary>
+        internal static void DeleteItem(IFolderItem oItem, Application oApplication)
+        {
+            MAPIFolder oFrom = oItem.Parent;
+            if (oFrom != null)
+            {
+                oFrom.Items.Remove(oItem);
+            }
+
+            if (oApplication != null)
+            {
+                MAPIFolder oDeletedItems = oApplication.Session.GetDefaultFolder(OlDefaultFolders.olFolderDeletedItems);
+                if (oFrom != oDeletedItems)
+                {
+                    oDeletedItems.Items.Add(oItem);
+                }
+            }
+        }
+    }
+
+    public class Items
+    {
+        private const string SUBJECTFILTER = "[Subject]";
+        private readonly MAPIFolder m_Folder;
+        private readonly List<IFolderItem> m_lstItems = new List<IFolderItem>();
+
+        internal Items(MAPIFolder oFolder)
+        {
+            m_Folder = oFolder;
+        }
+
+        /// <summary>
+        /// Returns the first item whose subject equals the value, ignoring case, or null. Only
+        /// filters of the form [Subject]=value (the value optionally quoted) are understood.
+        /// </summary>
+        public object Find(string Filter)
+        {
+            string sFilter = (Filter ?? string.Empty).Trim();
+            if (!sFilter.StartsWith(SUBJECTFILTER, StringComparison.OrdinalIgnoreCase))
+            {
+                throw new ArgumentException("Only [Subject]=value filters are understood.", "Filter");
+            }
+
+            string sRest = sFilter.Substring(SUBJECTFILTER.Length).TrimStart();
+            if (!sRest.StartsWith("="))
+            {
+                throw new ArgumentException("Only [Subject]=value filters are understood.", "Filter");
+            }
+
+            string sValue = sRest.Substring(1).Trim();
+            if (sValue.Length >= 2 && (sValue[0] == '\'' || sValue[0] == '"') && sValue[sValue.Length - 1] == sValue[0])
+            {
+                sValue = sValue.Substring(1, sValue.Length - 2);
+            }
+
+            return m_lstItems.Find(i => string.Equals(i.Subject, sValue, StringComparison.OrdinalIgnoreCase));
+        }
+
+        internal void Add(IFolderItem oItem)
+        {
+            m_lstItems.Add(oItem);
+            oItem.Parent = m_Folder;
+        }
+
+        internal void Remove(IFolderItem oItem)
+        {
+            m_lstItems.Remove(oItem);
+            oItem.Parent = null;
+        }
+    }
+
+    public class Recipients : IEnumerable
+    {
+        private readonly List<Recipient> m_lstRecipients = new List<Recipient>();
+
+        internal Recipients(NameSpace oSession)
+        {
+            Session = oSession;
+        }
+
+        /// <summary>The session of the item's application; null for an item made without one.</summary>
+        public NameSpace Session { get; }
+
+        /// <summary>Adds a To recipient; the name is also its address.</summary>
+        public Recipient Add(string Name)
+        {
+            Recipient oRecipient = new Recipient(Name);
+            m_lstRecipients.Add(oRecipient);
+            return oRecipient;
+        }
+
+        public IEnumerator GetEnumerator()
+        {
+            return m_lstRecipients.GetEnumerator();
+        }
+    }
+
+    public class Recipient
+    {
+        internal Recipient(string sName)
+        {
+            Name = sName ?? string.Empty;
+            Address = Name;
+            Type = 1;
+        }
+
+        public string Name { get; }
+
+        public string Address { get; }
+
+        /// <summary>1 = To, 2 = CC (for appointments 1 = required, 2 = optional).</summary>
+        public int Type { get; set; }
+
+        /// <summary>Null until Resolve succeeds.</summary>
+        public AddressEntry AddressEntry { get; private set; }
+
+        /// <summary>Only an address with an '@' resolves, to an SMTP entry.</summary>
+        public bool Resolve()
+        {
+            if (Address.IndexOf('@') < 0)
+            {
+                return false;
+            }
+            AddressEntry = new AddressEntry(Address, OlAddressEntryUserType.olSmtpAddressEntry);
+            return true;
+        }
+    }
+
+    public class AddressEntry
+    {
+        internal AddressEntry(string sAddress, OlAddressEntryUserType eType)
+        {
+            Address = sAddress;
+            AddressEntryUserType = eType;
+        }
+
+        public string Address { get; }
+
+        public OlAddressEntryUserType AddressEntryUserType { get; }
+
+        /// <summary>Null unless the entry is an Exchange user.</summary>
+        public ExchangeUser GetExchangeUser()
+        {
+            if (AddressEntryUserType == OlAddressEntryUserType.olExchangeUserAddressEntry || AddressEntryUserType == OlAddressEntryUserType.olExchangeRemoteUserAddressEntry)
+            {
+                return new ExchangeUser(Address);
+            }
+            return null;
+        }
+
+        /// <summary>Null unless the entry is an Exchange distribution list.</summary>
+        public ExchangeDistributionList GetExchangeDistributionList()
+        {
+            if (AddressEntryUserType == OlAddressEntryUserType.olExchangeDistributionListAddressEntry)
+            {
+                return new ExchangeDistributionList(Address);
+            }
+            return null;
+        }
+    }
+
+    public class ExchangeUser
+    {
+        internal ExchangeUser(string sPrimarySmtpAddress)
+        {
+            PrimarySmtpAddress = sPrimarySmtpAddress;
+        }
+
+        public string PrimarySmtpAddress { get; }
+    }
+
+    public class ExchangeDistributionList
+    {
+        internal ExchangeDistributionList(string sPrimarySmtpAddress)
+        {
+            PrimarySmtpAddress = sPrimarySmtpAddress;
+        }
+
+        public string PrimarySmtpAddress { get; }
+    }
+
+    /// <summary>Attachments of one item, numbered from 1.</summary>
+    public class Attachments
+    {
+        private readonly List<Attachment> m_lstAttachments = new List<Attachment>();
+
+        internal Attachments()
+        {
+        }
+
+        public int Count
+        {
+            get { return m_lstAttachments.Count; }
+        }
+
+        /// <summary>Throws ArgumentOutOfRangeException outside 1..Count.</summary>
+        public Attachment this[int Index]
+        {
+            get { return m_lstAttachments[Index - 1]; }
+        }
+
+        /// <summary>
+        /// Copies the file's content now, whatever the type. Position (where the body shows the
+        /// attachment) is not kept: there is no rendered body.
+        /// </summary>
+        public Attachment Add(string Source, OlAttachmentType Type, int Position, string DisplayName)
+        {
+            byte[] abContent = File.ReadAllBytes(Source);
+            string sFileName = Path.GetFileName(Source);
+            Attachment oAttachment = new Attachment(sFileName, string.IsNullOrEmpty(DisplayName) ? sFileName : DisplayName, abContent);
+            m_lstAttachments.Add(oAttachment);
+            return oAttachment;
+        }
+    }
+
+    public class Attachment
+    {
+        private readonly byte[] m_abContent;
+
+        internal Attachment(string sFileName, string sDisplayName, byte[] abContent)
+        {
+            FileName = sFileName;
+            DisplayName = sDisplayName;
+            m_abContent = abContent;
+            PropertyAccessor = new PropertyAccessor();
+        }
+
+        public string FileName { get; }
+
+        public string DisplayName { get; }
+
+        /// <summary>The length of the content in bytes.</summary>
+        public int Size
+        {
+            get { return m_abContent.Length; }
+        }
+
+        public PropertyAccessor PropertyAccessor { get; }
+
+        public void SaveAsFile(string Path)
+        {
+            File.WriteAllBytes(Path, m_abContent);
+        }
+
+        internal byte[] Content
+        {
+            get { return m_abContent; }
+        }
+    }
+
+    /// <summary>Named properties of an attachment, kept by schema name.</summary>
+    public class PropertyAccessor
+    {
+        private readonly Dictionary<string, object> m_Properties = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+
+        internal PropertyAccessor()
+        {
+        }
+
+        /// <summary>The stored value, or an empty string when none is stored.</summary>
+        public object GetProperty(string SchemaName)
+        {
+            object oValue;
+            return m_Properties.TryGetValue(SchemaName, out oValue) ? oValue : string.Empty;
+        }
+
+        public void SetProperty(string SchemaName, object Value)
+        {
+            m_Properties[SchemaName] = Value;
+        }
+    }
+}

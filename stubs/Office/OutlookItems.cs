@@ -1,0 +1,280 @@
+// Stand-in for the Office object model (no host program): Microsoft.Office.Interop.Outlook items.
+// Items live in memory. SaveAs writes a MIME-like text file for every save type; there is no .msg writer.
+using System;
+using System.IO;
+using System.Text;
+
+namespace Microsoft.Office.Interop.Outlook
+{
+    public class MailItem : IFolderItem
+    {
+        public MailItem(Application application = null)
+        {
+            Application = application;
+            Recipients = new Recipients(application == null ? null : application.Session);
+            Attachments = new Attachments();
+        }
+
+        public Application Application { get; }
+        public string Subject { get; set; } = string.Empty;
+        public string Body { get; set; } = string.Empty;
+        public string HTMLBody { get; set; } = string.Empty;
+        public string SenderName { get; set; } = string.Empty;
+        public string SenderEmailAddress { get; set; } = string.Empty;
+        /// <summary>"SMTP" or "EX" in a live session; empty until set.</summary>
+        public string SenderEmailType { get; set; } = string.Empty;
+        public DateTime ReceivedTime { get; set; }
+        public DateTime SentOn { get; set; }
+        public Recipients Recipients { get; }
+        public Attachments Attachments { get; }
+
+        public void SaveAs(string Path, OlSaveAsType Type)
+        {
+            MessageFile.Write(Path, MessageFile.Mailbox(SenderName, SenderEmailAddress), Recipients, Subject, SentOn, Body, HTMLBody, Attachments);
+        }
+
+        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
+        public void Close(OlInspectorClose SaveMode)
+        {
+        }
+
+        public void Delete()
+        {
+            MAPIFolder.DeleteItem(this, Application);
+        }
+
+        MAPIFolder IFolderItem.Parent { get; set; }
+    }
+
+    public class MeetingItem : IFolderItem
+    {
+        public MeetingItem(Application application = null)
+        {
+            Application = application;
+            Recipients = new Recipients(application == null ? null : application.Session);
+            Attachments = new Attachments();
+        }
+
+        public Application Application { get; }
+        public string Subject { get; set; } = string.Empty;
+        public string Body { get; set; } = string.Empty;
+        public string SenderName { get; set; } = string.Empty;
+        public string SenderEmailAddress { get; set; } = string.Empty;
+        public string SenderEmailType { get; set; } = string.Empty;
+        public DateTime ReceivedTime { get; set; }
+        public DateTime SentOn { get; set; }
+        public Recipients Recipients { get; }
+        public Attachments Attachments { get; }
+
+        public void SaveAs(string Path, OlSaveAsType Type)
+        {
+            MessageFile.Write(Path, MessageFile.Mailbox(SenderName, SenderEmailAddress), Recipients, Subject, SentOn, Body, null, Attachments);
+        }
+
+        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
+        public void Close(OlInspectorClose SaveMode)
+        {
+        }
+
+        public void Delete()
+        {
+            MAPIFolder.DeleteItem(this, Application);
+        }
+
+        MAPIFolder IFolderItem.Parent { get; set; }
+    }
+
+    public class AppointmentItem : IFolderItem
+    {
+        public AppointmentItem(Application application = null)
+        {
+            Application = application;
+            Recipients = new Recipients(application == null ? null : application.Session);
+            Attachments = new Attachments();
+        }
+
+        public Application Application { get; }
+        public string Subject { get; set; } = string.Empty;
+        public string Body { get; set; } = string.Empty;
+        /// <summary>The organizer's display name.</summary>
+        public string Organizer { get; set; } = string.Empty;
+        public Recipients Recipients { get; }
+        public Attachments Attachments { get; }
+
+        public void SaveAs(string Path, OlSaveAsType Type)
+        {
+            MessageFile.Write(Path, Organizer, Recipients, Subject, DateTime.MinValue, Body, null, Attachments);
+        }
+
+        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
+        public void Close(OlInspectorClose SaveMode)
+        {
+        }
+
+        public void Delete()
+        {
+            MAPIFolder.DeleteItem(this, Application);
+        }
+
+        MAPIFolder IFolderItem.Parent { get; set; }
+    }
+
+    /// <summary>A delivery or read report: it has no sender and no recipients of its own.</summary>
+    public class ReportItem : IFolderItem
+    {
+        public ReportItem(Application application = null)
+        {
+            Application = application;
+            Attachments = new Attachments();
+        }
+
+        public Application Application { get; }
+        public string Subject { get; set; } = string.Empty;
+        public string Body { get; set; } = string.Empty;
+        public Attachments Attachments { get; }
+
+        public void SaveAs(string Path, OlSaveAsType Type)
+        {
+            MessageFile.Write(Path, null, null, Subject, DateTime.MinValue, Body, null, Attachments);
+        }
+
+        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
+        public void Close(OlInspectorClose SaveMode)
+        {
+        }
+
+        public void Delete()
+        {
+            MAPIFolder.DeleteItem(this, Application);
+        }
+
+        MAPIFolder IFolderItem.Parent { get; set; }
+    }
+
+    public class ContactItem : IFolderItem
+    {
+        private readonly Application m_Application;
+
+        public ContactItem(Application application = null)
+        {
+            m_Application = application;
+        }
+
+        public string FullName { get; set; } = string.Empty;
+        public string Email1Address { get; set; } = string.Empty;
+
+        /// <summary>"FullName (Email1Address)", or whichever of the two is set.</summary>
+        public string Email1DisplayName
+        {
+            get
+            {
+                if (FullName.Length == 0)
+                    return Email1Address;
+                if (Email1Address.Length == 0)
+                    return FullName;
+                return FullName + " (" + Email1Address + ")";
+            }
+        }
+
+        /// <summary>Stores a new contact in the Contacts folder of the application's session.</summary>
+        public void Save()
+        {
+            IFolderItem oItem = this;
+            if (oItem.Parent == null && m_Application != null)
+            {
+                m_Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderContacts).Items.Add(this);
+            }
+        }
+
+        public void Delete()
+        {
+            MAPIFolder.DeleteItem(this, m_Application);
+        }
+
+        MAPIFolder IFolderItem.Parent { get; set; }
+
+        /// <summary>A contact's subject is its full name.</summary>
+        string IFolderItem.Subject
+        {
+            get { return FullName; }
+        }
+    }
+
+    /// <summary>Writes an item as a MIME-like text file: headers, text parts, attachments in base64.</summary>
+    internal static class MessageFile
+    {
+        private const string CRLF = "\r\n";
+
+        internal static string Mailbox(string sName, string sAddress)
+        {
+            if (string.IsNullOrEmpty(sAddress) || sAddress == sName)
+                return sName;
+            if (string.IsNullOrEmpty(sName))
+                return sAddress;
+            return sName + " <" + sAddress + ">";
+        }
+
+        internal static void Write(string sPath, string sFrom, Recipients oRecipients, string sSubject, DateTime dtSent, string sBody, string sHtmlBody, Attachments oAttachments)
+        {
+            string sBoundary = "=_part_" + Guid.NewGuid().ToString("N");
+            StringBuilder sb = new StringBuilder();
+
+            if (!string.IsNullOrEmpty(sFrom))
+                sb.Append("From: ").Append(sFrom).Append(CRLF);
+            if (oRecipients != null)
+            {
+                AppendRecipients(sb, "To", oRecipients, 1);
+                AppendRecipients(sb, "Cc", oRecipients, 2);
+            }
+            sb.Append("Subject: ").Append(sSubject).Append(CRLF);
+            if (dtSent != DateTime.MinValue)
+                sb.Append("Date: ").Append(dtSent.ToUniversalTime().ToString("r")).Append(CRLF);
+            sb.Append("MIME-Version: 1.0").Append(CRLF);
+            sb.Append("Content-Type: multipart/mixed; boundary=\"").Append(sBoundary).Append("\"").Append(CRLF);
+            sb.Append(CRLF);
+
+            if (!string.IsNullOrEmpty(sBody))
+                AppendText(sb, sBoundary, "text/plain", sBody);
+            if (!string.IsNullOrEmpty(sHtmlBody))
+                AppendText(sb, sBoundary, "text/html", sHtmlBody);
+
+            for (int i = 1; i <= oAttachments.Count; i++)
+            {
+                Attachment oAttachment = oAttachments[i];
+                sb.Append("--").Append(sBoundary).Append(CRLF);
+                sb.Append("Content-Type: application/octet-stream; name=\"").Append(oAttachment.FileName).Append("\"").Append(CRLF);
+                sb.Append("Content-Disposition: attachment; filename=\"").Append(oAttachment.FileName).Append("\"").Append(CRLF);
+                sb.Append("Content-Transfer-Encoding: base64").Append(CRLF);
+                sb.Append(CRLF);
+                sb.Append(Convert.ToBase64String(oAttachment.Content, Base64FormattingOptions.InsertLineBreaks)).Append(CRLF);
+            }
+            sb.Append("--").Append(sBoundary).Append("--").Append(CRLF);
+
+            File.WriteAllText(sPath, sb.ToString(), new UTF8Encoding(false));
+        }
+
+        private static void AppendRecipients(StringBuilder sb, string sHeader, Recipients oRecipients, int iType)
+        {
+            StringBuilder sbList = new StringBuilder();
+            foreach (Recipient oRecipient in oRecipients)
+            {
+                if (oRecipient.Type != iType)
+                    continue;
+                if (sbList.Length > 0)
+                    sbList.Append(", ");
+                sbList.Append(Mailbox(oRecipient.Name, oRecipient.Address));
+            }
+            if (sbList.Length > 0)
+                sb.Append(sHeader).Append(": ").Append(sbList).Append(CRLF);
+        }
+
+        private static void AppendText(StringBuilder sb, string sBoundary, string sContentType, string sText)
+        {
+            sb.Append("--").Append(sBoundary).Append(CRLF);
+            sb.Append("Content-Type: ").Append(sContentType).Append("; charset=utf-8").Append(CRLF);
+            sb.Append("Content-Transfer-Encoding: 8bit").Append(CRLF);
+            sb.Append(CRLF);
+            sb.Append(sText).Append(CRLF);
+        }
+    }
+}
