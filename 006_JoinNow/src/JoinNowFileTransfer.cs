@@ -642,9 +642,7 @@ public class JoinNowFileTransfer
                         iBlockSize = Convert.ToInt32(iFileSize - iOffset);
                     }
 
-                    // The buffer is one byte longer than the block, so each part sent to
-                    // SetFilePart carries one trailing zero byte beyond the data read.
-                    bUploadBuffer = new byte[iBlockSize + 1];
+                    bUploadBuffer = new byte[iBlockSize];
 
                     // A single Read is assumed to fill the block; the offset advances by the full
                     // block size regardless of the count returned.

@@ -141,7 +141,7 @@ public class ServerConn
                 // derivation reads the final Server.Url.
                 string sServer = m_oEnvironment.ServerLocation + "/DornenoDirect.asmx";
                 SetServerLocation(sServer);
-                DownloadUrl = Server.Url.Replace("decosdirect.asmx", "download");
+                DownloadUrl = Server.Url.Replace("dornenodirect.asmx", "download");
                 Server.UserAgent = Common.JoinNowUserAgent;
                 Server.Proxy = System.Net.GlobalProxySelection.Select;
                 Server.Proxy.Credentials = System.Net.CredentialCache.DefaultCredentials;

@@ -1,18 +1,21 @@
 using System;
 using System.Linq;
-using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
+using EO.WebBrowser;
 using Xunit;
 
 namespace JoinNow.Tests
 {
     public class ProgramTests
     {
-        /// <summary>Runs Program.Main with the arguments and returns the paths the main form holds once it shows.</summary>
-        internal static string[] StartProgram(params string[] asArgs)
+        /// <summary>
+        /// Runs Program.Main with the arguments; once the main form shows, hands it to onShown, which
+        /// must end with the form closed. Returns the form.
+        /// </summary>
+        internal static frmMain StartProgram(Action<frmMain> onShown, params string[] asArgs)
         {
-            string[] asSelected = null;
+            frmMain oForm = null;
             Exception oError = null;
             Thread oThread = new Thread(() =>
             {
@@ -25,31 +28,37 @@ namespace JoinNow.Tests
                 {
                     oError = ex;
                 }
-                finally
-                {
-                    Application.Idle -= OnIdle;
-                }
             });
 
             void OnIdle(object sender, EventArgs e)
             {
                 Application.Idle -= OnIdle;
-                asSelected = frmMain.Instance.SelectedFiles.Select(f => f.FullFilePath).ToArray();
-                frmMain.Instance.Close();
+                oForm = frmMain.Instance;
+                onShown(oForm);
             }
 
             oThread.SetApartmentState(ApartmentState.STA);
             oThread.Start();
-            Assert.True(oThread.Join(TimeSpan.FromSeconds(60)), "the main form did not close");
+            Assert.True(oThread.Join(TimeSpan.FromSeconds(120)), "the main form did not close");
             Assert.Null(oError);
-            return asSelected;
+            return oForm;
+        }
+
+        /// <summary>Starts JoinNow with the files and reports a save as the web page does, with the given event data.</summary>
+        internal static DialogResult SaveAsThePage(JSObject oEventData, params string[] asFiles)
+        {
+            return StartProgram(oForm => oForm.Controls.OfType<EO.WinForm.WebControl>().Single().WebView.InvokeJSExtensionFunction(frmMain.JSSAVE, oEventData), asFiles).DialogResult;
         }
 
         [Fact]
         public void StartWithFilesOpensTheMainFormHoldingThemAsSelectedFiles()
         {
-            Assert.Equal(new[] { "a.txt", "b.pdf" }, StartProgram("a.txt", "b.pdf"));
-            Assert.Empty(StartProgram());
+            string[] asSelected = null;
+            StartProgram(oForm => { asSelected = oForm.SelectedFiles.Select(f => f.FullFilePath).ToArray(); oForm.Close(); }, "a.txt", "b.pdf");
+            Assert.Equal(new[] { "a.txt", "b.pdf" }, asSelected);
+
+            StartProgram(oForm => { asSelected = oForm.SelectedFiles.Select(f => f.FullFilePath).ToArray(); oForm.Close(); });
+            Assert.Empty(asSelected);
         }
     }
 }

@@ -80,9 +80,12 @@ namespace JoinNow
                 {
                     foreach (string sKey in oSettings.GetSubKeyNames())
                     {
-                        if (sKey.StartsWith(ENVIRONMENTPREFIX) && Interaction.GetSetting(sKey, "Config", "ServerLocation", string.Empty).Length > 0)
+                        // Key names are compared without case, as the registry keeps them; the
+                        // environment key is spelled with the prefix as the settings name it.
+                        if (sKey.StartsWith(ENVIRONMENTPREFIX, StringComparison.OrdinalIgnoreCase) && Interaction.GetSetting(sKey, "Config", "ServerLocation", string.Empty).Length > 0)
                         {
-                            colEnvironments.Add(new JoinNowEnvironment(Interaction.GetSetting(sKey, "Config", "Description", sKey), sKey));
+                            string sEnvironmentKey = ENVIRONMENTPREFIX + sKey.Substring(ENVIRONMENTPREFIX.Length);
+                            colEnvironments.Add(new JoinNowEnvironment(Interaction.GetSetting(sKey, "Config", "Description", sEnvironmentKey), sEnvironmentKey));
                         }
                     }
                 }

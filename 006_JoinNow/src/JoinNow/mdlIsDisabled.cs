@@ -46,7 +46,7 @@ namespace JoinNow
             foreach (string sSubKey in appSettingsKey.GetSubKeyNames())
             {
               // Look into each environment
-              if (sSubKey.StartsWith("DornenoDirect"))
+              if (sSubKey.ToLower().StartsWith("dornenodirect"))
               {
                 // One usable environment is enough to enable the add-in.
                 if (!IsDisabledEnvironment(appSettingsKey.OpenSubKey(sSubKey,
@@ -145,7 +145,7 @@ namespace JoinNow
         string sSetting = sValueNames[iSetting];
         // The match ignores case. Only subkeys with this prefix are copied, each together with its
         // Config subkey.
-        if (sSetting.ToLower().StartsWith("decosdirect"))
+        if (sSetting.ToLower().StartsWith("dornenodirect"))
         {
           string sSource = "SOFTWARE\\Dorneno" + "\\" + sSetting;
           string sTarget = "Software\\VB and VBA Program Settings" + "\\" + sSetting;
