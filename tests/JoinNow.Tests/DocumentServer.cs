@@ -9,8 +9,8 @@ namespace JoinNow.Tests
     /// <summary>The document server stand-in that tests/run started, and its store.</summary>
     internal static class DocumentServer
     {
-        public static readonly string Url = Environment.GetEnvironmentVariable("JOINNOW_SERVER");
-        public static readonly string Store = Environment.GetEnvironmentVariable("JOINNOW_STORE");
+        public static readonly string Url = System.Environment.GetEnvironmentVariable("JOINNOW_SERVER");
+        public static readonly string Store = System.Environment.GetEnvironmentVariable("JOINNOW_STORE");
 
         /// <summary>Points the client's environment at the stand-in, as the README's settings command does.</summary>
         static DocumentServer()
@@ -19,10 +19,15 @@ namespace JoinNow.Tests
             Interaction.SaveSetting("DornenoDirect", "Config", "DornenoWebLocation", Url);
         }
 
+        public static JoinNowEnvironment Environment
+        {
+            get { return Common.CurrentEnvironment; }
+        }
+
         public static string NewFolder()
         {
             string sKey = "F" + Guid.NewGuid().ToString("N");
-            File.AppendAllText(Path.Combine(Store, "folders.txt"), sKey + " Test folder" + Environment.NewLine);
+            File.AppendAllText(Path.Combine(Store, "folders.txt"), sKey + " Test folder" + System.Environment.NewLine);
             return sKey;
         }
 
