@@ -4,11 +4,11 @@ namespace Dorneno.MiraTix
 	using System.IO;
 	using System.Drawing;
 	using System.Diagnostics;
-	using iTextSharp535.text;
+	using iTextSharp.text;
 	using System.Reflection;
 	using System.Collections;
 	using System.Collections.Generic;
-	using iTextSharp535.text.pdf;
+	using iTextSharp.text.pdf;
 	using System.Runtime.InteropServices;
 
 	public class DornenoPDFFile : IDisposable
@@ -62,7 +62,7 @@ namespace Dorneno.MiraTix
 			set { m_sFilename = value; }
 		}
 
-		private iTextSharp535.text.pdf.PdfReader m_pdfReader = null;
+		private iTextSharp.text.pdf.PdfReader m_pdfReader = null;
 
 		public bool SplitPdfInTempFolder
 		{
@@ -166,7 +166,7 @@ namespace Dorneno.MiraTix
 					m_sFilename = sFile;
 					// The null second argument passes no password, so encrypted files that need
 					// one throw BadPasswordException and OpenPdf returns false without tracing.
-					m_pdfReader = new iTextSharp535.text.pdf.PdfReader(new iTextSharp535.text.pdf.RandomAccessFileOrArray(sFile), null);
+					m_pdfReader = new iTextSharp.text.pdf.PdfReader(new iTextSharp.text.pdf.RandomAccessFileOrArray(sFile), null);
 					bReturn = true;
 				}
 			}
@@ -317,8 +317,8 @@ namespace Dorneno.MiraTix
 			int n = 0;
 			int iPagesInFile = 0;
 			int iTotalPages = 0;
-			List<Dictionary<String, Object>> bookmarks = new List<Dictionary<String, Object>>();
-			IList<Dictionary<String, Object>> currentBookmarks = null;
+			List<System.util.INullValueDictionary<String, Object>> bookmarks = new List<System.util.INullValueDictionary<String, Object>>();
+			IList<System.util.INullValueDictionary<String, Object>> currentBookmarks = null;
 
 			// Merging needs at least two sources; fewer returns false without creating the output.
 			if (saSourcePdfs.Length > 1)
@@ -469,7 +469,7 @@ namespace Dorneno.MiraTix
 				if (PDFReader != null && File.Exists(sOutPdf))
 				{
 					// Open the existing Pdf file
-					PdfReader existing = new iTextSharp535.text.pdf.PdfReader(sOutPdf);
+					PdfReader existing = new iTextSharp.text.pdf.PdfReader(sOutPdf);
 
 					// Do a stream
 					MemoryStream mem = new MemoryStream();
@@ -779,11 +779,11 @@ namespace Dorneno.MiraTix
 				if (obj != null && obj is PdfDictionary)
 				{
 					PdfDictionary pdfDictObj = obj as PdfDictionary;
-					if (pdfDictObj.Contains(PdfName.SUBTYPE))
+					if (pdfDictObj.Contains(PdfName.Subtype))
 					{
-						if (string.Compare(pdfDictObj.Get(PdfName.SUBTYPE).ToString(), PdfName.IMAGE.ToString(), true) == 0)
+						if (string.Compare(pdfDictObj.Get(PdfName.Subtype).ToString(), PdfName.Image.ToString(), true) == 0)
 						{
-							object oValue = pdfDictObj.Get(PdfName.BITSPERCOMPONENT);
+							object oValue = pdfDictObj.Get(PdfName.Bitspercomponent);
 							if (oValue != null)
 							{
 								// A non-numeric or negative value throws here and is only traced,
@@ -803,7 +803,7 @@ namespace Dorneno.MiraTix
 									}
 
 									// look for RGB 
-									oValue = pdfDictObj.Get(PdfName.COLORSPACE);
+									oValue = pdfDictObj.Get(PdfName.Colorspace);
 									if (oValue != null && oValue.ToString().IndexOf("RGB") >= 0)
 									{
 										iValue = 24; // color
@@ -831,12 +831,12 @@ namespace Dorneno.MiraTix
 				if (obj != null && obj is PdfDictionary)
 				{
 					PdfDictionary pdfDictObj = obj as PdfDictionary;
-					if (pdfDictObj.Contains(PdfName.SUBTYPE))
+					if (pdfDictObj.Contains(PdfName.Subtype))
 					{
-						if (string.Compare(pdfDictObj.Get(PdfName.SUBTYPE).ToString(), PdfName.IMAGE.ToString(), true) == 0)
+						if (string.Compare(pdfDictObj.Get(PdfName.Subtype).ToString(), PdfName.Image.ToString(), true) == 0)
 						{
-							object oWidth = pdfDictObj.Get(PdfName.WIDTH);
-							object oHeight = pdfDictObj.Get(PdfName.HEIGHT);
+							object oWidth = pdfDictObj.Get(PdfName.Width);
+							object oHeight = pdfDictObj.Get(PdfName.Height);
 							if (oWidth != null && oHeight != null)
 							{
 								int iWidth = (int)uint.Parse(oWidth.ToString());
@@ -871,7 +871,7 @@ namespace Dorneno.MiraTix
 					PdfStamper pdfFileStamper = new PdfStamper(PDFReader, strOutput);
 					PdfDictionary pageInfo = PDFReader.GetPageN(iPageNumber);
 					int iRotation = iDegrees;
-					PdfNumber rotate = pageInfo.GetAsNumber(PdfName.ROTATE);
+					PdfNumber rotate = pageInfo.GetAsNumber(PdfName.Rotate);
 					if (rotate != null)
 					{
 						// Adds to any existing /Rotate and keeps the sum below 360. A page with no
@@ -881,7 +881,7 @@ namespace Dorneno.MiraTix
 						iRotation %= 360;
 					}
 
-					pageInfo.Put(PdfName.ROTATE, new PdfNumber(iRotation));
+					pageInfo.Put(PdfName.Rotate, new PdfNumber(iRotation));
 					pdfFileStamper.Close();
 				}
 			}
