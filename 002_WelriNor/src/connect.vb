@@ -77,7 +77,7 @@ Public Class Connect
                     OrElse sWindowClass.StartsWith("_WW") OrElse Val(Application.Version) >= 14 Then
                     If oGlobal.IsEnabled("WINWORD.EXE") Then
                         m_Addin = New WordAddin(Application, "WINWORD.EXE")
-                        mdlGlobal.WordApp = Application
+                        mdlFormsGlobal.WordApp = Application
 
                     End If
                 End If

@@ -71,7 +71,7 @@ Public Class FilterControl
         Try
             ' The exception handler below is empty. A missing parent form or a server error leaves
             ' the panel holding only the fields added before the failure, with no log entry.
-            oServerConn = ParentForm.Environment.ServerObject
+            oServerConn = CObj(ParentForm).Environment.ServerObject
             iDatabaseType = oServerConn.DatabaseType
 
             m_dsItemProf = oServerConn.GetItemProfile(sBookKey, True, False)

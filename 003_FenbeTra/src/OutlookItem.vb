@@ -129,7 +129,7 @@ Public Class OutlookItem
         AddHandler m_OdmaClass.OnCopyMailAttachments, AddressOf SaveOutlookAttachments
         m_OdmaClass.MailAttachments = GetAttachments()
         AddHandler m_OdmaClass.OnDeleteMail, AddressOf DeleteMail
-        m_OdmaClass.ExecuteBeforeRegister(m_Item)
+        m_OdmaClass.ExecuteBeforeRegister(New Object() {m_Item})
 
         Dim iFuncResult As Integer
         Dim sFileName As String = m_OdmaClass.SaveAs(iFuncResult, String.Empty, sDocExt, hwnd)
@@ -167,7 +167,7 @@ Public Class OutlookItem
             End If
             ' Closed whether or not the complete mail was stored.
             m_OdmaClass.CloseDoc(sDocId, 0, 0, String.Empty, 0)
-            m_OdmaClass.ExecuteAfterRegister(sDocId, m_Item)
+            m_OdmaClass.ExecuteAfterRegister(New Object() {sDocId, m_Item})
 
         ElseIf iFuncResult = 6 Then
             Dim sfd As New SaveFileDialog

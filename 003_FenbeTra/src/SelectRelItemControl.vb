@@ -1824,7 +1824,7 @@ Public Class SelectRelItemControl
         Dim sItemKey As String
 
         Try
-            If mdlGlobal.GetFieldType(dgrRelItems.Columns.Item(dgrRelItems.Col).DataField) = FieldType.adBoolean Then
+            If mdlFormsGlobal.GetFieldType(dgrRelItems.Columns.Item(dgrRelItems.Col).DataField) = FieldType.adBoolean Then
                 ExecuteFilterForBooleanFields()
             End If
 
@@ -2120,7 +2120,7 @@ Public Class SelectRelItemControl
                 e.Value = AddInputMaskToValue(ConvertNull(m_htInputMaskFields(e.Column.DataField)).Trim, ConvertNull(e.Value).Trim)
             End If
 
-            If (mdlGlobal.GetFieldType(e.Column.DataField) = FieldType.adBoolean) Then
+            If (mdlFormsGlobal.GetFieldType(e.Column.DataField) = FieldType.adBoolean) Then
                 If ("1JjYy".IndexOf(e.Value) <> -1) Then ' j/J/y/Y/1
                     e.Value = "1"
                 Else

@@ -27,6 +27,7 @@ public class ServerConn
     JoinNowEnvironment m_oEnvironment;
 
     JoinNow.JoinNowServer.Server Server = new JoinNow.JoinNowServer.Server();
+    internal JoinNow.JoinNowServer.Server Proxy { get { return Server; } }
     string m_User = string.Empty;
     private int m_iDatabaseType = -1;
 

@@ -5,6 +5,7 @@ using System.Text;
 using System.Diagnostics;
 using System.IO;
 using System.Threading;
+using Microsoft.Win32;
 
 namespace Dorneno.DornenoDoc
 {
@@ -41,6 +42,55 @@ namespace Dorneno.DornenoDoc
         }
         catch { }
       }
+    }
+
+    private static readonly object s_oAddLock = new object();
+    private static bool s_bAdded;
+
+    /// <summary>
+    /// Adds one listener to Trace.Listeners, once per process (not when one of this class is
+    /// there already). It writes to the folder of the client's "TraceFilePath" setting (HKCU
+    /// "Software\VB and VBA Program Settings\DornenoDirect", else HKLM
+    /// "Software\Dorneno\DornenoDirect"), or to the temp folder when none is set; the service
+    /// name is the process name, so each host program keeps its own daily file.
+    /// </summary>
+    public static void AddTraceListener()
+    {
+      lock (s_oAddLock)
+      {
+        if (s_bAdded)
+          return;
+        s_bAdded = true;
+
+        foreach (TraceListener oListener in Trace.Listeners)
+        {
+          if (oListener is DornenoTraceListener)
+            return;
+        }
+
+        string sPath = GetTraceFilePath();
+        if (string.IsNullOrEmpty(sPath))
+          sPath = Path.GetTempPath();
+        Trace.Listeners.Add(new DornenoTraceListener(Process.GetCurrentProcess().ProcessName, sPath));
+      }
+    }
+
+    private static string GetTraceFilePath()
+    {
+      try
+      {
+        using (RegistryKey oKey = Registry.CurrentUser.OpenSubKey("Software\\VB and VBA Program Settings\\DornenoDirect", false)
+                                  ?? Registry.LocalMachine.OpenSubKey("Software\\Dorneno\\DornenoDirect", false))
+        {
+          if (oKey != null)
+            return Convert.ToString(oKey.GetValue("TraceFilePath", string.Empty));
+        }
+      }
+      catch (Exception ex)
+      {
+        System.Diagnostics.Trace.Write(ex);
+      }
+      return string.Empty;
     }
 
     /// <summary>
