@@ -6,18 +6,45 @@ using System.Text;
 
 namespace Microsoft.Office.Interop.Outlook
 {
-    public class MailItem : IFolderItem
+    /// <summary>
+    /// What the mail, meeting, appointment and report items have alike; each of them stays its own
+    /// type, as in Outlook, where they are unrelated.
+    /// </summary>
+    public abstract class MessageItem : IFolderItem
     {
-        public MailItem(Application application = null)
+        protected MessageItem(Application application, bool bHasRecipients)
         {
             Application = application;
-            Recipients = new Recipients(application == null ? null : application.Session);
+            if (bHasRecipients)
+                Recipients = new Recipients(application == null ? null : application.Session);
             Attachments = new Attachments();
         }
 
         public Application Application { get; }
         public string Subject { get; set; } = string.Empty;
         public string Body { get; set; } = string.Empty;
+        public Recipients Recipients { get; }
+        public Attachments Attachments { get; }
+
+        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
+        public void Close(OlInspectorClose SaveMode)
+        {
+        }
+
+        public void Delete()
+        {
+            MAPIFolder.DeleteItem(this, Application);
+        }
+
+        MAPIFolder IFolderItem.Parent { get; set; }
+    }
+
+    public class MailItem : MessageItem
+    {
+        public MailItem(Application application = null) : base(application, true)
+        {
+        }
+
         public string HTMLBody { get; set; } = string.Empty;
         public string SenderName { get; set; } = string.Empty;
         public string SenderEmailAddress { get; set; } = string.Empty;
@@ -25,130 +52,57 @@ namespace Microsoft.Office.Interop.Outlook
         public string SenderEmailType { get; set; } = string.Empty;
         public DateTime ReceivedTime { get; set; }
         public DateTime SentOn { get; set; }
-        public Recipients Recipients { get; }
-        public Attachments Attachments { get; }
 
         public void SaveAs(string Path, OlSaveAsType Type)
         {
             MessageFile.Write(Path, MessageFile.Mailbox(SenderName, SenderEmailAddress), Recipients, Subject, SentOn, Body, HTMLBody, Attachments);
         }
-
-        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
-        public void Close(OlInspectorClose SaveMode)
-        {
-        }
-
-        public void Delete()
-        {
-            MAPIFolder.DeleteItem(this, Application);
-        }
-
-        MAPIFolder IFolderItem.Parent { get; set; }
     }
 
-    public class MeetingItem : IFolderItem
+    public class MeetingItem : MessageItem
     {
-        public MeetingItem(Application application = null)
+        public MeetingItem(Application application = null) : base(application, true)
         {
-            Application = application;
-            Recipients = new Recipients(application == null ? null : application.Session);
-            Attachments = new Attachments();
         }
 
-        public Application Application { get; }
-        public string Subject { get; set; } = string.Empty;
-        public string Body { get; set; } = string.Empty;
         public string SenderName { get; set; } = string.Empty;
         public string SenderEmailAddress { get; set; } = string.Empty;
         public string SenderEmailType { get; set; } = string.Empty;
         public DateTime ReceivedTime { get; set; }
         public DateTime SentOn { get; set; }
-        public Recipients Recipients { get; }
-        public Attachments Attachments { get; }
 
         public void SaveAs(string Path, OlSaveAsType Type)
         {
             MessageFile.Write(Path, MessageFile.Mailbox(SenderName, SenderEmailAddress), Recipients, Subject, SentOn, Body, null, Attachments);
         }
-
-        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
-        public void Close(OlInspectorClose SaveMode)
-        {
-        }
-
-        public void Delete()
-        {
-            MAPIFolder.DeleteItem(this, Application);
-        }
-
-        MAPIFolder IFolderItem.Parent { get; set; }
     }
 
-    public class AppointmentItem : IFolderItem
+    public class AppointmentItem : MessageItem
     {
-        public AppointmentItem(Application application = null)
+        public AppointmentItem(Application application = null) : base(application, true)
         {
-            Application = application;
-            Recipients = new Recipients(application == null ? null : application.Session);
-            Attachments = new Attachments();
         }
 
-        public Application Application { get; }
-        public string Subject { get; set; } = string.Empty;
-        public string Body { get; set; } = string.Empty;
         /// <summary>The organizer's display name.</summary>
         public string Organizer { get; set; } = string.Empty;
-        public Recipients Recipients { get; }
-        public Attachments Attachments { get; }
 
         public void SaveAs(string Path, OlSaveAsType Type)
         {
             MessageFile.Write(Path, Organizer, Recipients, Subject, DateTime.MinValue, Body, null, Attachments);
         }
-
-        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
-        public void Close(OlInspectorClose SaveMode)
-        {
-        }
-
-        public void Delete()
-        {
-            MAPIFolder.DeleteItem(this, Application);
-        }
-
-        MAPIFolder IFolderItem.Parent { get; set; }
     }
 
     /// <summary>A delivery or read report: it has no sender and no recipients of its own.</summary>
-    public class ReportItem : IFolderItem
+    public class ReportItem : MessageItem
     {
-        public ReportItem(Application application = null)
+        public ReportItem(Application application = null) : base(application, false)
         {
-            Application = application;
-            Attachments = new Attachments();
         }
-
-        public Application Application { get; }
-        public string Subject { get; set; } = string.Empty;
-        public string Body { get; set; } = string.Empty;
-        public Attachments Attachments { get; }
 
         public void SaveAs(string Path, OlSaveAsType Type)
         {
             MessageFile.Write(Path, null, null, Subject, DateTime.MinValue, Body, null, Attachments);
         }
-
-        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
-        public void Close(OlInspectorClose SaveMode)
-        {
-        }
-
-        public void Delete()
-        {
-            MAPIFolder.DeleteItem(this, Application);
-        }
-
-        MAPIFolder IFolderItem.Parent { get; set; }
     }
 
     public class ContactItem : IFolderItem
