@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using JoinNow.Entities;
@@ -12,6 +13,85 @@ namespace JoinNow
     {
         /// <summary>Whether the host program is OpenOffice/LibreOffice.</summary>
         public static bool ActiveInOpenOffice { get; set; }
+
+        /// <summary>Signs a user in with the server's federated login; the user name, or null.</summary>
+        public delegate string ExternalLoginMethod(IWin32Window owner, string sServerUrl, string sPrefillUser);
+
+        /// <summary>Raised for the login when the server uses ADFS.</summary>
+        public event ExternalLoginMethod OnAdfsLogin;
+
+        private string m_sAppMode = string.Empty;
+
+        /// <summary>The server connection of the logged-in user.</summary>
+        public ServerConn ServerObject { get; set; }
+
+        /// <summary>Names the program that uses the ODMA class to the server.</summary>
+        public void ScanAppMode(string sAppMode)
+        {
+            m_sAppMode = sAppMode;
+        }
+
+        /// <summary>
+        /// Logs the user of the current environment in: through OnAdfsLogin where the server uses
+        /// ADFS, else as the Windows user where the server allows single logon.
+        /// </summary>
+        public void DoLogin(int iClientHwnd, bool bForceUI, bool bHidden)
+        {
+            JoinNowEnvironment oEnvironment = Common.CurrentEnvironment;
+            if (oEnvironment == null)
+            {
+                return;
+            }
+            try
+            {
+                if (oEnvironment.ServerObject == null)
+                {
+                    oEnvironment.ServerObject = new ServerConn(!bHidden, string.Empty, oEnvironment.Language, !bHidden, oEnvironment, m_sAppMode);
+                }
+                ServerConn oServer = oEnvironment.ServerObject;
+                string sUser = null;
+                if (oServer.UseADFS)
+                {
+                    if (OnAdfsLogin != null && !bHidden)
+                    {
+                        sUser = OnAdfsLogin(new WindowWrapper((IntPtr)iClientHwnd), oEnvironment.ServerLocation, oEnvironment.LastLogins.Split('|')[0]);
+                    }
+                }
+                else if (oServer.UseSingleLogon(Environment.UserDomainName))
+                {
+                    sUser = Environment.UserName;
+                }
+                if (!string.IsNullOrEmpty(sUser))
+                {
+                    oEnvironment.User = new User(sUser, oEnvironment.Language);
+                    ServerObject = oServer;
+                }
+            }
+            catch (Exception ex)
+            {
+                Common.LogError(ex, "DornenoOdmaClass.DoLogin");
+            }
+        }
+
+        /// <summary>A new document id (ODMA path) of the current environment.</summary>
+        public string NewDoc(ref int lReturn, int lFlags, string sFormat, string sLocation)
+        {
+            lReturn = 0;
+            return Common.Dorneno2Odma(Common.DornenoGetUID(), Common.CurrentEnvironment, string.Empty, sFormat);
+        }
+
+        /// <summary>The environment with this ODMA prefix, or null.</summary>
+        public static JoinNowEnvironment GetEnvironmentFromOdmaPrefix(string sOdmaPrefix)
+        {
+            foreach (JoinNowEnvironment oEnvironment in Common.Environments)
+            {
+                if (string.Compare(oEnvironment.ODMAPrefix, sOdmaPrefix, true) == 0)
+                {
+                    return oEnvironment;
+                }
+            }
+            return null;
+        }
 
         /// <summary>The ODMA path of the document picked, or "" with lReturn other than OK.</summary>
         public string SelectDoc(ref int lReturn, int lFlags, int iClientHwnd, JoinNowAppType oAppType)
