@@ -1,0 +1,33 @@
+/* Plain stand-in for user32.dll, the Windows window manager library (not to be had here).
+ * Mono loads it as libuser32.so through the dllmap in JoinNow.exe.config; only the functions that
+ * the code on its paths calls. Windows here are X windows: the X display the program runs on is
+ * asked through libX11, loaded at run time. */
+#include <stddef.h>
+#include <dlfcn.h>
+
+typedef void *(*XOpenDisplayFn)(const char *);
+typedef int (*XGetInputFocusFn)(void *, unsigned long *, int *);
+typedef int (*XCloseDisplayFn)(void *);
+
+/* The window that has the input focus; NULL when none has it (X's None and PointerRoot) or when
+ * no display can be opened. */
+void *GetForegroundWindow(void)
+{
+    void *x11 = dlopen("libX11.so.6", RTLD_LAZY);
+    unsigned long focus = 0;
+    int revert = 0;
+    if (x11)
+    {
+        XOpenDisplayFn open_display = (XOpenDisplayFn)dlsym(x11, "XOpenDisplay");
+        XGetInputFocusFn get_input_focus = (XGetInputFocusFn)dlsym(x11, "XGetInputFocus");
+        XCloseDisplayFn close_display = (XCloseDisplayFn)dlsym(x11, "XCloseDisplay");
+        void *display = open_display && get_input_focus && close_display ? open_display(NULL) : NULL;
+        if (display)
+        {
+            get_input_focus(display, &focus, &revert);
+            close_display(display);
+        }
+        dlclose(x11);
+    }
+    return focus > 1 ? (void *)focus : NULL;
+}
