@@ -17,6 +17,7 @@ namespace JoinNow
         /// <summary>JavaScript functions through which the web page reports the user's choice.</summary>
         public const string JSSAVE = "JoinNowSave";
         public const string JSCANCEL = "JoinNowCancel";
+        public const string JSSELECT = "JoinNowSelect";
 
         private static frmMain m_oInstance;
 
@@ -25,7 +26,7 @@ namespace JoinNow
         private JoinNowAppMode m_eAppMode;
         private readonly List<JoinNowFileMetaData> m_lstSelectedFiles = new List<JoinNowFileMetaData>();
 
-        /// <summary>The one main form; a new one after the last was disposed.</summary>
+        /// <summary>The one main form; a new one after the last was closed.</summary>
         public static frmMain Instance
         {
             get
@@ -106,6 +107,7 @@ namespace JoinNow
                 m_oJoinNowWebView = new JoinNowWebView();
                 m_oJoinNowWebView.RegisterJSFunction(JSSAVE, new JSExtInvokeHandler(OnSave));
                 m_oJoinNowWebView.RegisterJSFunction(JSCANCEL, new JSExtInvokeHandler(OnCancel));
+                m_oJoinNowWebView.RegisterJSFunction(JSSELECT, new JSExtInvokeHandler(OnSelect));
                 webControl.WebView = m_oJoinNowWebView.WebView;
 
                 string sUrl = Common.DornenoWebFullURL;
@@ -122,18 +124,44 @@ namespace JoinNow
 
         /// <summary>
         /// The page reports a save with a JSObject that names the target (ItemKey, DocumentItemKeys),
-        /// the template and the description. The selected files and mails are saved there.
+        /// the template and the description, and the user's choice for mails: SaveAttachments (their
+        /// attachments too, inline images left out) and DeleteEmail (delete them once saved). The
+        /// selected files and mails are saved there.
         /// </summary>
         private void OnSave(object sender, JSExtInvokeArgs e)
         {
+            JSObject oChoice = e.Arguments.Length > 0 ? e.Arguments[0] as JSObject : null;
+            if (oChoice != null && GroupwiseItems != null)
+            {
+                Common.ActiveEnvironment.User.DeleteEmail = Convert.ToBoolean(oChoice["DeleteEmail"]);
+                foreach (GroupwiseItem oItem in GroupwiseItems)
+                {
+                    oItem.Attachments.ForEach(a => a.Selected = !a.IsEmbeddedImage && Convert.ToBoolean(oChoice["SaveAttachments"]));
+                }
+            }
             FileChecksum oFileChecksum = new FileChecksum();
             oFileChecksum.SelectedFiles = new List<JoinNowFileMetaData>(m_lstSelectedFiles);
             oFileChecksum.SelectedOutlookItems = OutlookItems;
             oFileChecksum.SelectedGroupwiseItems = GroupwiseItems;
-            oFileChecksum.SetEventData(e.Arguments.Length > 0 ? e.Arguments[0] as JSObject : null);
+            oFileChecksum.SetEventData(oChoice);
 
             DialogResult = oFileChecksum.CanProcessFilesAsync ? oFileChecksum.StartProcessingFilesAsync() : oFileChecksum.ProcessFiles();
             SaveFileResponse = oFileChecksum.SaveFileResponse;
+            Close();
+        }
+
+        /// <summary>
+        /// The page reports the stored files picked, one JSObject each (FileKey, FileName,
+        /// ChangedName, Extension, Selected).
+        /// </summary>
+        private void OnSelect(object sender, JSExtInvokeArgs e)
+        {
+            SelectedJoinBlobs = new List<JoinBlob>();
+            foreach (JSObject oBlob in e.Arguments)
+            {
+                SelectedJoinBlobs.Add(new JoinBlob { FileKey = oBlob["FileKey"] as string, FileName = oBlob["FileName"] as string, ChangedName = oBlob["ChangedName"] as string, Extension = oBlob["Extension"] as string, Selected = Convert.ToBoolean(oBlob["Selected"]) });
+            }
+            DialogResult = DialogResult.OK;
             Close();
         }
 
@@ -145,6 +173,9 @@ namespace JoinNow
 
         private void frmMain_FormClosed(object sender, FormClosedEventArgs e)
         {
+            // A dialog that closed is not disposed and would not load its page again: the next
+            // caller of Instance gets a new form.
+            m_oInstance = null;
             if (m_oJoinNowWebView != null)
             {
                 m_oJoinNowWebView.Dispose();
