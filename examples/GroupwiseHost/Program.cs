@@ -51,8 +51,9 @@ static class GroupwiseHost
 
     static void SaveInDorneno(List<GroupwiseItem> lstItems)
     {
-        new GroupwiseItemProcessor { JoinNowForm = frmMain.Instance }.SaveInDorneno(lstItems);
-        Console.WriteLine("JoinNow closed with " + frmMain.Instance.DialogResult);
+        GroupwiseItemProcessor oProcessor = new GroupwiseItemProcessor { JoinNowForm = frmMain.Instance };
+        oProcessor.SaveInDorneno(lstItems);
+        Console.WriteLine("JoinNow closed with " + oProcessor.JoinNowForm.DialogResult);
     }
 
     /// <summary>A mail item with its metadata and attachments (text files), answering its events.</summary>
