@@ -37,5 +37,12 @@ namespace EO.WebBrowser
         public static void AddLicense(string license) { s_license = license; }
 
         public static EngineOptions DefaultEngineOptions { get; } = new EngineOptions();
+
+        /// <summary>The older name of DefaultEngineOptions.RemoteDebugPort.</summary>
+        public static int RemoteDebugPort
+        {
+            get { return DefaultEngineOptions.RemoteDebugPort; }
+            set { DefaultEngineOptions.RemoteDebugPort = value; }
+        }
     }
 }
