@@ -93,6 +93,52 @@ namespace JoinNow
             return null;
         }
 
+        /// <summary>
+        /// Uploads the document's local file (where the file transfer keeps it) into the store as
+        /// its new content; lReturn 0 when uploaded, 1 otherwise.
+        /// </summary>
+        public string SaveDoc(ref int lReturn, string sDocId)
+        {
+            lReturn = 1;
+            try
+            {
+                JoinNowFileTransfer oTransfer = new JoinNowFileTransfer(sDocId, true, Common.CurrentUser, EnvironmentOfDoc(sDocId));
+                if (oTransfer.Connected && oTransfer.UploadFile(false))
+                {
+                    lReturn = 0;
+                }
+                oTransfer.TearDown();
+            }
+            catch (Exception ex)
+            {
+                Common.LogError(ex, "DornenoOdmaClass.SaveDoc");
+            }
+            return sDocId;
+        }
+
+        /// <summary>The host is done with the document: its local file is deleted. 0, or 1 on an error.</summary>
+        public int CloseDoc(string sDocId, int lActiveTime, int lPagesPrinted, string sSessionData, int lDataLen)
+        {
+            try
+            {
+                JoinNowFileTransfer oTransfer = new JoinNowFileTransfer(sDocId, true, Common.CurrentUser, EnvironmentOfDoc(sDocId));
+                oTransfer.DeleteFile();
+                oTransfer.TearDown();
+                return 0;
+            }
+            catch (Exception ex)
+            {
+                Common.LogError(ex, "DornenoOdmaClass.CloseDoc");
+            }
+            return 1;
+        }
+
+        /// <summary>The environment of the ODMA path's prefix, else the current one.</summary>
+        private static JoinNowEnvironment EnvironmentOfDoc(string sDocId)
+        {
+            return GetEnvironmentFromOdmaPrefix(sDocId.Substring(0, sDocId.LastIndexOf('\\') + 1)) ?? Common.CurrentEnvironment;
+        }
+
         /// <summary>The ODMA path of the document picked, or "" with lReturn other than OK.</summary>
         public string SelectDoc(ref int lReturn, int lFlags, int iClientHwnd, JoinNowAppType oAppType)
         {
@@ -128,7 +174,7 @@ namespace JoinNow
                 if (oFrmMain.ShowDialog() == DialogResult.OK && oFrmMain.SaveFileResponse != null)
                 {
                     lReturn = (int)Common.ODMA_SaveAs.ODMA_SAVEAS_SUCCEEDED;
-                    return oFrmMain.SaveFileResponse.OdmaFileKey;
+                    return oFrmMain.SaveFileResponse.OdmaFileKey ?? Common.Dorneno2Odma(oFrmMain.SaveFileResponse.FileKey, Common.ActiveEnvironment, string.Empty, string.Empty);
                 }
             }
             lReturn = (int)DialogResult.Cancel;

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 using EO.WebBrowser;
 using JoinNow.Entities;
@@ -17,6 +18,7 @@ namespace JoinNow
         /// <summary>JavaScript functions through which the web page reports the user's choice.</summary>
         public const string JSSAVE = "JoinNowSave";
         public const string JSCANCEL = "JoinNowCancel";
+        public const string JSSELECT = "JoinNowSelect";
 
         private static frmMain m_oInstance;
 
@@ -106,6 +108,7 @@ namespace JoinNow
                 m_oJoinNowWebView = new JoinNowWebView();
                 m_oJoinNowWebView.RegisterJSFunction(JSSAVE, new JSExtInvokeHandler(OnSave));
                 m_oJoinNowWebView.RegisterJSFunction(JSCANCEL, new JSExtInvokeHandler(OnCancel));
+                m_oJoinNowWebView.RegisterJSFunction(JSSELECT, new JSExtInvokeHandler(OnSelect));
                 webControl.WebView = m_oJoinNowWebView.WebView;
 
                 string sUrl = Common.DornenoWebFullURL;
@@ -134,6 +137,31 @@ namespace JoinNow
 
             DialogResult = oFileChecksum.CanProcessFilesAsync ? oFileChecksum.StartProcessingFilesAsync() : oFileChecksum.ProcessFiles();
             SaveFileResponse = oFileChecksum.SaveFileResponse;
+            Close();
+        }
+
+        /// <summary>
+        /// The page reports the stored files picked in a select mode, one JSObject each (FileKey,
+        /// FileName, ChangedName, Extension; Selected false for one the user unticked). The first
+        /// is the document picked for an Office program.
+        /// </summary>
+        private void OnSelect(object sender, JSExtInvokeArgs e)
+        {
+            List<JoinBlob> lstBlobs = new List<JoinBlob>();
+            foreach (JSObject oBlob in e.Arguments.OfType<JSObject>())
+            {
+                lstBlobs.Add(new JoinBlob
+                {
+                    FileKey = oBlob["FileKey"] as string,
+                    FileName = oBlob["FileName"] as string ?? string.Empty,
+                    ChangedName = oBlob["ChangedName"] as string,
+                    Extension = oBlob["Extension"] as string ?? string.Empty,
+                    Selected = !false.Equals(oBlob["Selected"]),
+                });
+            }
+            SelectedJoinBlobs = lstBlobs;
+            SelectedOfficeFileKey = lstBlobs.Count > 0 ? lstBlobs[0].FileKey : null;
+            DialogResult = lstBlobs.Count > 0 ? DialogResult.OK : DialogResult.Cancel;
             Close();
         }
 
