@@ -140,7 +140,7 @@ Partial Public Class ExcelAddin
                         Extension = System.IO.Path.GetExtension(CType(m_App.ActiveWorkbook, MSExcel._Workbook).Name)
                     End If
                 End If
-                fileName = mdlGlobal.DornenoConfig(RegSettingKey.TempDocumentPath)
+                fileName = mdlGlobal.DornenoConfig(mdlGlobal.RegSettingKey.rsTempDirectory)
                 Dim newBlobitemKey As String = JoinNow.Common.GetNewBlobItemKey()
                 ' The result is the temp folder, the new blob key and the extension, for example
                 ' "<temp>\<key>.XLSX".
@@ -220,8 +220,9 @@ Partial Public Class ExcelAddin
             Dim sPath As String = GetDocId(CType(Wb, MSExcel._Workbook).FullNameURLEncoded)
             Try
                 If Not String.IsNullOrEmpty(sPath) Then
-                    ' Cancel is True whenever SaveWorkBook returns False.
-                    If Not SaveWorkBook(sPath, Wb) Then Cancel = True Else Cancel = False
+                    ' Cancel is True whenever SaveWorkBook returns False, but not for the save that
+                    ' SaveWorkBook itself makes (m_bBeforeSave False), which must write the file.
+                    If m_bBeforeSave AndAlso Not SaveWorkBook(sPath, Wb) Then Cancel = True Else Cancel = False
                     ' This is reached only when a close came first and a store save has happened.
                     ' It then closes the stored document and resets both flags.
                     If m_bBeforeClose And m_bAfterODMASave AndAlso Not String.IsNullOrEmpty(sPath) Then

@@ -10,6 +10,7 @@ Partial Public Class WordAddin
             m_Global = New AddinGlobal()
             InstantiateTracing()
             m_App = Application
+            AddEventHandlers()
             m_sExecutable = sExecutable
         Catch ex As Exception
         End Try
