@@ -1,8 +1,13 @@
 /* Plain stand-in for user32.dll, the Windows window manager library (not to be had here).
- * Mono loads it as libuser32.so through the dllmap in JoinNow.exe.config; only the functions that
- * the code on its paths calls. Windows here are X windows: the X display the program runs on is
- * asked through libX11, loaded at run time. */
+ * Mono loads it as libuser32.so through the dllmap in the .config of the assembly that declares the
+ * P/Invoke (JoinNow.exe.config, WelriNor.dll.config); only the functions that the code on its paths
+ * calls. Windows here are X windows: the X display the program runs on is asked through libX11,
+ * loaded at run time. X windows have no Windows class name: the class of the window in front is the
+ * one the host program in front names in the environment variable FOREGROUND_WINDOW_CLASS (Excel's
+ * main window is "XLMAIN"); GetClassName copies it, or gives 0 when none is named. */
 #include <stddef.h>
+#include <stdlib.h>
+#include <string.h>
 #include <dlfcn.h>
 
 typedef void *(*XOpenDisplayFn)(const char *);
@@ -30,4 +35,17 @@ void *GetForegroundWindow(void)
         dlclose(x11);
     }
     return focus > 1 ? (void *)focus : NULL;
+}
+
+int GetClassName(void *hWnd, char *lpClassName, int nMaxCount)
+{
+    const char *cls = getenv("FOREGROUND_WINDOW_CLASS");
+    int len;
+    (void)hWnd;
+    if (!cls || !lpClassName || nMaxCount <= 0) return 0;
+    len = (int)strlen(cls);
+    if (len > nMaxCount - 1) len = nMaxCount - 1;
+    memcpy(lpClassName, cls, len);
+    lpClassName[len] = 0;
+    return len;
 }

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 using EO.WebBrowser;
 using JoinNow.Entities;
@@ -151,17 +152,27 @@ namespace JoinNow
         }
 
         /// <summary>
-        /// The page reports the stored files picked, one JSObject each (FileKey, FileName,
-        /// ChangedName, Extension, Selected).
+        /// The page reports the stored files picked in a select mode, one JSObject each (FileKey,
+        /// FileName, ChangedName, Extension; Selected false for one the user unticked). The first
+        /// is the document picked for an Office program.
         /// </summary>
         private void OnSelect(object sender, JSExtInvokeArgs e)
         {
-            SelectedJoinBlobs = new List<JoinBlob>();
-            foreach (JSObject oBlob in e.Arguments)
+            List<JoinBlob> lstBlobs = new List<JoinBlob>();
+            foreach (JSObject oBlob in e.Arguments.OfType<JSObject>())
             {
-                SelectedJoinBlobs.Add(new JoinBlob { FileKey = oBlob["FileKey"] as string, FileName = oBlob["FileName"] as string, ChangedName = oBlob["ChangedName"] as string, Extension = oBlob["Extension"] as string, Selected = Convert.ToBoolean(oBlob["Selected"]) });
+                lstBlobs.Add(new JoinBlob
+                {
+                    FileKey = oBlob["FileKey"] as string,
+                    FileName = oBlob["FileName"] as string ?? string.Empty,
+                    ChangedName = oBlob["ChangedName"] as string,
+                    Extension = oBlob["Extension"] as string ?? string.Empty,
+                    Selected = !false.Equals(oBlob["Selected"]),
+                });
             }
-            DialogResult = DialogResult.OK;
+            SelectedJoinBlobs = lstBlobs;
+            SelectedOfficeFileKey = lstBlobs.Count > 0 ? lstBlobs[0].FileKey : null;
+            DialogResult = lstBlobs.Count > 0 ? DialogResult.OK : DialogResult.Cancel;
             Close();
         }
 
