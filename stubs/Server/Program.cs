@@ -110,6 +110,7 @@ namespace DocumentServerStandIn
             builder.Services.AddHttpContextAccessor();
             builder.Services.AddSoapCore();
             builder.Services.AddScoped<IDornenoDirect, DornenoDirect>();
+            DDCServer.Register(builder.Services);
 
             var app = builder.Build();
             app.Use((context, next) => Sessions.Middleware(context, next));
@@ -122,6 +123,7 @@ namespace DocumentServerStandIn
                 o.EncoderOptions = new[] { new SoapEncoderOptions { MessageVersion = MessageVersion.Soap11 } };
             });
 
+            DDCServer.Map(app, store);
             app.MapGet("/DDCStream.axd", context => Streaming.Get(context, store));
             app.MapPost("/DDCStream.axd", context => Streaming.Post(context, store));
             app.MapGet("/download/{name}", context => Streaming.Download(context, store));

@@ -250,5 +250,25 @@ namespace Dorneno
         return false;
       }
     }
+
+    /// <summary>Whether the file begins as a Dz container does (the GZip header); false when it cannot be read.</summary>
+    public static bool IsValidDzFile(string sFile)
+    {
+      try
+      {
+        byte[] abHeader = new byte[3];
+        using (FileStream fsFile = File.OpenRead(sFile))
+        {
+          if (fsFile.Read(abHeader, 0, 3) < 3)
+            return false;
+        }
+        return abHeader[0] == 0x1F && abHeader[1] == 0x8B && abHeader[2] == 8;
+      }
+      catch (Exception ex)
+      {
+        System.Diagnostics.Trace.WriteLine(ex);
+        return false;
+      }
+    }
   }
 }
