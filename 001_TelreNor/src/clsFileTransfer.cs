@@ -1398,6 +1398,7 @@ namespace TelreNor
                                 }
 
                                 newStream.Close();
+                                oldDocResponse.Close();
                             }
                             catch (Exception ex)
                             {
@@ -2531,6 +2532,8 @@ namespace TelreNor
             try
             {
                 System.Net.HttpWebResponse ServerResponse = ServerRequest.GetResponse() as System.Net.HttpWebResponse;
+                // A response left open keeps its connection, and with two of them taken the next request to the server waits.
+                ServerResponse?.Close();
 
                 if (ServerResponse != null)
                     return true;
@@ -2585,10 +2588,12 @@ namespace TelreNor
                 // header. The real length comes from the buffered body.
                 putRequest.Headers.Add("ContentLength", filelength.ToString());
 
-                HttpWebResponse response = (HttpWebResponse)putRequest.GetResponse();
+                // The response is closed after the check, so that its connection is free for the
+                // next request.
 
                 // Only 201 Created or 200 OK count as success. Other status codes return false,
                 // and error statuses throw into the catch.
+                using (HttpWebResponse response = (HttpWebResponse)putRequest.GetResponse())
                 if (response.StatusCode == HttpStatusCode.Created ||
                     response.StatusCode == HttpStatusCode.OK)
                     return true;
