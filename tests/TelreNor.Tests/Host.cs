@@ -14,15 +14,6 @@ namespace TelreNor.Tests
         public static readonly string Server = Environment.GetEnvironmentVariable("JOINNOW_SERVER");
         public static readonly string Store = Environment.GetEnvironmentVariable("JOINNOW_STORE");
 
-        /// <summary>The machine's settings (HKLM) go into the test home as well, unless the registry was opened before.</summary>
-        static Host()
-        {
-            if (Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH") == null)
-            {
-                Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ".mono", "machine"));
-            }
-        }
-
         public static string NewFolder()
         {
             string sFolder = Path.Combine(Path.GetTempPath(), "TelreNor" + Guid.NewGuid().ToString("N"));
