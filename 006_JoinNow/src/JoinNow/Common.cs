@@ -85,7 +85,10 @@ namespace JoinNow
                         if (sKey.StartsWith(ENVIRONMENTPREFIX, StringComparison.OrdinalIgnoreCase) && Interaction.GetSetting(sKey, "Config", "ServerLocation", string.Empty).Length > 0)
                         {
                             string sEnvironmentKey = ENVIRONMENTPREFIX + sKey.Substring(ENVIRONMENTPREFIX.Length);
-                            colEnvironments.Add(new JoinNowEnvironment(Interaction.GetSetting(sKey, "Config", "Description", sEnvironmentKey), sEnvironmentKey));
+                            JoinNowEnvironment oEnvironment = new JoinNowEnvironment(Interaction.GetSetting(sKey, "Config", "Description", sEnvironmentKey), sEnvironmentKey);
+                            // The one in use is the active one: the first until another is set.
+                            oEnvironment.Active = m_oCurrentEnvironment == null ? colEnvironments.Count == 0 : string.Equals(m_oCurrentEnvironment.EnvironmentKey, sEnvironmentKey, StringComparison.OrdinalIgnoreCase);
+                            colEnvironments.Add(oEnvironment);
                         }
                     }
                 }
