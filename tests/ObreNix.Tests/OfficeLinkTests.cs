@@ -24,7 +24,6 @@ namespace ObreNix.Tests
         [Fact]
         public void GetMailMergeInfoExReturnsTheStoredItemWithoutAskingTheLicence()
         {
-            JoinNowEnvironment oEnvironment = OfficeLinkServer.Environment;
             OfficeLinkServer.SetOption("UseSingleLogon", true);
             string sKey = OfficeLinkServer.StoreDocument("PROJ1", "letter.docx");
             string sItem = null, sMissing = null;
@@ -35,6 +34,7 @@ namespace ObreNix.Tests
                 sItem = oLink.GetMailMergeInfoEx(sKey, "DOCUMENT");
                 sMissing = oLink.GetMailMergeInfoEx("NOSUCHKEY", "DOCUMENT");
             });
+            OfficeLinkServer.SetOption("UseSingleLogon", false);
 
             XElement oItem = XElement.Parse(sItem);
             Assert.Equal(sKey, (string)oItem.Element("ITEMKEY"));
@@ -87,6 +87,7 @@ namespace ObreNix.Tests
             finally
             {
                 Trace.Listeners.Remove(oTrace);
+                OfficeLinkServer.SetOption("UseSingleLogon", false);
                 File.Delete(sFile);
             }
         }
