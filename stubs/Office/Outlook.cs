@@ -47,17 +47,44 @@ namespace Microsoft.Office.Interop.Outlook
         olSmtpAddressEntry = 30,
     }
 
+    public delegate void ApplicationEvents_11_QuitEventHandler();
+
+    /// <summary>The events of the application (of these only Quit).</summary>
+    public interface ApplicationEvents_11_Event
+    {
+        event ApplicationEvents_11_QuitEventHandler Quit;
+    }
+
     [System.Runtime.InteropServices.ProgId("Outlook.Application")]
-    public class Application
+    public class Application : ApplicationEvents_11_Event
     {
         private Explorer m_Explorer;
+        private ApplicationEvents_11_QuitEventHandler m_Quit;
 
         public Application()
         {
             Session = new NameSpace();
+            Inspectors = new Inspectors();
         }
 
         public NameSpace Session { get; }
+
+        /// <summary>The open item windows (MailItem.Display opens one).</summary>
+        public Inspectors Inspectors { get; }
+
+        public string Name { get; } = "Outlook";
+
+        event ApplicationEvents_11_QuitEventHandler ApplicationEvents_11_Event.Quit
+        {
+            add { m_Quit += value; }
+            remove { m_Quit -= value; }
+        }
+
+        /// <summary>Outlook closes: raises Quit.</summary>
+        public void Quit()
+        {
+            m_Quit?.Invoke();
+        }
 
         public object CreateItem(OlItemType ItemType)
         {
@@ -83,10 +110,16 @@ namespace Microsoft.Office.Interop.Outlook
             return m_Explorer;
         }
 
-        /// <summary>No inspector is ever open, so the active window is the explorer.</summary>
+        /// <summary>The inspector opened last of those still open, or null.</summary>
+        public Inspector ActiveInspector()
+        {
+            return Inspectors.Active;
+        }
+
+        /// <summary>The active inspector, else the explorer.</summary>
         public object ActiveWindow()
         {
-            return ActiveExplorer();
+            return (object)ActiveInspector() ?? ActiveExplorer();
         }
     }
 
@@ -129,9 +162,81 @@ namespace Microsoft.Office.Interop.Outlook
         internal Explorer(MAPIFolder oFolder)
         {
             CurrentFolder = oFolder;
+            Selection = new Selection();
         }
 
         public MAPIFolder CurrentFolder { get; set; }
+
+        /// <summary>The items the user selected in the current folder, as AddToSelection made it.</summary>
+        public Selection Selection { get; }
+
+        public void AddToSelection(object Item)
+        {
+            Selection.m_lstItems.Add(Item);
+        }
+    }
+
+    /// <summary>Selected items, numbered from 1.</summary>
+    public class Selection
+    {
+        internal readonly List<object> m_lstItems = new List<object>();
+
+        internal Selection()
+        {
+        }
+
+        public int Count
+        {
+            get { return m_lstItems.Count; }
+        }
+
+        public object this[int Index]
+        {
+            get { return m_lstItems[Index - 1]; }
+        }
+    }
+
+    public class Inspectors
+    {
+        private readonly List<Inspector> m_lstInspectors = new List<Inspector>();
+
+        internal Inspectors()
+        {
+        }
+
+        internal Inspector Active
+        {
+            get { return m_lstInspectors.Count == 0 ? null : m_lstInspectors[m_lstInspectors.Count - 1]; }
+        }
+
+        /// <summary>Opens a window on the item, or brings its open one to the front.</summary>
+        internal void Open(MailItem oItem)
+        {
+            Inspector oInspector = m_lstInspectors.Find(i => i.CurrentItem == oItem);
+            if (oInspector != null)
+            {
+                m_lstInspectors.Remove(oInspector);
+                m_lstInspectors.Add(oInspector);
+                return;
+            }
+            m_lstInspectors.Add(new Inspector(oItem));
+        }
+
+        internal void Close(object oItem)
+        {
+            m_lstInspectors.RemoveAll(i => i.CurrentItem == oItem);
+        }
+    }
+
+    /// <summary>The window of one open mail.</summary>
+    public class Inspector
+    {
+        internal Inspector(MailItem oItem)
+        {
+            CurrentItem = oItem;
+        }
+
+        public object CurrentItem { get; }
     }
 
     /// <summary>What a folder needs to know of the items it holds.</summary>

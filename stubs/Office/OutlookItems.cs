@@ -26,9 +26,11 @@ namespace Microsoft.Office.Interop.Outlook
         public Recipients Recipients { get; }
         public Attachments Attachments { get; }
 
-        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
+        /// <summary>Closes the item's inspector, if one is open; the item stays as it is.</summary>
         public void Close(OlInspectorClose SaveMode)
         {
+            if (Application != null)
+                Application.Inspectors.Close(this);
         }
 
         public void Delete()
@@ -52,6 +54,12 @@ namespace Microsoft.Office.Interop.Outlook
         public string SenderEmailType { get; set; } = string.Empty;
         public DateTime ReceivedTime { get; set; }
         public DateTime SentOn { get; set; }
+
+        /// <summary>Opens the mail in an inspector of its application.</summary>
+        public void Display()
+        {
+            Application.Inspectors.Open(this);
+        }
 
         public void SaveAs(string Path, OlSaveAsType Type)
         {

@@ -14,7 +14,7 @@ Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 ''' The add-in as Word, Excel and PowerPoint (the stand-ins) load it and click its buttons, with the
 ''' JOIN Now window's page played as the page does, against the server stand-in of tests/run.
 ''' </summary>
-Public Class ConnectTests
+Partial Public Class ConnectTests
 
     Private Shared ReadOnly Url As String = Environment.GetEnvironmentVariable("JOINNOW_SERVER")
     Private Shared ReadOnly Store As String = Environment.GetEnvironmentVariable("JOINNOW_STORE")
@@ -29,8 +29,9 @@ Public Class ConnectTests
 
     Private Class RibbonControl
         Implements IRibbonControl
-        Public Sub New(ByVal sId As String)
+        Public Sub New(ByVal sId As String, Optional ByVal sTag As String = Nothing)
             Id = sId
+            Tag = sTag
         End Sub
         Public ReadOnly Property Id As String Implements IRibbonControl.Id
         Public ReadOnly Property Tag As String Implements IRibbonControl.Tag
@@ -70,7 +71,7 @@ Public Class ConnectTests
     End Function
 
     ''' <summary>Clicks the button; when the JOIN Now window shows, onPage plays the page.</summary>
-    Private Shared Sub Click(ByVal oConnect As Connect, ByVal sId As String, Optional ByVal onPage As Action(Of WebView) = Nothing)
+    Private Shared Sub Click(ByVal oConnect As Connect, ByVal sId As String, Optional ByVal onPage As Action(Of WebView) = Nothing, Optional ByVal sTag As String = Nothing)
         Dim oError As Exception = Nothing
         Dim onIdle As EventHandler = Sub(sender, e)
                                          RemoveHandler Application.Idle, onIdle
@@ -79,7 +80,7 @@ Public Class ConnectTests
         Dim oThread As New Thread(Sub()
                                       If onPage IsNot Nothing Then AddHandler Application.Idle, onIdle
                                       Try
-                                          oConnect.ProcessAction(New RibbonControl(sId))
+                                          oConnect.ProcessAction(New RibbonControl(sId, sTag))
                                       Catch ex As Exception
                                           oError = ex
                                       End Try

@@ -17,6 +17,18 @@ namespace JoinNow
         public frmMain JoinNowForm;
         public MailBoxType CurrentMailBox = MailBoxType.PersonalMailBox;
 
+        /// <summary>
+        /// Takes the Outlook application and the items to file; uploads still running when Outlook
+        /// quits are waited for.
+        /// </summary>
+        public OutlookItemProcessor(object oApplication, List<object> lstOutlookItems)
+        {
+            m_Application = oApplication;
+            m_lstOutlookItems = new List<OutlookItem>();
+            ((OutLkItem.ApplicationEvents_11_Event)oApplication).Quit += OnQuitOutlookApplication;
+            PrepareOutlookItems(lstOutlookItems);
+        }
+
         private void OnQuitOutlookApplication()
         {
             Common.WaitForUploads();

@@ -132,12 +132,12 @@ namespace JoinNow
         private void OnSave(object sender, JSExtInvokeArgs e)
         {
             JSObject oChoice = e.Arguments.Length > 0 ? e.Arguments[0] as JSObject : null;
-            if (oChoice != null && GroupwiseItems != null)
+            if (oChoice != null && (GroupwiseItems != null || OutlookItems != null))
             {
                 Common.ActiveEnvironment.User.DeleteEmail = Convert.ToBoolean(oChoice["DeleteEmail"]);
-                foreach (GroupwiseItem oItem in GroupwiseItems)
+                foreach (List<Attachment> lstAttachments in GroupwiseItems?.Select(i => i.Attachments) ?? OutlookItems.Select(i => i.Attachments))
                 {
-                    oItem.Attachments.ForEach(a => a.Selected = !a.IsEmbeddedImage && Convert.ToBoolean(oChoice["SaveAttachments"]));
+                    lstAttachments.ForEach(a => a.Selected = !a.IsEmbeddedImage && Convert.ToBoolean(oChoice["SaveAttachments"]));
                 }
             }
             FileChecksum oFileChecksum = new FileChecksum();
