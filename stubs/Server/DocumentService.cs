@@ -9,7 +9,7 @@ using Microsoft.AspNetCore.Http;
 namespace DocumentServerStandIn
 {
     [ServiceContract(Namespace = Ns)]
-    public interface IDornenoDirect
+    public partial interface IDornenoDirect
     {
         public const string Ns = "http://tempuri.org/";
 
@@ -108,7 +108,7 @@ namespace DocumentServerStandIn
     }
 
     /// <summary>The web methods, one instance per request; the session comes from the request.</summary>
-    public sealed class DornenoDirect : IDornenoDirect
+    public sealed partial class DornenoDirect : IDornenoDirect
     {
         readonly Store store;
         readonly Session session;
