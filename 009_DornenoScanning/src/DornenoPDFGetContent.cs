@@ -21,8 +21,8 @@ namespace Dorneno.Scanning
     public static class DornenoPDFGetContent
     {
         /// <summary>
-        /// An image that .NET can't read (other than JPEG or 8-bit/1-bit gray or RGB) comes back as
-        /// null. bColorImage tells whether an image of the page is RGB.
+        /// An image that .NET can't read (other than JPEG, or 8-bit gray, RGB or indexed, or 1-bit
+        /// gray) comes back as null. bColorImage tells whether an image of the page is RGB.
         /// </summary>
         public static bool GetPdfPageContent(string sPdfFile, int iPage, PdfContentType ctType,
             out System.Drawing.Image[] aImages, out StringBuilder sbText, out bool bColorImage)
@@ -53,9 +53,9 @@ namespace Dorneno.Scanning
                             PrStream stream = PdfReader.GetPdfObject(dictXObjects.Get(name)) as PrStream;
                             if (stream != null && PdfName.Image.Equals(stream.Get(PdfName.Subtype)))
                             {
-                                bool bRgb = PdfName.Devicergb.Equals(stream.Get(PdfName.Colorspace));
-                                bColorImage |= bRgb;
-                                lImages.Add(ReadImage(stream, bRgb));
+                                System.Drawing.Image img = ReadImage(stream);
+                                bColorImage |= img != null && img.Tag is bool && (bool)img.Tag;
+                                lImages.Add(img);
                             }
                         }
                     }
@@ -85,25 +85,62 @@ namespace Dorneno.Scanning
             }
         }
 
-        private static System.Drawing.Image ReadImage(PrStream stream, bool bRgb)
+        /// <summary>
+        /// The colour components of a colour space (1 gray, 3 RGB, 0 other); an indexed space
+        /// gives its base's and its colour table.
+        /// </summary>
+        private static int Components(PdfObject csObject, out byte[] abLookup)
+        {
+            abLookup = null;
+            PdfObject cs = PdfReader.GetPdfObject(csObject);
+            if (PdfName.Devicegray.Equals(cs)) return 1;
+            if (PdfName.Devicergb.Equals(cs)) return 3;
+            PdfArray arr = cs as PdfArray;
+            if (arr == null || arr.Size < 2) return 0;
+            string sFamily = arr.ArrayList[0].ToString();
+            if (sFamily == "/CalGray") return 1;
+            if (sFamily == "/CalRGB") return 3;
+            if (sFamily == "/ICCBased")
+            {
+                PdfNumber n = ((PdfDictionary)PdfReader.GetPdfObject(arr.ArrayList[1])).GetAsNumber(PdfName.N);
+                return n == null ? 0 : n.IntValue;
+            }
+            if ((sFamily == "/Indexed" || sFamily == "/I") && arr.Size == 4)
+            {
+                byte[] abDummy;
+                PdfObject table = PdfReader.GetPdfObject(arr.ArrayList[3]);
+                abLookup = table is PrStream ? PdfReader.GetStreamBytes((PrStream)table) : ((PdfString)table).GetBytes();
+                return Components(arr.ArrayList[1], out abDummy);
+            }
+            return 0;
+        }
+
+        /// <summary>
+        /// The Tag of the bitmap tells whether it is in colour.
+        /// </summary>
+        private static System.Drawing.Image ReadImage(PrStream stream)
         {
             try
             {
+                byte[] abLookup;
+                int iComponents = Components(stream.Get(PdfName.Colorspace), out abLookup);
+                bool bRgb = iComponents == 3;
                 PdfObject filter = stream.Get(PdfName.Filter);
                 if (filter != null && filter.ToString().Contains("DCTDecode"))
                 {
-                    return new Bitmap(new MemoryStream(PdfReader.GetStreamBytesRaw(stream)));
+                    Bitmap jpeg = new Bitmap(new MemoryStream(PdfReader.GetStreamBytesRaw(stream)));
+                    jpeg.Tag = bRgb;
+                    return jpeg;
                 }
                 int iWidth = stream.GetAsNumber(PdfName.Width).IntValue;
                 int iHeight = stream.GetAsNumber(PdfName.Height).IntValue;
                 int iBits = stream.GetAsNumber(PdfName.Bitspercomponent).IntValue;
-                bool bGray = PdfName.Devicegray.Equals(stream.Get(PdfName.Colorspace));
-                if (!(bRgb || bGray) || (iBits != 8 && !(iBits == 1 && bGray)))
+                if (!(bRgb || iComponents == 1) || (iBits != 8 && !(iBits == 1 && abLookup == null && !bRgb)))
                 {
                     return null;
                 }
                 byte[] abData = PdfReader.GetStreamBytes(stream);
-                int iSamples = bRgb ? 3 : 1;
+                int iSamples = bRgb && abLookup == null ? 3 : 1;
                 int iRowBytes = (iWidth * iSamples * iBits + 7) / 8;
                 Bitmap bmp = new Bitmap(iWidth, iHeight, PixelFormat.Format24bppRgb);
                 BitmapData bd = bmp.LockBits(new Rectangle(0, 0, iWidth, iHeight), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb);
@@ -118,6 +155,13 @@ namespace Dorneno.Scanning
                         {
                             r = g = b = (byte)(((abData[o + x / 8] >> (7 - x % 8)) & 1) != 0 ? 255 : 0);
                         }
+                        else if (abLookup != null)
+                        {
+                            int i = abData[o + x] * iComponents;
+                            r = abLookup[i];
+                            g = bRgb ? abLookup[i + 1] : r;
+                            b = bRgb ? abLookup[i + 2] : r;
+                        }
                         else if (bRgb)
                         {
                             r = abData[o + x * 3]; g = abData[o + x * 3 + 1]; b = abData[o + x * 3 + 2];
@@ -131,6 +175,7 @@ namespace Dorneno.Scanning
                     Marshal.Copy(abRow, 0, bd.Scan0 + y * bd.Stride, abRow.Length);
                 }
                 bmp.UnlockBits(bd);
+                bmp.Tag = bRgb;
                 return bmp;
             }
             catch (Exception ex)

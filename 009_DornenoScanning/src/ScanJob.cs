@@ -56,7 +56,8 @@ namespace Dorneno.Scanning
             for (int i = 0; i < m_lPages.Count; i++)
             {
                 ScanPage page = m_lPages[i];
-                if (!page.IsEmptyPage)
+                // A page found empty on loading has no image left to process.
+                if (page.HasImage)
                 {
                     page.ProcessPage(i);
                 }

@@ -42,6 +42,29 @@ namespace Scanning.Tests
         }
 
         [Fact]
+        public void AScannedPdfIsSplitIntoOnePagePdfsWithoutTheBlankAndSplitterPages()
+        {
+            string sInput = TestPages.NewFolder();
+            Bitmap[] aPages = { TestPages.Page("Invoice"), TestPages.Page(null), TestPages.BarcodePage("DORNENO"), TestPages.Page("Delivery") };
+            var doc = new iTextSharp.text.Document(new iTextSharp.text.Rectangle(600, 800), 0, 0, 0, 0);
+            iTextSharp.text.pdf.PdfWriter.GetInstance(doc, new FileStream(Path.Combine(sInput, "scan.pdf"), FileMode.Create));
+            doc.Open();
+            foreach (Bitmap bmp in aPages)
+            {
+                doc.NewPage();
+                var ms = new MemoryStream();
+                bmp.Save(ms, ImageFormat.Png);
+                var img = iTextSharp.text.Image.GetInstance(ms.ToArray());
+                img.SetAbsolutePosition(0, 0);
+                doc.Add(img);
+                bmp.Dispose();
+            }
+            doc.Close();
+
+            Assert.Equal(new[] { "scan_001_001.pdf", "scan_002_001.pdf" }, Crawl(sInput, Monitor()));
+        }
+
+        [Fact]
         public void ADsiFileHandsItsPagesOverAsOneBatchExceptInTheBackgroundService()
         {
             string sInput = TestPages.NewFolder();
