@@ -34,8 +34,14 @@ namespace Dorneno.Scanning
         /// </summary>
         public static bool QuickScan { get; set; }
 
+        /// <summary>
+        /// Removes single dark pixels (no dark neighbour) before a page is read.
+        /// </summary>
         public static bool ImageDespeckle { get; set; }
 
+        /// <summary>
+        /// Reading only given zones of a page is not offered: the whole page is always read.
+        /// </summary>
         public static bool UseBarcodeZones { get; set; }
 
         /// <summary>
@@ -109,7 +115,18 @@ namespace Dorneno.Scanning
             reader.AutoRotate = !QuickScan;
             reader.Options.TryHarder = !QuickScan;
             reader.Options.PossibleFormats = lFormats;
-            Result[] aResults = reader.DecodeMultiple(bmp);
+            Result[] aResults;
+            if (ImageDespeckle)
+            {
+                using (Bitmap bmpClean = Despeckle(bmp))
+                {
+                    aResults = reader.DecodeMultiple(bmpClean);
+                }
+            }
+            else
+            {
+                aResults = reader.DecodeMultiple(bmp);
+            }
             if (aResults == null)
             {
                 return;
@@ -121,6 +138,28 @@ namespace Dorneno.Scanning
                     alBarcodes.Add(r.Text);
                 }
             }
+        }
+
+        private static Bitmap Despeckle(Bitmap bmp)
+        {
+            int iWidth = bmp.Width, iHeight = bmp.Height;
+            bool[] abDark = new bool[iWidth * iHeight];
+            for (int y = 0; y < iHeight; y++)
+                for (int x = 0; x < iWidth; x++)
+                    abDark[y * iWidth + x] = bmp.GetPixel(x, y).GetBrightness() < 0.5f;
+            Bitmap bmpClean = new Bitmap(iWidth, iHeight);
+            for (int y = 0; y < iHeight; y++)
+            {
+                for (int x = 0; x < iWidth; x++)
+                {
+                    bool bKeep = false;
+                    for (int dy = -1; dy <= 1 && !bKeep && abDark[y * iWidth + x]; dy++)
+                        for (int dx = -1; dx <= 1 && !bKeep; dx++)
+                            bKeep = (dx != 0 || dy != 0) && x + dx >= 0 && x + dx < iWidth && y + dy >= 0 && y + dy < iHeight && abDark[(y + dy) * iWidth + x + dx];
+                    bmpClean.SetPixel(x, y, bKeep ? Color.Black : Color.White);
+                }
+            }
+            return bmpClean;
         }
     }
 }

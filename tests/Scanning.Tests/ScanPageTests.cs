@@ -58,6 +58,8 @@ namespace Scanning.Tests
             BarcodeConfig oConfig = new BarcodeConfig { BarcodeMask = @"INV\d+" };
             Assert.Equal(new[] { "INV123" }, Processed(TestPages.BarcodePage("INV123"), oConfig).Barcodes);
             Assert.Null(Processed(TestPages.BarcodePage("INV12X"), oConfig).Barcodes);
+            oConfig.ImageDespeckle = true;
+            Assert.Equal(new[] { "INV123" }, Processed(TestPages.BarcodePage("INV123"), oConfig).Barcodes);
 
             // Non-item barcodes ignored: the monitor must know the code too.
             oConfig.IgnoreNonItemBarcodes = true;
