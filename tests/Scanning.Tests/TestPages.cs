@@ -12,18 +12,21 @@ namespace Scanning.Tests
     internal static class TestPages
     {
         public static readonly string Store = Environment.GetEnvironmentVariable("JOINNOW_STORE");
+        static readonly System.Collections.Generic.List<string> Folders = new System.Collections.Generic.List<string>();
 
         static TestPages()
         {
             string sUrl = Environment.GetEnvironmentVariable("JOINNOW_SERVER");
             Interaction.SaveSetting("DornenoDirect", "Config", "ServerLocation", sUrl);
             Interaction.SaveSetting("DornenoDirect", "Config", "DornenoWebLocation", sUrl);
+            AppDomain.CurrentDomain.ProcessExit += (s, e) => Folders.ForEach(f => { try { Directory.Delete(f, true); } catch (IOException) { } });
         }
 
         public static string NewFolder()
         {
             string sFolder = Path.Combine(Path.GetTempPath(), "scantest" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(sFolder);
+            Folders.Add(sFolder);
             return sFolder;
         }
 
