@@ -9,7 +9,7 @@ using Microsoft.AspNetCore.Http;
 namespace DocumentServerStandIn
 {
     [ServiceContract(Namespace = Ns)]
-    public interface IDornenoDirect
+    public partial interface IDornenoDirect
     {
         public const string Ns = "http://tempuri.org/";
 
@@ -108,7 +108,7 @@ namespace DocumentServerStandIn
     }
 
     /// <summary>The web methods, one instance per request; the session comes from the request.</summary>
-    public sealed class DornenoDirect : IDornenoDirect
+    public sealed partial class DornenoDirect : IDornenoDirect
     {
         readonly Store store;
         readonly Session session;
@@ -146,6 +146,8 @@ namespace DocumentServerStandIn
         public int Login(string user, string password)
         {
             if (string.IsNullOrEmpty(user)) return 0;
+            int known = CheckLogin(user, password);
+            if (known != 1) return known;
             if (string.IsNullOrEmpty(session.User)) store.SetUser(session, user);
             return 1;
         }
@@ -168,6 +170,7 @@ namespace DocumentServerStandIn
             XElement e;
             try { e = XElement.Parse(xml ?? ""); }
             catch (Exception ex) { throw Fault("item xml cannot be read: " + ex.Message); }
+            if (e.Name == "ITEMS") { InsertItems(e, extension); return; }
             string V(string name) => ((string)e.Element(name) ?? "").Trim();
             var m = new ItemMeta
             {
@@ -240,6 +243,7 @@ namespace DocumentServerStandIn
             string token = Store.NewToken();
             if (store.Option("StreamFilesFromSource")) return Info(itemKey, token);
             Store.Pack(store.BinPath(itemKey), Path.Combine(store.DownloadDir, token + ".ddz"));
+            fileSize = new FileInfo(Path.Combine(store.DownloadDir, token + ".ddz")).Length; // the client reads this many bytes of the packed file
             return token + ".ddz";
         }
 

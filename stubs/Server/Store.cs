@@ -50,7 +50,7 @@ namespace DocumentServerStandIn
     /// files of running uploads) and download/ (packed files waiting to be fetched). Items given with
     /// InsertItem stay in memory until their bytes arrive. One lock guards everything.
     /// </summary>
-    public sealed class Store
+    public sealed partial class Store
     {
         readonly object gate = new object();
         readonly Dictionary<string, ItemMeta> pending = new Dictionary<string, ItemMeta>(StringComparer.Ordinal);
