@@ -226,6 +226,7 @@ namespace DocumentServerStandIn
         {
             try
             {
+                if (createFileVersion) store.KeepVersion(itemKey);
                 store.FinishUpload(itemKey, TokenOf(tempFile), true);
                 return false; // finished
             }

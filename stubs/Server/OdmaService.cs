@@ -346,6 +346,20 @@ namespace DocumentServerStandIn
 
     public sealed partial class Store
     {
+        /// <summary>Keeps the item's stored bytes as its next version, versions/KEY.N.bin (N from 1), before new bytes replace them.</summary>
+        public void KeepVersion(string key)
+        {
+            lock (gate)
+            {
+                if (!IsStored(key) || !File.Exists(BinPath(key))) return;
+                string dir = Path.Combine(Root, "versions");
+                Directory.CreateDirectory(dir);
+                int n = 1;
+                while (File.Exists(Path.Combine(dir, key + "." + n + ".bin"))) n++;
+                File.Copy(BinPath(key), Path.Combine(dir, key + "." + n + ".bin"));
+            }
+        }
+
         /// <summary>Stores an item that has no bytes of its own (a document whose files are its children).</summary>
         public void Register(ItemMeta m)
         {

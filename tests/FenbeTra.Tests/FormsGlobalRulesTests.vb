@@ -62,4 +62,16 @@ Public Class FormsGlobalRulesTests
         Assert.Equal("TEMPLATE_X", mdlGlobal.Odma2Dorneno("TEMPLATE_X", oEnvironment))
     End Sub
 
+    <Fact>
+    Public Sub FilterConditionsFollowTheFieldType()
+        Assert.Equal("TEXT3 LIKE '%O''NEIL%'", GetFilterQuery("o'neil", "TEXT3", DornenoDbType.MSSQL_DB))
+        Assert.Equal("UPPER(TEXT3) = 'AB'", GetFilterQuery("ab", "TEXT3", DornenoDbType.ORACLE_DB, "", "", True))
+        Assert.Equal("StrictFilterOperator", GetFilterQuery("<5", "TEXT3", DornenoDbType.MSSQL_DB, "", "", True))
+        Assert.Equal("IT_SEQUENCE >=10", GetFilterQuery(">=10", "SEQUENCE", DornenoDbType.MSSQL_DB))
+        Assert.Equal("INVALID", GetFilterQuery("12a", "SEQUENCE", DornenoDbType.MSSQL_DB))
+        Assert.Equal("DATE1 >= CONVERT(datetime, '2024-03-07', 120) AND DATE1 < CONVERT(datetime, '2024-03-08', 120)",
+                     GetFilterQuery(New Date(2024, 3, 7), "DATE1", DornenoDbType.MSSQL_DB, "", "="))
+        Assert.Equal("<FILTERXML FIELDNAME='BOL3' FILTERVALUE='1 OR Y OR J' />", GetFilterQuery("true", "BOL3", DornenoDbType.MSSQL_DB, "", "", False, True))
+    End Sub
+
 End Class

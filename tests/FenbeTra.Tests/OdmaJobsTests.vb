@@ -1,0 +1,161 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FenbeTra
+Imports FenbeTra.DornenoOdmaNamespace
+
+''' <summary>
+''' The ODMA jobs as a host program calls them (log in, save as, open, save, close, new document
+''' id, document info), against the server stand-in, with the dialogs driven as a user would.
+''' </summary>
+Public Class OdmaJobsTests
+    Implements IDisposable
+
+    Private ReadOnly m_oOdma As DornenoOdmaClass
+
+    Public Sub New()
+        Assert.NotNull(OdmaUser.Store) ' the settings before the first environment is read
+        m_oOdma = New DornenoOdmaClass
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        OdmaUser.StopAll()
+    End Sub
+
+    Private Sub LogIn()
+        If DornenoOdmaClass.User IsNot Nothing Then Return
+        Dim oUser As OdmaUser = New OdmaUser().LogsIn("anna", "welcome1")
+        m_oOdma.DoLogin(0)
+        Assert.True(oUser.Done)
+    End Sub
+
+    ''' <summary>Save as in the wizard, then the host writes the file and saves and closes it; gives the ODMA id.</summary>
+    Private Function SaveNewDocument(ByVal sContent As String, ByVal ParamArray asFieldValues() As String) As String
+        LogIn()
+        Dim iReturn As Integer
+        Dim oUser As OdmaUser = New OdmaUser().SavesNewDocument("REPORTS", asFieldValues)
+        Dim sId As String = m_oOdma.SaveAs(iReturn, "", ".txt", 0)
+        Assert.Equal(0, iReturn)
+        Assert.True(oUser.Done)
+        File.WriteAllText(m_oOdma.OpenDoc(iReturn, 0, sId, 0), sContent)
+        m_oOdma.SaveDoc(iReturn, sId)
+        m_oOdma.CloseDoc(sId, 0, 0, "", 0)
+        Return sId
+    End Function
+
+    Private Shared Function Stored(ByVal sFile As String) As String
+        Return File.ReadAllText(Path.Combine(OdmaUser.Store, sFile))
+    End Function
+
+    Private Shared Function LockedBy(ByVal sItemKey As String) As String
+        Return CStr(Xml.Linq.XElement.Load(Path.Combine(OdmaUser.Store, "items", sItemKey & ".xml")).Element("LOCKEDBY"))
+    End Function
+
+    Private Shared Function CheckedOutBy(ByVal sItemKey As String) As String
+        Dim sDocument As String = CStr(OdmaUser.Record(sItemKey).Element("IT_PARENT_KEY"))
+        Return If(CStr(OdmaUser.Record(sDocument).Element("CHECKEDOUTBY")), "")
+    End Function
+
+    <Fact>
+    Public Sub LogInRefusesAWrongPasswordAndTakesTheRightOne()
+        DornenoOdmaClass.User = Nothing
+        Dim oUser As OdmaUser = New OdmaUser().LogsIn("anna", "wrong").Answer(DialogResult.OK).LogsIn("anna", "welcome1")
+        m_oOdma.DoLogin(0)
+        Assert.Equal(New String() {mdlGlobal.LoadString("wrongusernameorpassword")}, oUser.Messages.ToArray())
+        Assert.Equal("anna", DornenoOdmaClass.User.UserName)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsRegistersTheFileWithTheTypedFields()
+        Dim sId As String = SaveNewDocument("quarterly figures", "SUBJECT1", "Figures Q3", "TEXT4", "Sales")
+        Dim sBlobKey As String = mdlGlobal.Odma2Dorneno(sId)
+        Dim xDocument As Xml.Linq.XElement = OdmaUser.Record(CStr(OdmaUser.Record(sBlobKey).Element("IT_PARENT_KEY")))
+        Assert.Equal("REPORTS", CStr(xDocument.Element("IT_PARENT_KEY")))
+        Assert.Equal("Figures Q3", CStr(xDocument.Element("SUBJECT1")))
+        Assert.Equal("Sales", CStr(xDocument.Element("TEXT4")))
+        Assert.Equal("quarterly figures", Stored(Path.Combine("items", sBlobKey & ".bin")))
+    End Sub
+
+    <Fact>
+    Public Sub AMandatoryFieldLeftEmptyStopsTheWizard()
+        LogIn()
+        Dim iReturn As Integer
+        Dim oUser As OdmaUser = New OdmaUser().SavesNewDocument("REPORTS", "TEXT4", "Sales").Answer(DialogResult.OK).Cancels("frmSaveFile")
+        m_oOdma.SaveAs(iReturn, "", ".txt", 0)
+        Assert.Equal(2, iReturn)
+        Assert.StartsWith(mdlGlobal.LoadString("mandatoryfault"), Assert.Single(oUser.Messages))
+        Assert.Contains("Title", oUser.Messages(0))
+    End Sub
+
+    <Fact>
+    Public Sub OpenGivesTheBytesLocksAndChecksOutAndCloseChecksInAndUnlocks()
+        Dim sId As String = SaveNewDocument("first", "SUBJECT1", "Open me")
+        Dim sKey As String = mdlGlobal.Odma2Dorneno(sId)
+        Dim iReturn As Integer
+        Dim oUser As OdmaUser = New OdmaUser().Answer(DialogResult.Yes).Answer(DialogResult.Yes) ' check out, check in
+
+        Dim sPath As String = m_oOdma.OpenDoc(iReturn, 0, sId, 0)
+        Assert.Equal(0, iReturn)
+        Assert.Equal("first", File.ReadAllText(sPath))
+        Assert.Equal("anna", LockedBy(sKey))
+        Assert.Equal("anna", CheckedOutBy(sKey))
+        m_oOdma.SetExpectedOdmaVersion(200) ' an ODMA 2 host is refused a second open
+        m_oOdma.OpenDoc(iReturn, 0, sId, 0)
+        Assert.Equal(24, iReturn)
+
+        File.WriteAllText(sPath, "second")
+        m_oOdma.SaveDoc(iReturn, sId)
+        m_oOdma.CloseDoc(sId, 0, 0, "", 0)
+        Assert.Equal("second", Stored(Path.Combine("items", sKey & ".bin")))
+        Assert.Equal("first", Stored(Path.Combine("versions", sKey & ".1.bin")))
+        Assert.Equal("", LockedBy(sKey))
+        Assert.Equal("", CheckedOutBy(sKey))
+        Assert.Equal(New String() {mdlGlobal.LoadString("checkoutMRU"), mdlGlobal.LoadString("AskCheckIn")}, oUser.Messages.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub CheckInFollowsTheEnvironmentsChoice()
+        Dim sId As String = SaveNewDocument("text", "SUBJECT1", "Check-in choices")
+        Dim sKey As String = mdlGlobal.Odma2Dorneno(sId)
+        Dim iReturn As Integer
+        Dim sEnvironment As String = CurrentEnvironment.EnvironmentKey
+        Try
+            For Each sChoice As String In New String() {"2", "1"} ' never, then without asking
+                Interaction.SaveSetting(sEnvironment, "Config", "CheckInByDefault", sChoice)
+                Dim oUser As OdmaUser = New OdmaUser().Answer(DialogResult.Yes) ' check out
+                m_oOdma.OpenDoc(iReturn, 0, sId, 0)
+                m_oOdma.CloseDoc(sId, 0, 0, "", 0)
+                Assert.Equal(If(sChoice = "2", "anna", ""), CheckedOutBy(sKey))
+                If sChoice = "2" Then Assert.Equal(1, oUser.Messages.Count)
+            Next
+        Finally
+            Interaction.SaveSetting(sEnvironment, "Config", "CheckInByDefault", "0")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GetDocInfoGivesTheStoredAuthorAndName()
+        Dim sId As String = SaveNewDocument("x", "SUBJECT1", "Minutes of May")
+        Dim iReturn As Integer
+        Assert.Equal("anna", m_oOdma.GetDocInfo(iReturn, sId, 1))
+        Assert.Equal(0, iReturn)
+        Assert.Equal("Minutes of May", m_oOdma.GetDocInfo(iReturn, sId, OdmaProperties.DocumentName))
+        m_oOdma.GetDocInfo(iReturn, sId, 3)
+        Assert.Equal(14, iReturn)
+    End Sub
+
+    <Fact>
+    Public Sub NewDocGivesAnIdOfANewKeyWithTheFormat()
+        Dim iReturn As Integer = -1
+        Dim sId As String = m_oOdma.NewDoc(iReturn, 0, ".docx", "")
+        Assert.Equal(0, iReturn)
+        Assert.Matches("^::ODMA\\DECOSDOC.*\\[0-9A-F]{32}\.docx$", sId)
+        Assert.NotEqual(mdlGlobal.Odma2Dorneno(sId), mdlGlobal.Odma2Dorneno(m_oOdma.NewDoc(iReturn, 0, ".docx", "")))
+    End Sub
+
+    <Fact>
+    Public Sub BlobKeyIsTheIdPartBeforeTheName()
+        Assert.Equal("ABC123", m_oOdma.GetBlobKeyFromDocId(DornenoOdmaClass.ODMAPREFIX & "ABC123$Letter.doc"))
+        Assert.Null(m_oOdma.GetBlobKeyFromDocId(DornenoOdmaClass.ODMAPREFIX & "ABC123.doc")) ' no name part
+    End Sub
+
+End Class

@@ -1,0 +1,138 @@
+Imports System.Collections.Generic
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+
+''' <summary>
+''' Plays the user of the ODMA dialogs: each step waits until a visible form of its type shows,
+''' then acts on it as a user would (types, picks, presses buttons). Message boxes are answered
+''' and their texts kept.
+''' </summary>
+Friend Class OdmaUser
+    Private ReadOnly m_oSteps As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+    Private WithEvents m_oTimer As New Timer With {.Interval = 200}
+    Public ReadOnly Messages As New List(Of String)
+
+    ''' <summary>Points the client at the server stand-in that tests/run started.</summary>
+    Shared Sub New()
+        Dim sUrl As String = System.Environment.GetEnvironmentVariable("JOINNOW_SERVER")
+        For Each sSetting As String In New String() {"ServerLocation", "DornenoWebLocation"}
+            Interaction.SaveSetting("DornenoDirect", "Config", sSetting, sUrl)
+        Next
+        ' No buttons of the suite in the host program, so GetDocInfo answers the author.
+        Registry.CurrentUser.CreateSubKey("Software\VB and VBA Program Settings\DornenoDirect").SetValue("DornenoButtons", 0)
+    End Sub
+
+    Public Shared ReadOnly Property Store() As String
+        Get
+            Return System.Environment.GetEnvironmentVariable("JOINNOW_STORE")
+        End Get
+    End Property
+
+    Private Shared ReadOnly s_lstUsers As New List(Of OdmaUser)
+
+    Public Sub New()
+        s_lstUsers.Add(Me)
+    End Sub
+
+    ''' <summary>Ends the steps a test left unplayed, so that they answer no dialog of the next test.</summary>
+    Public Shared Sub StopAll()
+        For Each oUser As OdmaUser In s_lstUsers
+            oUser.m_oTimer.Stop()
+        Next
+        s_lstUsers.Clear()
+    End Sub
+
+    Public Function Upon(ByVal sFormType As String, ByVal oAction As Action(Of Form)) As OdmaUser
+        m_oSteps.Enqueue(New KeyValuePair(Of String, Action(Of Form))(sFormType, oAction))
+        m_oTimer.Start()
+        Return Me
+    End Function
+
+    ''' <summary>Answers the next message box with the button of that result, keeping its text.</summary>
+    Public Function Answer(ByVal iResult As DialogResult) As OdmaUser
+        Return Upon("MessageBoxForm", Sub(oBox)
+                                          Dim oText = oBox.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                          Messages.Add(If(oText Is Nothing, oBox.Text, CStr(oText.GetValue(oBox))))
+                                          For Each oButton As Button In Controls(Of Button)(oBox)
+                                              If oButton.DialogResult = iResult Then oButton.PerformClick() : Return
+                                          Next
+                                          oBox.DialogResult = iResult
+                                      End Sub)
+    End Function
+
+    Public Function LogsIn(ByVal sUser As String, ByVal sPassword As String) As OdmaUser
+        Return Upon("frmLogin", Sub(oForm)
+                                    Find(oForm, "cmbUserName").Text = sUser
+                                    Find(oForm, "txtPassWord").Text = sPassword
+                                    CType(Find(oForm, "btnLogin"), Button).PerformClick()
+                                End Sub)
+    End Function
+
+    ''' <summary>The save wizard: a new document in the book, with the field values ("FIELD", "value", ...).</summary>
+    Public Function SavesNewDocument(ByVal sBookKey As String, ByVal ParamArray asFieldValues() As String) As OdmaUser
+        Upon("frmSaveFile", AddressOf PressNext) ' intro
+        Upon("frmSaveFile", AddressOf PressNext) ' new document
+        Upon("frmSaveFile", Sub(oForm)
+                                Dim tvBooks As TreeView = CType(Find(oForm, "tvBooks"), TreeView)
+                                For Each oNode As TreeNode In tvBooks.Nodes
+                                    If CStr(oNode.Tag) = sBookKey Then tvBooks.SelectedNode = oNode
+                                Next
+                                PressNext(oForm)
+                            End Sub)
+        Return Upon("frmSaveFile", Sub(oForm)
+                                       For i As Integer = 0 To asFieldValues.Length - 2 Step 2
+                                           Find(Find(oForm, "FormField" & asFieldValues(i)), "txtField").Text = asFieldValues(i + 1)
+                                       Next
+                                       PressNext(oForm)
+                                   End Sub)
+    End Function
+
+    Public Function Cancels(ByVal sFormType As String) As OdmaUser
+        Return Upon(sFormType, Sub(oForm) CType(Find(oForm, "btnCancel"), Button).PerformClick())
+    End Function
+
+    Private Shared Sub PressNext(ByVal oForm As Form)
+        CType(Find(oForm, "btnNext"), Button).PerformClick()
+    End Sub
+
+    Public ReadOnly Property Done() As Boolean
+        Get
+            Return m_oSteps.Count = 0
+        End Get
+    End Property
+
+    Private Sub m_oTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_oTimer.Tick
+        If m_oSteps.Count = 0 Then
+            m_oTimer.Stop()
+            Return
+        End If
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            If oForm.Visible AndAlso oForm.GetType().Name = m_oSteps.Peek().Key Then
+                ' Posted, so that a dialog the step opens does not hold up the timer's next ticks.
+                Dim oAction As Action(Of Form) = m_oSteps.Dequeue().Value
+                oForm.BeginInvoke(oAction, oForm)
+                Return
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Find(ByVal oParent As Control, ByVal sName As String) As Control
+        Return oParent.Controls.Find(sName, True)(0)
+    End Function
+
+    Private Shared Iterator Function Controls(Of T As Control)(ByVal oParent As Control) As IEnumerable(Of T)
+        For Each oChild As Control In oParent.Controls
+            If TypeOf oChild Is T Then Yield CType(oChild, T)
+            For Each oInner As T In Controls(Of T)(oChild)
+                Yield oInner
+            Next
+        Next
+    End Function
+
+    ''' <summary>The fields of a registered item as the store keeps them (records/KEY.xml).</summary>
+    Public Shared Function Record(ByVal sItemKey As String) As Xml.Linq.XElement
+        Return Xml.Linq.XElement.Load(Path.Combine(Store, "records", sItemKey & ".xml"))
+    End Function
+End Class
