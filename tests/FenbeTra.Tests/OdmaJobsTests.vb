@@ -65,6 +65,23 @@ Public Class OdmaJobsTests
     End Sub
 
     <Fact>
+    Public Sub SingleLogonTakesTheUserMonoGivesWhenTheServerKnowsHim()
+        DornenoOdmaClass.User = Nothing
+        Dim sSettings As String = Path.Combine(OdmaUser.Store, "settings.txt")
+        File.AppendAllText(Path.Combine(OdmaUser.Store, "users.txt"), System.Environment.UserName & " secret" & vbLf)
+        File.AppendAllText(sSettings, "UseSingleLogon=1" & vbLf)
+        Try
+            Dim oUser As OdmaUser = New OdmaUser().Cancels("frmLogin") ' the dialog only when single logon fails
+            m_oOdma.DoLogin(0)
+            Assert.False(oUser.Done)
+            Assert.Equal(System.Environment.UserName, DornenoOdmaClass.User.UserName)
+        Finally
+            File.AppendAllText(sSettings, "UseSingleLogon=0" & vbLf)
+            DornenoOdmaClass.User = Nothing
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SaveAsRegistersTheFileWithTheTypedFields()
         Dim sId As String = SaveNewDocument("quarterly figures", "SUBJECT1", "Figures Q3", "TEXT4", "Sales")
         Dim sBlobKey As String = mdlGlobal.Odma2Dorneno(sId)
