@@ -1,6 +1,7 @@
 // An ODMA-aware program in miniature: it calls the ODMA dialogs in the order a word processor
 // does, with a window of its own as the dialogs' owner.
-// Usage: OdmaHost.exe FILE   (FILE becomes a new document, is opened, changed and saved again)
+// Usage: OdmaHost.exe FILE   (FILE becomes a new document; the document picked in the open wizard
+// is opened, changed and saved again)
 using System;
 using System.IO;
 using System.Windows.Forms;
@@ -34,7 +35,11 @@ static class Program
         odma.SaveDoc(ref r, id);
         Console.WriteLine("close: " + odma.CloseDoc(id, 0, 0, "", 0));
 
-        // File > Open (from the recent files list): a local copy, changed and saved as a new version.
+        // File > Open: the open wizard picks the document, then a local copy is changed and saved
+        // as a new version.
+        id = odma.SelectDoc(ref r, 0, hwnd);
+        Console.WriteLine("select: " + r + " " + id);
+        if (r != 0) return 1;
         path = odma.OpenDoc(ref r, 0, id, hwnd);
         Console.WriteLine("open: " + r + " " + path + " same bytes: " + (r == 0 && Same(args[0], path)));
         if (r != 0) return 1;

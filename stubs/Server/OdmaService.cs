@@ -67,6 +67,18 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetItemProfileByKeyResult"), XmlElement("GetItemProfileByKeyResult")]
         DataSet GetItemProfileByKey(string profileKey, bool listView, bool formView);
 
+        [OperationContract(Action = Ns + "GetListItems")]
+        [return: MessageParameter(Name = "GetListItemsResult"), XmlElement("GetListItemsResult")]
+        DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm);
+
+        [OperationContract(Action = Ns + "GetBlobItems")]
+        [return: MessageParameter(Name = "GetBlobItemsResult")]
+        string GetBlobItems(string documentKey, string processName);
+
+        [OperationContract(Action = Ns + "GetPDFFileName")]
+        [return: MessageParameter(Name = "GetPDFFileNameResult")]
+        string GetPDFFileName(string itemKey);
+
         [OperationContract(Action = Ns + "GetMergeFieldMacros")]
         [return: MessageParameter(Name = "GetMergeFieldMacrosResult")]
         string[] GetMergeFieldMacros();
@@ -194,7 +206,7 @@ namespace DocumentServerStandIn
         static readonly string[] ProfileColumns =
         {
             "FIELD", "DECOSSTRING", "MANDATORY", "USED_LEN", "DISPLAY_WIDTH_FORM", "MAX_ONE_TABLEVALUE", "READONLY",
-            "TABLEVALUES", "DEFAULT_IS_MACRO", "DEFAULTVALUE", "TABLE_LEVEL", "TABLE_KEY", "ITEMPROFILE_KEY",
+            "TABLEVALUES", "DEFAULT_IS_MACRO", "DEFAULTVALUE", "TABLE_LEVEL", "TABLE_KEY", "ITEMPROFILE_KEY", "LIST_SEQUENCE", "DISPLAY_WIDTH_LIST", "INPUTMASK",
         };
 
         /// <summary>The fields of a profile; with LISTVIEW only those shown in lists.</summary>
@@ -210,6 +222,96 @@ namespace DocumentServerStandIn
             Table("ITEMPROFILE", ProfileFields(profileKey, listView), ProfileColumns);
 
         public string[] GetMergeFieldMacros() => Array.Empty<string>();
+
+        /// <summary>
+        /// The items that meet FILTER, a where clause of conditions joined by AND ("A.IT_PARENT_KEY =
+        /// 'X'", "UPPER(I.TEXT3) LIKE '%A%'", "F IS NULL", "(c OR c)"), with ITEM_KEY and the FIELDS.
+        /// </summary>
+        public DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm)
+        {
+            var columns = (fields ?? "").Split(',').Select(f => Unprefixed(f.Trim())).Where(f => f.Length > 0);
+            var rows = Records().Where(r => Meets(r, filter ?? "")).ToList();
+            var ds = Table("ITEMS", Enumerable.Empty<XElement>(), new[] { "ITEM_KEY" }.Concat(columns).Distinct().ToArray());
+            foreach (var r in rows)
+                ds.Tables[0].Rows.Add(ds.Tables[0].Columns.Cast<DataColumn>().Select(c => (object)F(r, c.ColumnName)).ToArray());
+            return ds;
+        }
+
+        static string Unprefixed(string field)
+        {
+            field = field.Trim();
+            if (field.StartsWith("UPPER(", StringComparison.OrdinalIgnoreCase) && field.EndsWith(")")) field = field.Substring(6, field.Length - 7);
+            return field.Contains('.') ? field.Substring(field.IndexOf('.') + 1) : field;
+        }
+
+        /// <summary>Splits at SEPARATOR (" AND " / " OR ") outside parentheses and quotes.</summary>
+        static List<string> SplitTop(string clause, string separator)
+        {
+            var parts = new List<string>();
+            int depth = 0, start = 0;
+            bool quoted = false;
+            for (int i = 0; i < clause.Length; i++)
+            {
+                char c = clause[i];
+                if (c == '\'') quoted = !quoted;
+                else if (!quoted && c == '(') depth++;
+                else if (!quoted && c == ')') depth--;
+                else if (!quoted && depth == 0 && string.Compare(clause, i, separator, 0, separator.Length, StringComparison.OrdinalIgnoreCase) == 0)
+                {
+                    parts.Add(clause.Substring(start, i - start));
+                    start = i + separator.Length;
+                    i = start - 1;
+                }
+            }
+            parts.Add(clause.Substring(start));
+            return parts.Select(p => p.Trim()).Where(p => p.Length > 0).ToList();
+        }
+
+        static readonly System.Text.RegularExpressions.Regex Condition = new System.Text.RegularExpressions.Regex(
+            @"^(?<field>(UPPER\()?[\w.]+\)?)\s*(?<op>IS NOT NULL|IS NULL|NOT LIKE|LIKE|<>|>=|<=|=|>|<)\s*(?<value>.*)$",
+            System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+
+        static bool Meets(XElement item, string clause)
+        {
+            foreach (string part in SplitTop(clause, " AND "))
+            {
+                if (part.StartsWith("(") && part.EndsWith(")"))
+                {
+                    if (!SplitTop(part.Substring(1, part.Length - 2), " OR ").Any(p => Meets(item, p))) return false;
+                    continue;
+                }
+                var m = Condition.Match(part);
+                if (!m.Success) throw Fault("filter condition cannot be read: " + part);
+                string value = F(item, Unprefixed(m.Groups["field"].Value)), op = m.Groups["op"].Value.ToUpperInvariant();
+                string given = m.Groups["value"].Value.Trim();
+                if (given.StartsWith("'") && given.EndsWith("'") && given.Length >= 2) given = given.Substring(1, given.Length - 2).Replace("''", "'");
+                bool ok = op switch
+                {
+                    "IS NULL" => value.Length == 0,
+                    "IS NOT NULL" => value.Length > 0,
+                    "LIKE" or "NOT LIKE" => (op == "LIKE") == System.Text.RegularExpressions.Regex.IsMatch(value,
+                        "^" + System.Text.RegularExpressions.Regex.Escape(given).Replace("%", ".*").Replace("_", ".") + "$",
+                        System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline),
+                    _ => Compares(value, given, op),
+                };
+                if (!ok) return false;
+            }
+            return true;
+        }
+
+        /// <summary>Numbers as numbers, other values as text without case.</summary>
+        static bool Compares(string value, string given, string op)
+        {
+            int c = decimal.TryParse(value, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out decimal a) &&
+                    decimal.TryParse(given, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out decimal b)
+                ? a.CompareTo(b) : string.Compare(value, given, StringComparison.OrdinalIgnoreCase);
+            return op switch { "=" => c == 0, "<>" => c != 0, ">" => c > 0, "<" => c < 0, ">=" => c >= 0, _ => c <= 0 };
+        }
+
+        /// <summary>The files (BLOB items) of a document, as &lt;ITEMS&gt;&lt;ITEM&gt; with their fields.</summary>
+        public string GetBlobItems(string documentKey, string processName) =>
+            new XElement("ITEMS", Records().Where(r => F(r, "IT_PARENT_KEY") == documentKey && Same(F(r, "ITEMTYPE_KEY"), "BLOB")))
+                .ToString(SaveOptions.DisableFormatting);
 
         // ---- items the dialogs register ----
 
@@ -340,6 +442,13 @@ namespace DocumentServerStandIn
         }
 
         public string GetAuthor(string itemKey) => Item(itemKey).Author;
+
+        /// <summary>The file name of the item's PDF rendition: none, the store keeps no renditions.</summary>
+        public string GetPDFFileName(string itemKey)
+        {
+            Item(itemKey); // faults for an unknown item
+            return "";
+        }
 
         public bool AddresseeIsAlive(string addressItemKey) => true;
     }

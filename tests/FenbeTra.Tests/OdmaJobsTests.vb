@@ -130,6 +130,20 @@ Public Class OdmaJobsTests
     End Sub
 
     <Fact>
+    Public Sub SelectDocPicksTheDocumentInTheOpenWizard()
+        Dim sId As String = SaveNewDocument("picked", "SUBJECT1", "Pick me")
+        Dim sKey As String = mdlGlobal.Odma2Dorneno(sId)
+        Dim iReturn As Integer
+        Dim oUser As OdmaUser = New OdmaUser().OpensDocument("REPORTS", CStr(OdmaUser.Record(sKey).Element("IT_PARENT_KEY")))
+        Dim sPicked As String = m_oOdma.SelectDoc(iReturn, 0, 0)
+        Assert.Equal(0, iReturn)
+        Assert.Equal(sKey, mdlGlobal.Odma2Dorneno(sPicked))
+        Assert.Equal("picked", File.ReadAllText(m_oOdma.OpenDoc(iReturn, 0, sPicked, 0))) ' picked just now: no check-out question
+        m_oOdma.CloseDoc(sPicked, 0, 0, "", 0)
+        Assert.Empty(oUser.Messages)
+    End Sub
+
+    <Fact>
     Public Sub CheckInFollowsTheEnvironmentsChoice()
         Dim sId As String = SaveNewDocument("text", "SUBJECT1", "Check-in choices")
         Dim sKey As String = mdlGlobal.Odma2Dorneno(sId)

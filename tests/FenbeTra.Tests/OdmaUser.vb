@@ -3,6 +3,7 @@ Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
 Imports Microsoft.Win32
+Imports FenbeTra
 
 ''' <summary>
 ''' Plays the user of the ODMA dialogs: each step waits until a visible form of its type shows,
@@ -74,13 +75,7 @@ Friend Class OdmaUser
     Public Function SavesNewDocument(ByVal sBookKey As String, ByVal ParamArray asFieldValues() As String) As OdmaUser
         Upon("frmSaveFile", AddressOf PressNext) ' intro
         Upon("frmSaveFile", AddressOf PressNext) ' new document
-        Upon("frmSaveFile", Sub(oForm)
-                                Dim tvBooks As TreeView = CType(Find(oForm, "tvBooks"), TreeView)
-                                For Each oNode As TreeNode In tvBooks.Nodes
-                                    If CStr(oNode.Tag) = sBookKey Then tvBooks.SelectedNode = oNode
-                                Next
-                                PressNext(oForm)
-                            End Sub)
+        Upon("frmSaveFile", Sub(oForm) PicksBook(oForm, sBookKey))
         Return Upon("frmSaveFile", Sub(oForm)
                                        For i As Integer = 0 To asFieldValues.Length - 2 Step 2
                                            Find(Find(oForm, "FormField" & asFieldValues(i)), "txtField").Text = asFieldValues(i + 1)
@@ -88,6 +83,26 @@ Friend Class OdmaUser
                                        PressNext(oForm)
                                    End Sub)
     End Function
+
+    ''' <summary>The open wizard: the book, then the document with that key in the list of the book.</summary>
+    Public Function OpensDocument(ByVal sBookKey As String, ByVal sDocumentKey As String) As OdmaUser
+        Upon("frmSelectFile", AddressOf PressNext) ' intro
+        Upon("frmSelectFile", Sub(oForm) PicksBook(oForm, sBookKey))
+        Return Upon("frmSelectFile", Sub(oForm)
+                                         Dim oList As SelectRelItemControl = Controls(Of SelectRelItemControl)(oForm).First()
+                                         oList.Selection.Add(sDocumentKey)
+                                         oList.UpdateSelectedItems(sDocumentKey, True)
+                                         PressNext(oForm)
+                                     End Sub)
+    End Function
+
+    Private Shared Sub PicksBook(ByVal oForm As Form, ByVal sBookKey As String)
+        Dim tvBooks As TreeView = CType(Find(oForm, "tvBooks"), TreeView)
+        For Each oNode As TreeNode In tvBooks.Nodes
+            If CStr(oNode.Tag) = sBookKey Then tvBooks.SelectedNode = oNode
+        Next
+        PressNext(oForm)
+    End Sub
 
     Public Function Cancels(ByVal sFormType As String) As OdmaUser
         Return Upon(sFormType, Sub(oForm) CType(Find(oForm, "btnCancel"), Button).PerformClick())
