@@ -35,9 +35,6 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetRootItemTypesResult")]
         string GetRootItemTypes();
 
-        [OperationContract(Action = Ns + "GetIndexFieldList")]
-        [return: MessageParameter(Name = "GetIndexFieldListResult")]
-        string GetIndexFieldList();
 
         [OperationContract(Action = Ns + "GetMaxListColumnWidth")]
         [return: MessageParameter(Name = "GetMaxListColumnWidthResult")]
@@ -47,17 +44,11 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetBooksResult"), XmlElement("GetBooksResult")]
         DataSet GetBooks(string parentKey, string itemTypeKey, string neededRights);
 
-        [OperationContract(Action = Ns + "GetItemParent")]
-        [return: MessageParameter(Name = "GetItemParentResult")]
-        string GetItemParent(string itemKey);
 
         [OperationContract(Action = Ns + "GetWordListKeyFromBookKey")]
         [return: MessageParameter(Name = "GetWordListKeyFromBookKeyResult")]
         string GetWordListKeyFromBookKey(string bookKey);
 
-        [OperationContract(Action = Ns + "GetDefaultFolderBookKey")]
-        [return: MessageParameter(Name = "GetDefaultFolderBookKeyResult")]
-        string GetDefaultFolderBookKey(string bookKey);
 
         [OperationContract(Action = Ns + "GetItemProfile")]
         [return: MessageParameter(Name = "GetItemProfileResult"), XmlElement("GetItemProfileResult")]
@@ -79,17 +70,11 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetPDFFileNameResult")]
         string GetPDFFileName(string itemKey);
 
-        [OperationContract(Action = Ns + "GetMergeFieldMacros")]
-        [return: MessageParameter(Name = "GetMergeFieldMacrosResult")]
-        string[] GetMergeFieldMacros();
 
         [OperationContract(Action = Ns + "ValidateItem")]
         [return: MessageParameter(Name = "ValidateItemResult")]
         bool ValidateItem(string itemsXml, ref string warning);
 
-        [OperationContract(Action = Ns + "GetTemplatesForProcess")]
-        [return: MessageParameter(Name = "GetTemplatesForProcessResult")]
-        string GetTemplatesForProcess(string bookKey, string processName);
 
         [OperationContract(Action = Ns + "MayCheckInOutItem")]
         [return: MessageParameter(Name = "MayCheckInOutItemResult")]
@@ -106,9 +91,6 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetAuthorResult")]
         string GetAuthor(string itemKey);
 
-        [OperationContract(Action = Ns + "AddresseeIsAlive")]
-        [return: MessageParameter(Name = "AddresseeIsAliveResult")]
-        bool AddresseeIsAlive(string addressItemKey);
     }
 
     public sealed partial class DornenoDirect
@@ -166,8 +148,6 @@ namespace DocumentServerStandIn
 
         public string GetRootItemTypes() => "|" + string.Join("|", SeedRows("ITEMTYPES").Select(t => A(t, "ITEM_KEY"))) + "|";
 
-        public string GetIndexFieldList() => "";
-
         public int GetMaxListColumnWidth() => 60;
 
         static XElement Book(string key) => SeedRows("BOOKS").FirstOrDefault(b => Same(A(b, "ITEM_KEY"), key));
@@ -196,12 +176,7 @@ namespace DocumentServerStandIn
             Table("BOOKS", SeedRows("BOOKS").Where(b => Same(A(b, "IT_PARENT_KEY"), parentKey)),
                 "ITEM_KEY", "TEXT1", "ITEMTYPE_KEY2", "NUM1", "METADATABOOKKEY", "BOOKPROPERTY");
 
-        public string GetItemParent(string itemKey) =>
-            A(Book(itemKey) ?? new XElement("X"), "IT_PARENT_KEY") is var p && p.Length > 0 ? p : F(Record(itemKey), "IT_PARENT_KEY");
-
         public string GetWordListKeyFromBookKey(string bookKey) => "";
-
-        public string GetDefaultFolderBookKey(string bookKey) => "";
 
         static readonly string[] ProfileColumns =
         {
@@ -220,8 +195,6 @@ namespace DocumentServerStandIn
 
         public DataSet GetItemProfileByKey(string profileKey, bool listView, bool formView) =>
             Table("ITEMPROFILE", ProfileFields(profileKey, listView), ProfileColumns);
-
-        public string[] GetMergeFieldMacros() => Array.Empty<string>();
 
         /// <summary>
         /// The items that meet FILTER, a where clause of conditions joined by AND ("A.IT_PARENT_KEY =
@@ -403,12 +376,6 @@ namespace DocumentServerStandIn
             }
         }
 
-        public string GetTemplatesForProcess(string bookKey, string processName) =>
-            new XElement("TEMPLATES", SeedRows("TEMPLATES").Where(t => Same(A(t, "BOOK"), bookKey)).Select(t =>
-                new XElement("TEMPLATE", new XAttribute("default", A(t, "DEFAULT") == "1" ? "yes" : "no"),
-                    new XElement("TEMPLATELOCATION", A(t, "FILE")), new XElement("DESCRIPTION", A(t, "DESCRIPTION")))))
-            .ToString(SaveOptions.DisableFormatting).Replace('"', '\'');
-
         // ---- check-in and check-out: the user who checked an item out is its field CHECKEDOUTBY ----
 
         /// <summary>The record that carries the check-out: the document itself, also for one of its files.</summary>
@@ -449,8 +416,6 @@ namespace DocumentServerStandIn
             Item(itemKey); // faults for an unknown item
             return "";
         }
-
-        public bool AddresseeIsAlive(string addressItemKey) => true;
     }
 
     public sealed partial class Store

@@ -93,6 +93,20 @@ Public Class OdmaJobsTests
     End Sub
 
     <Fact>
+    Public Sub SaveAsAddsAFileToAnExistingDocument()
+        Dim sFirst As String = mdlGlobal.Odma2Dorneno(SaveNewDocument("main text", "SUBJECT1", "With annex"))
+        Dim sDocument As String = CStr(OdmaUser.Record(sFirst).Element("IT_PARENT_KEY"))
+        Dim iReturn As Integer
+        Dim oUser As OdmaUser = New OdmaUser().SavesFileOfDocument("REPORTS", sDocument)
+        Dim sId As String = m_oOdma.SaveAs(iReturn, "", ".txt", 0)
+        Assert.Equal(0, iReturn)
+        Assert.True(oUser.Done)
+        Dim sKey As String = mdlGlobal.Odma2Dorneno(sId)
+        Assert.NotEqual(sFirst, sKey)
+        Assert.Equal(sDocument, CStr(OdmaUser.Record(sKey).Element("IT_PARENT_KEY")))
+    End Sub
+
+    <Fact>
     Public Sub AMandatoryFieldLeftEmptyStopsTheWizard()
         LogIn()
         Dim iReturn As Integer

@@ -84,16 +84,29 @@ Friend Class OdmaUser
                                    End Sub)
     End Function
 
+    ''' <summary>The save wizard: a file of the existing document with that key, in the book.</summary>
+    Public Function SavesFileOfDocument(ByVal sBookKey As String, ByVal sDocumentKey As String) As OdmaUser
+        Upon("frmSaveFile", AddressOf PressNext) ' intro
+        Upon("frmSaveFile", Sub(oForm)
+                                CType(Find(oForm, "rdbSelectItem"), RadioButton).Checked = True
+                                PressNext(oForm)
+                            End Sub)
+        Upon("frmSaveFile", Sub(oForm) PicksBook(oForm, sBookKey))
+        Return Upon("frmSaveFile", Sub(oForm) PicksItem(oForm, sDocumentKey))
+    End Function
+
+    Private Shared Sub PicksItem(ByVal oForm As Form, ByVal sItemKey As String)
+        Dim oList As SelectRelItemControl = Controls(Of SelectRelItemControl)(oForm).First(Function(c) c.Visible)
+        oList.Selection.Add(sItemKey)
+        oList.UpdateSelectedItems(sItemKey, True)
+        PressNext(oForm)
+    End Sub
+
     ''' <summary>The open wizard: the book, then the document with that key in the list of the book.</summary>
     Public Function OpensDocument(ByVal sBookKey As String, ByVal sDocumentKey As String) As OdmaUser
         Upon("frmSelectFile", AddressOf PressNext) ' intro
         Upon("frmSelectFile", Sub(oForm) PicksBook(oForm, sBookKey))
-        Return Upon("frmSelectFile", Sub(oForm)
-                                         Dim oList As SelectRelItemControl = Controls(Of SelectRelItemControl)(oForm).First()
-                                         oList.Selection.Add(sDocumentKey)
-                                         oList.UpdateSelectedItems(sDocumentKey, True)
-                                         PressNext(oForm)
-                                     End Sub)
+        Return Upon("frmSelectFile", Sub(oForm) PicksItem(oForm, sDocumentKey))
     End Function
 
     Private Shared Sub PicksBook(ByVal oForm As Form, ByVal sBookKey As String)
