@@ -20,6 +20,14 @@ namespace Microsoft.Office.Interop.Outlook
         olFolderSentMail = 5,
         olFolderInbox = 6,
         olFolderContacts = 10,
+        olFolderDrafts = 16,
+    }
+
+    public enum OlEditorType
+    {
+        olEditorText = 1,
+        olEditorHTML = 2,
+        olEditorWord = 4,
     }
 
     public enum OlSaveAsType
@@ -55,9 +63,18 @@ namespace Microsoft.Office.Interop.Outlook
         public Application()
         {
             Session = new NameSpace();
+            Inspectors = new Inspectors();
         }
 
         public NameSpace Session { get; }
+
+        /// <summary>The open item windows; opening one (MailItem.Display) raises NewInspector.</summary>
+        public Inspectors Inspectors { get; }
+
+        /// <summary>Outlook 2007, in English.</summary>
+        public string Version { get; } = "12.0.0.6423";
+
+        public Microsoft.Office.Core.LanguageSettings LanguageSettings { get; } = new Microsoft.Office.Core.LanguageSettings(1033);
 
         public object CreateItem(OlItemType ItemType)
         {
@@ -83,10 +100,16 @@ namespace Microsoft.Office.Interop.Outlook
             return m_Explorer;
         }
 
-        /// <summary>No inspector is ever open, so the active window is the explorer.</summary>
+        /// <summary>The inspector opened last of those still open, or null.</summary>
+        public Inspector ActiveInspector()
+        {
+            return Inspectors.Active;
+        }
+
+        /// <summary>The active inspector, else the explorer.</summary>
         public object ActiveWindow()
         {
-            return ActiveExplorer();
+            return (object)ActiveInspector() ?? ActiveExplorer();
         }
     }
 
@@ -115,6 +138,7 @@ namespace Microsoft.Office.Interop.Outlook
                     case OlDefaultFolders.olFolderSentMail: sName = "Sent Items"; break;
                     case OlDefaultFolders.olFolderInbox: sName = "Inbox"; break;
                     case OlDefaultFolders.olFolderContacts: sName = "Contacts"; break;
+                    case OlDefaultFolders.olFolderDrafts: sName = "Drafts"; break;
                     default: throw new ArgumentOutOfRangeException("FolderType", FolderType, "There is no such default folder.");
                 }
                 oFolder = new MAPIFolder(this, sName);
@@ -129,9 +153,114 @@ namespace Microsoft.Office.Interop.Outlook
         internal Explorer(MAPIFolder oFolder)
         {
             CurrentFolder = oFolder;
+            CommandBars = new Microsoft.Office.Core.CommandBars(400);
+            Selection = new Selection();
         }
 
         public MAPIFolder CurrentFolder { get; set; }
+
+        public Microsoft.Office.Core.CommandBars CommandBars { get; }
+
+        /// <summary>The items the user selected in the current folder, as AddToSelection made it.</summary>
+        public Selection Selection { get; }
+
+        public void AddToSelection(object Item)
+        {
+            Selection.m_lstItems.Add(Item);
+        }
+
+        public void ClearSelection()
+        {
+            Selection.m_lstItems.Clear();
+        }
+    }
+
+    /// <summary>Selected items, numbered from 1.</summary>
+    public class Selection
+    {
+        internal readonly List<object> m_lstItems = new List<object>();
+
+        internal Selection()
+        {
+        }
+
+        public int Count
+        {
+            get { return m_lstItems.Count; }
+        }
+
+        public object this[int Index]
+        {
+            get { return m_lstItems[Index - 1]; }
+        }
+    }
+
+    public delegate void InspectorsEvents_NewInspectorEventHandler(Inspector Inspector);
+
+    public class Inspectors
+    {
+        private readonly List<Inspector> m_lstInspectors = new List<Inspector>();
+
+        internal Inspectors()
+        {
+        }
+
+        public event InspectorsEvents_NewInspectorEventHandler NewInspector;
+
+        internal Inspector Active
+        {
+            get { return m_lstInspectors.Count == 0 ? null : m_lstInspectors[m_lstInspectors.Count - 1]; }
+        }
+
+        /// <summary>Opens a window on the item, or brings its open one to the front.</summary>
+        internal void Open(MailItem oItem)
+        {
+            Inspector oInspector = m_lstInspectors.Find(i => i.CurrentItem == oItem);
+            if (oInspector != null)
+            {
+                m_lstInspectors.Remove(oInspector);
+                m_lstInspectors.Add(oInspector);
+                return;
+            }
+            oInspector = new Inspector(oItem);
+            m_lstInspectors.Add(oInspector);
+            NewInspector?.Invoke(oInspector);
+        }
+
+        internal void Close(object oItem)
+        {
+            m_lstInspectors.RemoveAll(i => i.CurrentItem == oItem);
+        }
+    }
+
+    /// <summary>The window of one open mail, with its own Standard toolbar.</summary>
+    public class Inspector
+    {
+        internal Inspector(MailItem oItem)
+        {
+            CurrentItem = oItem;
+            CommandBars = new Microsoft.Office.Core.CommandBars(300);
+        }
+
+        public object CurrentItem { get; }
+
+        public Microsoft.Office.Core.CommandBars CommandBars { get; }
+
+        /// <summary>"Subject - Message (HTML)", or "Untitled - Message (Plain Text)" for a new plain mail.</summary>
+        public string Caption
+        {
+            get
+            {
+                MailItem oItem = (MailItem)CurrentItem;
+                return (oItem.Subject.Length == 0 ? "Untitled" : oItem.Subject) + " - Message (" + (EditorType == OlEditorType.olEditorHTML ? "HTML" : "Plain Text") + ")";
+            }
+        }
+
+        /// <summary>HTML for a mail with an HTML body, else plain text; Word is never the editor here.</summary>
+        public OlEditorType EditorType
+        {
+            get { return ((MailItem)CurrentItem).HTMLBody.Length > 0 ? OlEditorType.olEditorHTML : OlEditorType.olEditorText; }
+        }
     }
 
     /// <summary>What a folder needs to know of the items it holds.</summary>
@@ -188,6 +317,23 @@ namespace Microsoft.Office.Interop.Outlook
         internal Items(MAPIFolder oFolder)
         {
             m_Folder = oFolder;
+        }
+
+        public int Count
+        {
+            get { return m_lstItems.Count; }
+        }
+
+        /// <summary>The item added first, or null when the folder is empty.</summary>
+        public object GetFirst()
+        {
+            return m_lstItems.Count == 0 ? null : m_lstItems[0];
+        }
+
+        /// <summary>The item added last, or null when the folder is empty.</summary>
+        public object GetLast()
+        {
+            return m_lstItems.Count == 0 ? null : m_lstItems[m_lstItems.Count - 1];
         }
 
         /// <summary>
@@ -364,7 +510,7 @@ namespace Microsoft.Office.Interop.Outlook
         /// Copies the file's content now, whatever the type. Position (where the body shows the
         /// attachment) is not kept: there is no rendered body.
         /// </summary>
-        public Attachment Add(string Source, OlAttachmentType Type, int Position, string DisplayName)
+        public Attachment Add(string Source, OlAttachmentType Type = OlAttachmentType.olByValue, int Position = 0, string DisplayName = null)
         {
             byte[] abContent = File.ReadAllBytes(Source);
             string sFileName = Path.GetFileName(Source);

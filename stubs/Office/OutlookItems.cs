@@ -26,14 +26,26 @@ namespace Microsoft.Office.Interop.Outlook
         public Recipients Recipients { get; }
         public Attachments Attachments { get; }
 
-        /// <summary>There is no inspector window to close; the item stays as it is.</summary>
+        /// <summary>Closes the item's inspector, if one is open; the item stays as it is.</summary>
         public void Close(OlInspectorClose SaveMode)
         {
+            if (Application != null)
+                Application.Inspectors.Close(this);
         }
 
         public void Delete()
         {
             MAPIFolder.DeleteItem(this, Application);
+        }
+
+        /// <summary>Moves the item into the folder (out of the one it is in) and returns it.</summary>
+        public object Move(MAPIFolder DestFldr)
+        {
+            IFolderItem oItem = this;
+            if (oItem.Parent != null)
+                oItem.Parent.Items.Remove(this);
+            DestFldr.Items.Add(this);
+            return this;
         }
 
         MAPIFolder IFolderItem.Parent { get; set; }
@@ -52,6 +64,50 @@ namespace Microsoft.Office.Interop.Outlook
         public string SenderEmailType { get; set; } = string.Empty;
         public DateTime ReceivedTime { get; set; }
         public DateTime SentOn { get; set; }
+        public bool Sent { get; private set; }
+        public DateTime LastModificationTime { get; private set; }
+
+        /// <summary>The names of the To recipients, joined by "; ".</summary>
+        public string To
+        {
+            get
+            {
+                System.Collections.Generic.List<string> lstNames = new System.Collections.Generic.List<string>();
+                foreach (Recipient oRecipient in Recipients)
+                {
+                    if (oRecipient.Type == 1)
+                        lstNames.Add(oRecipient.Name);
+                }
+                return string.Join("; ", lstNames);
+            }
+        }
+
+        /// <summary>Opens the mail in an inspector of its application.</summary>
+        public void Display()
+        {
+            Application.Inspectors.Open(this);
+        }
+
+        /// <summary>Stamps the modification time; a mail in no folder yet goes to Drafts.</summary>
+        public void Save()
+        {
+            LastModificationTime = DateTime.Now;
+            if (((IFolderItem)this).Parent == null && Application != null)
+                Move(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderDrafts));
+        }
+
+        /// <summary>
+        /// There is no mail server: sending marks the mail sent now, moves it to Sent Items and
+        /// closes its inspector.
+        /// </summary>
+        public void Send()
+        {
+            Sent = true;
+            SentOn = DateTime.Now;
+            LastModificationTime = SentOn;
+            Move(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderSentMail));
+            Close(OlInspectorClose.olSave);
+        }
 
         public void SaveAs(string Path, OlSaveAsType Type)
         {
