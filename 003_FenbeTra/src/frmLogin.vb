@@ -36,7 +36,9 @@ Public Class frmLogin
                 ' Save the password, but only if the user has checked the "AutomaticLogin"-checkbox
                 SaveAutomaticSetting(IIf(chkAutomaticLogin.Checked, sUName, ""), CurrentEnvironment.ServerObject.URL)
 
-                Me.Hide()
+                ' Ends ShowDialog as Hide does; under Mono a dialog ended by Hide leaves the window
+                ' behind it disabled.
+                Me.DialogResult = DialogResult.OK
             Else
                 Select Case ReturnID
                     Case 2

@@ -1,4 +1,5 @@
 Imports Microsoft.Office.Core
+Imports OL = Microsoft.Office.Interop.Outlook
 
 ''' <summary>The toolbar add-in's jobs, with the add-in loaded through its entry point as Outlook loads it.</summary>
 Public Class OutlookAddInTests
@@ -17,13 +18,59 @@ Public Class OutlookAddInTests
     End Sub
 
     <Fact>
+    Public Sub SaveFilesTheSelectedMailAsANewDocumentInThePickedBook()
+        Dim oOutlook As New Outlook()
+        Dim oExplorer As OL.Explorer = oOutlook.Application.ActiveExplorer()
+        Dim sSubject As String = "Invoice " & Guid.NewGuid().ToString("N")
+        Dim oMail As OL.MailItem = oOutlook.NewMail(sSubject, "accounts@example.org")
+        oMail.SenderName = "Supplier"
+        oMail.SenderEmailAddress = "billing@supplier.example"
+        oMail.Move(oExplorer.CurrentFolder)
+        oExplorer.AddToSelection(oMail)
+
+        Dim lstSeen As List(Of String) = Outlook.Click(oExplorer.CommandBars("Dorneno").Controls("Save with JOIN Now"),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmLogin", AddressOf Outlook.LogOn),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSaveFile", Outlook.PickBook("Reports")),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")))
+
+        Assert.Equal({"frmSaveFile", "frmLogin"}, lstSeen)
+        Dim sFiled As String = Assert.Single(Outlook.FiledText("REPORTS", sSubject))
+        Assert.Contains("Subject: " & sSubject, sFiled)
+        Assert.Contains("From: Supplier <billing@supplier.example>", sFiled)
+        Assert.Contains("To: accounts@example.org", sFiled)
+    End Sub
+
+    <Fact>
     Public Sub SaveWithNoMailSelectedOpensNoWindow()
         Dim oOutlook As New Outlook()
         Dim oButton As CommandBarControl = oOutlook.Application.ActiveExplorer().CommandBars("Dorneno").Controls("Save with JOIN Now")
 
-        Dim lstSeen As List(Of String) = Outlook.Click(oButton, Sub(f) f.Close())
+        Dim lstSeen As List(Of String) = Outlook.Click(oButton)
 
         Assert.Empty(lstSeen)
+    End Sub
+
+    <Fact>
+    Public Sub SendAndSaveSendsTheOpenMailAndFilesTheSentCopy()
+        Dim oOutlook As New Outlook()
+        Dim sSubject As String = "Contract " & Guid.NewGuid().ToString("N")
+        Dim oMail As OL.MailItem = oOutlook.NewMail(sSubject, "lawyer@example.org")
+        oMail.Display()
+
+        Outlook.Click(oOutlook.Application.ActiveInspector().CommandBars("Standard").Controls("Send & Save"),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmLogin", AddressOf Outlook.LogOn),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSaveFile", Outlook.PickBook("Reports")),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")))
+
+        Assert.True(oMail.Sent)
+        Assert.Same(oMail, oOutlook.Application.Session.GetDefaultFolder(OL.OlDefaultFolders.olFolderSentMail).Items.GetLast())
+        Assert.Contains("To: lawyer@example.org", Assert.Single(Outlook.FiledText("REPORTS", sSubject)))
     End Sub
 
 End Class
