@@ -18,6 +18,19 @@ Public Class OutlookAddInTests
     End Sub
 
     <Fact>
+    Public Sub AttachOpensTheDocumentPickerForTheOpenMail()
+        Dim oOutlook As New Outlook()
+        Dim oMail As OL.MailItem = oOutlook.NewMail("Offer", "client@example.org")
+        oMail.Display()
+
+        Dim lstSeen As List(Of String) = Outlook.Click(oOutlook.Application.ActiveInspector().CommandBars("Standard").Controls("Attach"),
+            ("frmSelectFile", Sub(f) Outlook.Press(f, "btnCancel")))
+
+        Assert.Equal({"frmSelectFile"}, lstSeen)
+        Assert.Equal(0, oMail.Attachments.Count)
+    End Sub
+
+    <Fact>
     Public Sub SaveFilesTheSelectedMailAsANewDocumentInThePickedBook()
         Dim oOutlook As New Outlook()
         Dim oExplorer As OL.Explorer = oOutlook.Application.ActiveExplorer()
