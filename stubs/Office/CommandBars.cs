@@ -1,5 +1,5 @@
 // Stand-in for the Office object model (no host program): the CommandBar toolbars of
-// Microsoft.Office.Core, the UI language settings and stdole's picture type. Nothing is drawn: bars
+// Microsoft.Office.Core and stdole's picture type. Nothing is drawn: bars
 // and controls are kept in memory, and Execute raises a button's Click as a user's click does.
 using System;
 using System.Collections;
@@ -16,27 +16,6 @@ namespace Microsoft.Office.Core
     {
         msoButtonCaption = 2,
         msoButtonIconAndCaption = 3,
-    }
-
-    public enum MsoAppLanguageID
-    {
-        msoLanguageIDUI = 2,
-    }
-
-    /// <summary>The language ids of the Office installation; every id gives the one UI language.</summary>
-    public class LanguageSettings
-    {
-        private readonly int m_iLanguageId;
-
-        internal LanguageSettings(int iLanguageId)
-        {
-            m_iLanguageId = iLanguageId;
-        }
-
-        public int LanguageID(MsoAppLanguageID Id)
-        {
-            return m_iLanguageId;
-        }
     }
 
     /// <summary>The toolbars of one window, found by name (ignoring case) or by 1-based index.</summary>

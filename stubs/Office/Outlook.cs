@@ -55,10 +55,19 @@ namespace Microsoft.Office.Interop.Outlook
         olSmtpAddressEntry = 30,
     }
 
+    public delegate void ApplicationEvents_11_QuitEventHandler();
+
+    /// <summary>The events of the application (of these only Quit).</summary>
+    public interface ApplicationEvents_11_Event
+    {
+        event ApplicationEvents_11_QuitEventHandler Quit;
+    }
+
     [System.Runtime.InteropServices.ProgId("Outlook.Application")]
-    public class Application
+    public class Application : ApplicationEvents_11_Event
     {
         private Explorer m_Explorer;
+        private ApplicationEvents_11_QuitEventHandler m_Quit;
 
         public Application()
         {
@@ -74,7 +83,21 @@ namespace Microsoft.Office.Interop.Outlook
         /// <summary>Outlook 2007, in English.</summary>
         public string Version { get; } = "12.0.0.6423";
 
-        public Microsoft.Office.Core.LanguageSettings LanguageSettings { get; } = new Microsoft.Office.Core.LanguageSettings(1033);
+        public Microsoft.Office.Core.LanguageSettings LanguageSettings { get; } = new Microsoft.Office.Core.LanguageSettings();
+
+        public string Name { get; } = "Outlook";
+
+        event ApplicationEvents_11_QuitEventHandler ApplicationEvents_11_Event.Quit
+        {
+            add { m_Quit += value; }
+            remove { m_Quit -= value; }
+        }
+
+        /// <summary>Outlook closes: raises Quit.</summary>
+        public void Quit()
+        {
+            m_Quit?.Invoke();
+        }
 
         public object CreateItem(OlItemType ItemType)
         {
