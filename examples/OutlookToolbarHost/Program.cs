@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Windows.Forms;
 using Microsoft.Office.Core;
 using Outlook = Microsoft.Office.Interop.Outlook;
@@ -60,7 +61,7 @@ static class OutlookToolbarHost
 
         oAddIn.OnBeginShutdown(ref aCustom);
         oAddIn.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, ref aCustom);
-        Print("explorer after disconnection", oExplorer.CommandBars);
+        Console.WriteLine("explorer after disconnection: toolbars " + string.Join(", ", oExplorer.CommandBars.Cast<CommandBar>().Select(b => b.Name)));
         return 0;
     }
 
