@@ -31,6 +31,17 @@ Public Class OutlookAddInTests
     End Sub
 
     <Fact>
+    Public Sub AnOpenedSentMailGetsNoButtons()
+        Dim oOutlook As New Outlook()
+        Dim oMail As OL.MailItem = oOutlook.NewMail("Minutes", "team@example.org")
+        oMail.Send()
+
+        oMail.Display()
+
+        Assert.Empty(oOutlook.Captions(oOutlook.Application.ActiveInspector().CommandBars("Standard")))
+    End Sub
+
+    <Fact>
     Public Sub SaveFilesTheSelectedMailAsANewDocumentInThePickedBook()
         Dim oOutlook As New Outlook()
         Dim oExplorer As OL.Explorer = oOutlook.Application.ActiveExplorer()
