@@ -33,7 +33,8 @@ namespace JoinNow
 
         /// <summary>
         /// Logs the user of the current environment in: through OnAdfsLogin where the server uses
-        /// ADFS, else as the Windows user where the server allows single logon.
+        /// ADFS, else with the login dialog where the caller forces one, else as the Windows user
+        /// where the server allows single logon.
         /// </summary>
         public void DoLogin(int iClientHwnd, bool bForceUI, bool bHidden)
         {
@@ -55,6 +56,17 @@ namespace JoinNow
                     if (OnAdfsLogin != null && !bHidden)
                     {
                         sUser = OnAdfsLogin(new WindowWrapper((IntPtr)iClientHwnd), oEnvironment.ServerLocation, oEnvironment.LastLogins.Split('|')[0]);
+                    }
+                }
+                else if (bForceUI && !bHidden)
+                {
+                    using (frmLogin oLogin = new frmLogin(oServer, oEnvironment.LastLogins.Split('|')[0]))
+                    {
+                        if (oLogin.ShowDialog(new WindowWrapper((IntPtr)iClientHwnd)) == DialogResult.OK)
+                        {
+                            sUser = oLogin.User;
+                            oEnvironment.LastLogins = sUser;
+                        }
                     }
                 }
                 else if (oServer.UseSingleLogon(Environment.UserDomainName))
