@@ -204,7 +204,7 @@ namespace DocumentServerStandIn
             return new XElement("FILE",
                 new XElement("SERVERPATH", m.ParentKey + "/" + m.FileName),
                 new XElement("AUTHOR", m.Author), new XElement("SUBJECT", m.Subject),
-                new XElement("DATE", m.Date)).ToString(SaveOptions.DisableFormatting);
+                new XElement("DATE", m.Date), new XElement("ITEMLOCATION", m.ParentKey), new XElement("URL", m.Key)).ToString(SaveOptions.DisableFormatting);
         }
 
         public string GetDocumentTitle(string itemKey)

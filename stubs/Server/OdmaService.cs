@@ -103,7 +103,7 @@ namespace DocumentServerStandIn
     {
         static readonly XElement Seed = XElement.Load(Path.Combine(AppContext.BaseDirectory, "OdmaSeed.xml"));
 
-        static IEnumerable<XElement> SeedRows(string group) => Seed.Element(group)?.Elements() ?? Enumerable.Empty<XElement>();
+        static IEnumerable<XElement> SeedRows(string group) => Seed.Elements(group).Elements();
 
         static string A(XElement e, string name) => ((string)e.Attribute(name) ?? "").Trim();
 
