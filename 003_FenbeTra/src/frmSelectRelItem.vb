@@ -421,6 +421,7 @@ Public Class frmSelectRelItem
         End Get
         Set(ByVal bValue As Boolean)
             m_bMaxOneSelection = bValue
+            oSelectRelItem.MaxOneSelection = bValue
         End Set
     End Property
 #End Region

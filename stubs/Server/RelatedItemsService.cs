@@ -31,6 +31,10 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetPDFFileNameResult")]
         string GetPDFFileName(string itemKey);
 
+        [OperationContract(Action = Ns + "GetBlobItems")]
+        [return: MessageParameter(Name = "GetBlobItemsResult")]
+        string GetBlobItems(string documentKey, string processName);
+
         [OperationContract(Action = Ns + "GetAddressBooks")]
         [return: MessageParameter(Name = "GetAddressBooksResult")]
         string GetAddressBooks();
@@ -107,6 +111,13 @@ namespace DocumentServerStandIn
             var m = store.Find(itemKey);
             return m != null && Same(m.Extension, ".pdf") ? Path.ChangeExtension(m.FileName, ".pdf") : "";
         }
+
+        /// <summary>The stored files of a document: ITEMS/ITEM with ITEM_KEY, BOL1 (0), FILENAME, SUBJECT2 (the file name).</summary>
+        public string GetBlobItems(string documentKey, string processName) =>
+            new XElement("ITEMS", Directory.GetFiles(store.ItemsDir, "*.xml").Select(f => store.Find(Path.GetFileNameWithoutExtension(f)))
+                .Where(m => m != null && m.ParentKey == documentKey).Select(m => new XElement("ITEM", new XElement("ITEM_KEY", m.Key),
+                    new XElement("BOL1", "0"), new XElement("FILENAME", m.Subject), new XElement("SUBJECT2", m.FileName))))
+            .ToString(SaveOptions.DisableFormatting);
 
         // ---- books ----
 
