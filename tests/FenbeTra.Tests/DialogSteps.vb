@@ -59,7 +59,8 @@ Friend Class DialogSteps
         End If
         For Each oForm As Form In Application.OpenForms
             If oForm.Visible AndAlso oForm.GetType().Name = m_oSteps.Peek().Key Then
-                m_oSteps.Dequeue().Value.Invoke(oForm)
+                ' Run after this tick has returned, so that a dialog the step opens gets ticks too.
+                oForm.BeginInvoke(m_oSteps.Dequeue().Value, oForm)
                 Return
             End If
         Next
