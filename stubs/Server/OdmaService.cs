@@ -35,9 +35,6 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetRootItemTypesResult")]
         string GetRootItemTypes();
 
-        [OperationContract(Action = Ns + "GetIndexFieldList")]
-        [return: MessageParameter(Name = "GetIndexFieldListResult")]
-        string GetIndexFieldList();
 
         [OperationContract(Action = Ns + "GetMaxListColumnWidth")]
         [return: MessageParameter(Name = "GetMaxListColumnWidthResult")]
@@ -47,17 +44,11 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetBooksResult"), XmlElement("GetBooksResult")]
         DataSet GetBooks(string parentKey, string itemTypeKey, string neededRights);
 
-        [OperationContract(Action = Ns + "GetItemParent")]
-        [return: MessageParameter(Name = "GetItemParentResult")]
-        string GetItemParent(string itemKey);
 
         [OperationContract(Action = Ns + "GetWordListKeyFromBookKey")]
         [return: MessageParameter(Name = "GetWordListKeyFromBookKeyResult")]
         string GetWordListKeyFromBookKey(string bookKey);
 
-        [OperationContract(Action = Ns + "GetDefaultFolderBookKey")]
-        [return: MessageParameter(Name = "GetDefaultFolderBookKeyResult")]
-        string GetDefaultFolderBookKey(string bookKey);
 
         [OperationContract(Action = Ns + "GetItemProfile")]
         [return: MessageParameter(Name = "GetItemProfileResult"), XmlElement("GetItemProfileResult")]
@@ -67,17 +58,23 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetItemProfileByKeyResult"), XmlElement("GetItemProfileByKeyResult")]
         DataSet GetItemProfileByKey(string profileKey, bool listView, bool formView);
 
-        [OperationContract(Action = Ns + "GetMergeFieldMacros")]
-        [return: MessageParameter(Name = "GetMergeFieldMacrosResult")]
-        string[] GetMergeFieldMacros();
+        [OperationContract(Action = Ns + "GetListItems")]
+        [return: MessageParameter(Name = "GetListItemsResult"), XmlElement("GetListItemsResult")]
+        DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm);
+
+        [OperationContract(Action = Ns + "GetBlobItems")]
+        [return: MessageParameter(Name = "GetBlobItemsResult")]
+        string GetBlobItems(string documentKey, string processName);
+
+        [OperationContract(Action = Ns + "GetPDFFileName")]
+        [return: MessageParameter(Name = "GetPDFFileNameResult")]
+        string GetPDFFileName(string itemKey);
+
 
         [OperationContract(Action = Ns + "ValidateItem")]
         [return: MessageParameter(Name = "ValidateItemResult")]
         bool ValidateItem(string itemsXml, ref string warning);
 
-        [OperationContract(Action = Ns + "GetTemplatesForProcess")]
-        [return: MessageParameter(Name = "GetTemplatesForProcessResult")]
-        string GetTemplatesForProcess(string bookKey, string processName);
 
         [OperationContract(Action = Ns + "MayCheckInOutItem")]
         [return: MessageParameter(Name = "MayCheckInOutItemResult")]
@@ -94,9 +91,6 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetAuthorResult")]
         string GetAuthor(string itemKey);
 
-        [OperationContract(Action = Ns + "AddresseeIsAlive")]
-        [return: MessageParameter(Name = "AddresseeIsAliveResult")]
-        bool AddresseeIsAlive(string addressItemKey);
     }
 
     public sealed partial class DornenoDirect
@@ -154,8 +148,6 @@ namespace DocumentServerStandIn
 
         public string GetRootItemTypes() => "|" + string.Join("|", SeedRows("ITEMTYPES").Select(t => A(t, "ITEM_KEY"))) + "|";
 
-        public string GetIndexFieldList() => "";
-
         public int GetMaxListColumnWidth() => 60;
 
         static XElement Book(string key) => SeedRows("BOOKS").FirstOrDefault(b => Same(A(b, "ITEM_KEY"), key));
@@ -184,17 +176,12 @@ namespace DocumentServerStandIn
             Table("BOOKS", SeedRows("BOOKS").Where(b => Same(A(b, "IT_PARENT_KEY"), parentKey)),
                 "ITEM_KEY", "TEXT1", "ITEMTYPE_KEY2", "NUM1", "METADATABOOKKEY", "BOOKPROPERTY");
 
-        public string GetItemParent(string itemKey) =>
-            A(Book(itemKey) ?? new XElement("X"), "IT_PARENT_KEY") is var p && p.Length > 0 ? p : F(Record(itemKey), "IT_PARENT_KEY");
-
         public string GetWordListKeyFromBookKey(string bookKey) => "";
-
-        public string GetDefaultFolderBookKey(string bookKey) => "";
 
         static readonly string[] ProfileColumns =
         {
             "FIELD", "DECOSSTRING", "MANDATORY", "USED_LEN", "DISPLAY_WIDTH_FORM", "MAX_ONE_TABLEVALUE", "READONLY",
-            "TABLEVALUES", "DEFAULT_IS_MACRO", "DEFAULTVALUE", "TABLE_LEVEL", "TABLE_KEY", "ITEMPROFILE_KEY",
+            "TABLEVALUES", "DEFAULT_IS_MACRO", "DEFAULTVALUE", "TABLE_LEVEL", "TABLE_KEY", "ITEMPROFILE_KEY", "LIST_SEQUENCE", "DISPLAY_WIDTH_LIST", "INPUTMASK",
         };
 
         /// <summary>The fields of a profile; with LISTVIEW only those shown in lists.</summary>
@@ -209,7 +196,95 @@ namespace DocumentServerStandIn
         public DataSet GetItemProfileByKey(string profileKey, bool listView, bool formView) =>
             Table("ITEMPROFILE", ProfileFields(profileKey, listView), ProfileColumns);
 
-        public string[] GetMergeFieldMacros() => Array.Empty<string>();
+        /// <summary>
+        /// The items that meet FILTER, a where clause of conditions joined by AND ("A.IT_PARENT_KEY =
+        /// 'X'", "UPPER(I.TEXT3) LIKE '%A%'", "F IS NULL", "(c OR c)"), with ITEM_KEY and the FIELDS.
+        /// </summary>
+        public DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm)
+        {
+            var columns = (fields ?? "").Split(',').Select(f => Unprefixed(f.Trim())).Where(f => f.Length > 0);
+            var rows = Records().Where(r => Meets(r, filter ?? "")).ToList();
+            var ds = Table("ITEM", Enumerable.Empty<XElement>(), new[] { "ITEM_KEY" }.Concat(columns).Distinct().ToArray());
+            foreach (var r in rows)
+                ds.Tables[0].Rows.Add(ds.Tables[0].Columns.Cast<DataColumn>().Select(c => (object)F(r, c.ColumnName)).ToArray());
+            return ds;
+        }
+
+        static string Unprefixed(string field)
+        {
+            field = field.Trim();
+            if (field.StartsWith("UPPER(", StringComparison.OrdinalIgnoreCase) && field.EndsWith(")")) field = field.Substring(6, field.Length - 7);
+            return field.Contains('.') ? field.Substring(field.IndexOf('.') + 1) : field;
+        }
+
+        /// <summary>Splits at SEPARATOR (" AND " / " OR ") outside parentheses and quotes.</summary>
+        static List<string> SplitTop(string clause, string separator)
+        {
+            var parts = new List<string>();
+            int depth = 0, start = 0;
+            bool quoted = false;
+            for (int i = 0; i < clause.Length; i++)
+            {
+                char c = clause[i];
+                if (c == '\'') quoted = !quoted;
+                else if (!quoted && c == '(') depth++;
+                else if (!quoted && c == ')') depth--;
+                else if (!quoted && depth == 0 && string.Compare(clause, i, separator, 0, separator.Length, StringComparison.OrdinalIgnoreCase) == 0)
+                {
+                    parts.Add(clause.Substring(start, i - start));
+                    start = i + separator.Length;
+                    i = start - 1;
+                }
+            }
+            parts.Add(clause.Substring(start));
+            return parts.Select(p => p.Trim()).Where(p => p.Length > 0).ToList();
+        }
+
+        static readonly System.Text.RegularExpressions.Regex Condition = new System.Text.RegularExpressions.Regex(
+            @"^(?<field>(UPPER\()?[\w.]+\)?)\s*(?<op>IS NOT NULL|IS NULL|NOT LIKE|LIKE|<>|>=|<=|=|>|<)\s*(?<value>.*)$",
+            System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+
+        static bool Meets(XElement item, string clause)
+        {
+            foreach (string part in SplitTop(clause, " AND "))
+            {
+                if (part.StartsWith("(") && part.EndsWith(")"))
+                {
+                    if (!SplitTop(part.Substring(1, part.Length - 2), " OR ").Any(p => Meets(item, p))) return false;
+                    continue;
+                }
+                var m = Condition.Match(part);
+                if (!m.Success) throw Fault("filter condition cannot be read: " + part);
+                string value = F(item, Unprefixed(m.Groups["field"].Value)), op = m.Groups["op"].Value.ToUpperInvariant();
+                string given = m.Groups["value"].Value.Trim();
+                if (given.StartsWith("'") && given.EndsWith("'") && given.Length >= 2) given = given.Substring(1, given.Length - 2).Replace("''", "'");
+                bool ok = op switch
+                {
+                    "IS NULL" => value.Length == 0,
+                    "IS NOT NULL" => value.Length > 0,
+                    "LIKE" or "NOT LIKE" => (op == "LIKE") == System.Text.RegularExpressions.Regex.IsMatch(value,
+                        "^" + System.Text.RegularExpressions.Regex.Escape(given).Replace("%", ".*").Replace("_", ".") + "$",
+                        System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline),
+                    _ => Compares(value, given, op),
+                };
+                if (!ok) return false;
+            }
+            return true;
+        }
+
+        /// <summary>Numbers as numbers, other values as text without case.</summary>
+        static bool Compares(string value, string given, string op)
+        {
+            int c = decimal.TryParse(value, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out decimal a) &&
+                    decimal.TryParse(given, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out decimal b)
+                ? a.CompareTo(b) : string.Compare(value, given, StringComparison.OrdinalIgnoreCase);
+            return op switch { "=" => c == 0, "<>" => c != 0, ">" => c > 0, "<" => c < 0, ">=" => c >= 0, _ => c <= 0 };
+        }
+
+        /// <summary>The files (BLOB items) of a document, as &lt;ITEMS&gt;&lt;ITEM&gt; with their fields.</summary>
+        public string GetBlobItems(string documentKey, string processName) =>
+            new XElement("ITEMS", Records().Where(r => F(r, "IT_PARENT_KEY") == documentKey && Same(F(r, "ITEMTYPE_KEY"), "BLOB")))
+                .ToString(SaveOptions.DisableFormatting);
 
         // ---- items the dialogs register ----
 
@@ -301,12 +376,6 @@ namespace DocumentServerStandIn
             }
         }
 
-        public string GetTemplatesForProcess(string bookKey, string processName) =>
-            new XElement("TEMPLATES", SeedRows("TEMPLATES").Where(t => Same(A(t, "BOOK"), bookKey)).Select(t =>
-                new XElement("TEMPLATE", new XAttribute("default", A(t, "DEFAULT") == "1" ? "yes" : "no"),
-                    new XElement("TEMPLATELOCATION", A(t, "FILE")), new XElement("DESCRIPTION", A(t, "DESCRIPTION")))))
-            .ToString(SaveOptions.DisableFormatting).Replace('"', '\'');
-
         // ---- check-in and check-out: the user who checked an item out is its field CHECKEDOUTBY ----
 
         /// <summary>The record that carries the check-out: the document itself, also for one of its files.</summary>
@@ -341,11 +410,30 @@ namespace DocumentServerStandIn
 
         public string GetAuthor(string itemKey) => Item(itemKey).Author;
 
-        public bool AddresseeIsAlive(string addressItemKey) => true;
+        /// <summary>The file name of the item's PDF rendition: its own name when the stored file is a PDF, else "".</summary>
+        public string GetPDFFileName(string itemKey)
+        {
+            var m = Item(itemKey); // faults for an unknown item
+            return Same(m.Extension, ".pdf") ? Path.ChangeExtension(m.FileName, ".pdf") : "";
+        }
     }
 
     public sealed partial class Store
     {
+        /// <summary>Keeps the item's stored bytes as its next version, versions/KEY.N.bin (N from 1), before new bytes replace them.</summary>
+        public void KeepVersion(string key)
+        {
+            lock (gate)
+            {
+                if (!IsStored(key) || !File.Exists(BinPath(key))) return;
+                string dir = Path.Combine(Root, "versions");
+                Directory.CreateDirectory(dir);
+                int n = 1;
+                while (File.Exists(Path.Combine(dir, key + "." + n + ".bin"))) n++;
+                File.Copy(BinPath(key), Path.Combine(dir, key + "." + n + ".bin"));
+            }
+        }
+
         /// <summary>Stores an item that has no bytes of its own (a document whose files are its children).</summary>
         public void Register(ItemMeta m)
         {

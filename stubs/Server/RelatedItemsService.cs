@@ -1,7 +1,7 @@
 // Stand-in for the document server (runs on this machine only): the web methods of the ODMA
 // dialogs around related items - books of addresses, contacts and folders, lists of items under
 // an SQL condition, sub-books of hierarchical books, e-mail related data, postcodes - and of the
-// attributes dialog (subject, visibility, PDF rendition), on the seed of OdmaSeed.xml and the store.
+// attributes dialog (subject, visibility), on the seed of OdmaSeed.xml and the store.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -27,14 +27,6 @@ namespace DocumentServerStandIn
         [OperationContract(Action = Ns + "SetFileSubject")]
         void SetFileSubject(string itemKey, string subject);
 
-        [OperationContract(Action = Ns + "GetPDFFileName")]
-        [return: MessageParameter(Name = "GetPDFFileNameResult")]
-        string GetPDFFileName(string itemKey);
-
-        [OperationContract(Action = Ns + "GetBlobItems")]
-        [return: MessageParameter(Name = "GetBlobItemsResult")]
-        string GetBlobItems(string documentKey, string processName);
-
         [OperationContract(Action = Ns + "GetAddressBooks")]
         [return: MessageParameter(Name = "GetAddressBooksResult")]
         string GetAddressBooks();
@@ -46,10 +38,6 @@ namespace DocumentServerStandIn
         [OperationContract(Action = Ns + "GetBooksAsXML")]
         [return: MessageParameter(Name = "GetBooksAsXMLResult")]
         string GetBooksAsXML(string itemTypeKey, string neededRights);
-
-        [OperationContract(Action = Ns + "GetListItems")]
-        [return: MessageParameter(Name = "GetListItemsResult"), XmlElement("GetListItemsResult")]
-        DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm);
 
         [OperationContract(Action = Ns + "GetHierarchicalBookListItems")]
         [return: MessageParameter(Name = "GetHierarchicalBookListItemsResult"), XmlElement("GetHierarchicalBookListItemsResult")]
@@ -105,20 +93,6 @@ namespace DocumentServerStandIn
             if (!store.Update(itemKey, m => { m.Subject = subject ?? ""; return true; })) throw Fault("unknown item '" + itemKey + "'");
         }
 
-        /// <summary>The file name of the item's PDF rendition: its own name when the stored file is a PDF, else "".</summary>
-        public string GetPDFFileName(string itemKey)
-        {
-            var m = store.Find(itemKey);
-            return m != null && Same(m.Extension, ".pdf") ? Path.ChangeExtension(m.FileName, ".pdf") : "";
-        }
-
-        /// <summary>The stored files of a document: ITEMS/ITEM with ITEM_KEY, BOL1 (0), FILENAME, SUBJECT2 (the file name).</summary>
-        public string GetBlobItems(string documentKey, string processName) =>
-            new XElement("ITEMS", Directory.GetFiles(store.ItemsDir, "*.xml").Select(f => store.Find(Path.GetFileNameWithoutExtension(f)))
-                .Where(m => m != null && m.ParentKey == documentKey).Select(m => new XElement("ITEM", new XElement("ITEM_KEY", m.Key),
-                    new XElement("BOL1", "0"), new XElement("FILENAME", m.Subject), new XElement("SUBJECT2", m.FileName))))
-            .ToString(SaveOptions.DisableFormatting);
-
         // ---- books ----
 
         static bool IsBookKey(string key) => Book(key) != null;
@@ -159,7 +133,7 @@ namespace DocumentServerStandIn
                 {
                     var row = new XElement("BOOK", new XElement("ITEM_KEY", A(b, "ITEM_KEY")), new XElement("TEXT1", A(b, "TEXT1")),
                         new XElement("BOOKNAME", A(b, "TEXT1")), new XElement("BOOKDEPARTMENT", path));
-                    if (Condition.Holds(filter, row)) found.Add(row);
+                    if (SqlCondition.Holds(filter, row)) found.Add(row);
                     Walk(A(b, "ITEM_KEY"), path + "|" + A(b, "ITEM_KEY"));
                 }
             }
@@ -169,16 +143,13 @@ namespace DocumentServerStandIn
 
         // ---- lists of items ----
 
-        /// <summary>The items (seeded and registered) that fit the SQL condition, with the fields asked for ("A.TEXT1, A.ITEM_KEY AS KEY").</summary>
-        public DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm) =>
-            List(fields, r => Condition.Holds(filter, r));
-
+        /// <summary>The items that KEEP takes, with the fields asked for ("A.TEXT1, A.ITEM_KEY AS KEY").</summary>
         DataSet List(string fields, Func<XElement, bool> keep)
         {
             var columns = (fields ?? "").Split(',').Select(f => f.Trim()).Where(f => f.Length > 0).Select(f =>
             {
                 var parts = Regex.Split(f, @"\s+AS\s+", RegexOptions.IgnoreCase);
-                return (From: Condition.Column(parts[0]), To: Condition.Column(parts[^1]));
+                return (From: SqlCondition.Column(parts[0]), To: SqlCondition.Column(parts[^1]));
             }).ToList();
             var rows = Records().Where(keep)
                 .Select(r => new XElement("ITEM", columns.Select(c => new XElement(c.To, F(r, c.From)))));
@@ -201,7 +172,7 @@ namespace DocumentServerStandIn
             columns ??= Array.Empty<string>();
             string where = string.Join(" AND ", columns.Select((c, i) => "UPPER(" + c + ") LIKE '%" + (filters?.ElementAtOrDefault(i) ?? "").ToUpperInvariant().Replace("'", "''") + "%'")
                 .Prepend(string.IsNullOrWhiteSpace(filter) ? "1=1" : "(" + filter + ")"));
-            return List(fields, r => books.Contains(F(r, "IT_PARENT_KEY")) && Condition.Holds(where, r));
+            return List(fields, r => books.Contains(F(r, "IT_PARENT_KEY")) && SqlCondition.Holds(where, r));
         }
 
         /// <summary>"FIELD=value|..." of the related item's fields that the document book's profile has.</summary>
@@ -252,7 +223,7 @@ namespace DocumentServerStandIn
     /// &gt;=, LIKE, IS [NOT] NULL; UPPER(x), CONVERT(type, 'text', style); columns with or without
     /// a table prefix (A.TEXT1), each read from the item's field of that name.
     /// </summary>
-    static class Condition
+    static class SqlCondition
     {
         static readonly Regex Token = new(@"\s*('(?:[^']|'')*'|<>|<=|>=|[=<>(),]|[A-Za-z_][\w.]*|-?\d+(?:\.\d+)?)", RegexOptions.Compiled);
 

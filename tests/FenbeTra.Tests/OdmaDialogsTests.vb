@@ -83,6 +83,8 @@ Public Class OdmaDialogsTests
         Directory.CreateDirectory(sRecords)
         File.WriteAllText(Path.Combine(sRecords, "T9PDFDOC.xml"), "<ITEM><ITEM_KEY>T9PDFDOC</ITEM_KEY><IT_PARENT_KEY>MAILS</IT_PARENT_KEY>" &
                           "<ITEMTYPE_KEY>DOCUMENT</ITEMTYPE_KEY><SUBJECT1>Signed contract</SUBJECT1></ITEM>")
+        File.WriteAllText(Path.Combine(sRecords, "T9PDF.xml"), "<ITEM><ITEM_KEY>T9PDF</ITEM_KEY><IT_PARENT_KEY>T9PDFDOC</IT_PARENT_KEY>" &
+                          "<ITEMTYPE_KEY>BLOB</ITEMTYPE_KEY><SUBJECT2>contract</SUBJECT2></ITEM>")
         DialogSteps.StoreFile("T9PDF", "T9PDFDOC", "contract.pdf", "Signed contract", True)
         Dim sUrl As String = Nothing
         Dim oNext As Action(Of Form) = Sub(oForm) DialogSteps.Click(oForm, "btnNext")
@@ -243,6 +245,7 @@ Public Class OdmaDialogsTests
     <Fact>
     Public Sub PostcodeButtonFillsStreetAndCityOfThePostcodeAndNumber()
         File.AppendAllText(Path.Combine(DialogSteps.Store, "settings.txt"), "PostCodeEnabled=1" & ControlChars.Lf)
+        Environment.ServerObject = New clsServerConn(Environment.ServerObject.ServerConn) ' asks the options anew
         Dim asFilled As New List(Of String)
         Dim oSteps As New DialogSteps
         SaveAsUpToTheForm(oSteps)
