@@ -202,6 +202,7 @@ namespace DocumentServerStandIn
         /// </summary>
         public DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm)
         {
+            if (processName == "ADDRESSCONTACTLOOKUP") return AddressContactList(fields, filter);
             var columns = (fields ?? "").Split(',').Select(f => Unprefixed(f.Trim())).Where(f => f.Length > 0);
             var rows = Records().Where(r => Meets(r, filter ?? "")).ToList();
             var ds = Table("ITEM", Enumerable.Empty<XElement>(), new[] { "ITEM_KEY" }.Concat(columns).Distinct().ToArray());

@@ -43,6 +43,10 @@ namespace DocumentServerStandIn
         [return: MessageParameter(Name = "GetHierarchicalBookListItemsResult"), XmlElement("GetHierarchicalBookListItemsResult")]
         DataSet GetHierarchicalBookListItems(string bookKey, bool deepestLevel, string[] columns, string[] filters, string fields, string filter, string processName, string prefix, bool hideProcessed);
 
+        [OperationContract(Action = Ns + "GetAddressContactProfile")]
+        [return: MessageParameter(Name = "GetAddressContactProfileResult"), XmlElement("GetAddressContactProfileResult")]
+        DataSet GetAddressContactProfile(string bookKey);
+
         [OperationContract(Action = Ns + "GetSubBooks")]
         [return: MessageParameter(Name = "GetSubBooksResult"), XmlElement("GetSubBooksResult")]
         DataSet GetSubBooks(string parentKey, string exclusiveFolderKey);
@@ -143,18 +147,37 @@ namespace DocumentServerStandIn
 
         // ---- lists of items ----
 
-        /// <summary>The items that KEEP takes, with the fields asked for ("A.TEXT1, A.ITEM_KEY AS KEY").</summary>
-        DataSet List(string fields, Func<XElement, bool> keep)
+        /// <summary>The ROWS that KEEP takes, with the fields asked for ("A.TEXT1, A.ITEM_KEY AS KEY").</summary>
+        static DataSet List(string fields, IEnumerable<XElement> rows, Func<XElement, bool> keep)
         {
             var columns = (fields ?? "").Split(',').Select(f => f.Trim()).Where(f => f.Length > 0).Select(f =>
             {
                 var parts = Regex.Split(f, @"\s+AS\s+", RegexOptions.IgnoreCase);
-                return (From: SqlCondition.Column(parts[0]), To: SqlCondition.Column(parts[^1]));
+                return (From: parts[0], To: SqlCondition.Column(parts[^1]));
             }).ToList();
-            var rows = Records().Where(keep)
-                .Select(r => new XElement("ITEM", columns.Select(c => new XElement(c.To, F(r, c.From)))));
-            return Table("ITEM", rows, columns.Select(c => c.To).Distinct().ToArray());
+            return Table("ITEM", rows.Where(keep).Select(r => new XElement("ITEM", columns.Select(c => new XElement(c.To, SqlCondition.Value(r, c.From))))),
+                columns.Select(c => c.To).Distinct().ToArray());
         }
+
+        DataSet List(string fields, Func<XElement, bool> keep) => List(fields, Records(), keep);
+
+        /// <summary>
+        /// The contacts with their address (the address lookup): A is the address, I the contact, R
+        /// their relation (PARENT_KEY, CHILD_KEY, CHILD_TYPE); a contact's address is its ADDRESSKEY.
+        /// </summary>
+        DataSet AddressContactList(string fields, string filter)
+        {
+            var all = Records().ToList();
+            var pairs = all.Where(c => Same(F(c, "ITEMTYPE_KEY"), "CONTACT")).SelectMany(c => all
+                .Where(a => Same(F(a, "ITEMTYPE_KEY"), "ADDRESS") && F(a, "ITEM_KEY") == F(c, "ADDRESSKEY")).Select(a => new XElement("ROW",
+                    a.Elements().Select(e => new XElement("A." + e.Name.LocalName, e.Value)),
+                    c.Elements().Select(e => new XElement("I." + e.Name.LocalName, e.Value)),
+                    new XElement("R.PARENT_KEY", F(a, "ITEM_KEY")), new XElement("R.CHILD_KEY", F(c, "ITEM_KEY")), new XElement("R.CHILD_TYPE", "CONTACT"))));
+            return List(fields, pairs, r => SqlCondition.Holds(filter, r));
+        }
+
+        public DataSet GetAddressContactProfile(string bookKey) =>
+            Table("ITEMPROFILE", ProfileFields("ADDRESS", true).Where(f => A(f, "FIELD") == "COMPANY").Concat(ProfileFields("CONTACT", true)), ProfileColumns);
 
         /// <summary>
         /// The items in the book and the books below it that fit the condition and contain each
@@ -228,6 +251,10 @@ namespace DocumentServerStandIn
         static readonly Regex Token = new(@"\s*('(?:[^']|'')*'|<>|<=|>=|[=<>(),]|[A-Za-z_][\w.]*|-?\d+(?:\.\d+)?)", RegexOptions.Compiled);
 
         public static string Column(string name) => name.Trim().Substring(name.Trim().LastIndexOf('.') + 1).ToUpperInvariant();
+
+        /// <summary>The field of that name (A.TEXT1), else of the name without its prefix (TEXT1); "" for none.</summary>
+        public static string Value(XElement item, string name) =>
+            ((string)(item.Element(name.Trim().ToUpperInvariant()) ?? item.Element(Column(name))) ?? "").Trim();
 
         public static bool Holds(string condition, XElement item)
         {
@@ -317,7 +344,7 @@ namespace DocumentServerStandIn
                 if (string.Equals(s, "CONVERT", StringComparison.OrdinalIgnoreCase) && args.Count > 1) return args[1];
                 throw new FaultException("condition: unknown function " + s);
             }
-            return ((string)item.Element(Column(s)) ?? "").Trim();
+            return Value(item, s);
         }
     }
 }

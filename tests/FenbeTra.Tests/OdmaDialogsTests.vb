@@ -164,6 +164,27 @@ Public Class OdmaDialogsTests
     End Sub
 
     <Fact>
+    Public Sub AddressesAndContactsListTheContactsOfTheCompanyFilteredFromThreeCharacters()
+        Dim asListed As New List(Of String)
+        Dim oSteps As New DialogSteps
+        oSteps.Answer(DialogResult.OK)
+        Dim oPick As frmSelectRelItem = PickRelatedItems("COMPANY", Sub(oForm)
+                                                                        Dim chkAddressContact As CheckBox = CType(DialogSteps.Find(oForm, "chkAddressContact"), CheckBox)
+                                                                        chkAddressContact.Checked = True
+                                                                        DialogSteps.Filter(Grid(oForm), "COMPANY", "ac")
+                                                                        Application.DoEvents()
+                                                                        asListed.Add(DialogSteps.Rows(Grid(oForm)).Count.ToString())
+                                                                        DialogSteps.Filter(Grid(oForm), "COMPANY", "acm")
+                                                                        asListed.AddRange(DialogSteps.Rows(Grid(oForm)))
+                                                                        DialogSteps.Tick(Grid(oForm), "CON2")
+                                                                        chkAddressContact.Checked = False ' the choice is kept for the next pick
+                                                                    End Sub)
+        Assert.Equal(New String() {"0", "CON1", "CON2"}, asListed.ToArray())
+        Assert.Equal(New String() {mdlGlobal.LoadString("ADDRESSLOOKUPERROR").Replace("%1", "Company")}, oSteps.Messages.ToArray())
+        Assert.Equal(New Object() {"CON2|ADR1"}, oPick.Selection.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub WithOneSelectionTickingASecondRowReplacesTheFirst()
         Dim oPick As frmSelectRelItem = PickRelatedItems("COMPANY", Sub(oForm)
                                                                         DialogSteps.Tick(Grid(oForm), "ADR1")
