@@ -97,7 +97,7 @@ namespace DocumentServerStandIn
     {
         static readonly XElement Seed = XElement.Load(Path.Combine(AppContext.BaseDirectory, "OdmaSeed.xml"));
 
-        static IEnumerable<XElement> SeedRows(string group) => Seed.Element(group)?.Elements() ?? Enumerable.Empty<XElement>();
+        static IEnumerable<XElement> SeedRows(string group) => Seed.Elements(group).Elements();
 
         static string A(XElement e, string name) => ((string)e.Attribute(name) ?? "").Trim();
 
@@ -202,9 +202,10 @@ namespace DocumentServerStandIn
         /// </summary>
         public DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm)
         {
+            if (processName == "ADDRESSCONTACTLOOKUP") return AddressContactList(fields, filter);
             var columns = (fields ?? "").Split(',').Select(f => Unprefixed(f.Trim())).Where(f => f.Length > 0);
             var rows = Records().Where(r => Meets(r, filter ?? "")).ToList();
-            var ds = Table("ITEMS", Enumerable.Empty<XElement>(), new[] { "ITEM_KEY" }.Concat(columns).Distinct().ToArray());
+            var ds = Table("ITEM", Enumerable.Empty<XElement>(), new[] { "ITEM_KEY" }.Concat(columns).Distinct().ToArray());
             foreach (var r in rows)
                 ds.Tables[0].Rows.Add(ds.Tables[0].Columns.Cast<DataColumn>().Select(c => (object)F(r, c.ColumnName)).ToArray());
             return ds;
@@ -410,11 +411,11 @@ namespace DocumentServerStandIn
 
         public string GetAuthor(string itemKey) => Item(itemKey).Author;
 
-        /// <summary>The file name of the item's PDF rendition: none, the store keeps no renditions.</summary>
+        /// <summary>The file name of the item's PDF rendition: its own name when the stored file is a PDF, else "".</summary>
         public string GetPDFFileName(string itemKey)
         {
-            Item(itemKey); // faults for an unknown item
-            return "";
+            var m = Item(itemKey); // faults for an unknown item
+            return Same(m.Extension, ".pdf") ? Path.ChangeExtension(m.FileName, ".pdf") : "";
         }
     }
 
