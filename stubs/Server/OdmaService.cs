@@ -281,10 +281,19 @@ namespace DocumentServerStandIn
             return op switch { "=" => c == 0, "<>" => c != 0, ">" => c > 0, "<" => c < 0, ">=" => c >= 0, _ => c <= 0 };
         }
 
-        /// <summary>The files (BLOB items) of a document, as &lt;ITEMS&gt;&lt;ITEM&gt; with their fields.</summary>
+        /// <summary>
+        /// The files (BLOB items) of a document, as &lt;ITEMS&gt;&lt;ITEM&gt; with their fields, FILENAME
+        /// (the stored file name) and SUBJECT2 (the stored file name where the client gave none).
+        /// </summary>
         public string GetBlobItems(string documentKey, string processName) =>
-            new XElement("ITEMS", Records().Where(r => F(r, "IT_PARENT_KEY") == documentKey && Same(F(r, "ITEMTYPE_KEY"), "BLOB")))
-                .ToString(SaveOptions.DisableFormatting);
+            new XElement("ITEMS", Records().Where(r => F(r, "IT_PARENT_KEY") == documentKey && Same(F(r, "ITEMTYPE_KEY"), "BLOB")).Select(r =>
+            {
+                var row = new XElement(r);
+                string file = store.Find(F(r, "ITEM_KEY"))?.FileName ?? "";
+                row.SetElementValue("FILENAME", file);
+                if (F(r, "SUBJECT2").Length == 0) row.SetElementValue("SUBJECT2", file);
+                return row;
+            })).ToString(SaveOptions.DisableFormatting);
 
         // ---- items the dialogs register ----
 

@@ -99,6 +99,31 @@ Friend Class Outlook
                End Sub
     End Function
 
+    ''' <summary>Picks the document of the book with that subject in the open wizard's document list.</summary>
+    Public Shared Function PickDocument(ByVal sBook As String, ByVal sSubject As String) As Action(Of Form)
+        Return Sub(oForm)
+                   Dim sItems As String = IO.Path.Combine(Environment.GetEnvironmentVariable("JOINNOW_STORE"), "items")
+                   Dim sKey As String = IO.Directory.GetFiles(sItems, "*.xml").Select(Function(f) XElement.Load(f)) _
+                       .Single(Function(d) d.Element("PARENTKEY").Value = sBook AndAlso d.Element("SUBJECT").Value = sSubject).Element("ITEMKEY").Value
+                   Dim oList As FenbeTra.SelectRelItemControl = oForm.Controls.Find("oSelectRelItem", True).Single()
+                   oList.Selection.Add(sKey)
+                   oList.UpdateSelectedItems(sKey, True)
+               End Sub
+    End Function
+
+    ''' <summary>Picks the file of the open wizard's file picker, as the user clicks its row.</summary>
+    Public Shared Sub PickFile(ByVal oForm As Form)
+        Dim oRows As New List(Of FenbeTra.RowPicker)
+        Dim oFind As Action(Of Control) = Sub(oParent)
+                                               oRows.AddRange(oParent.Controls.OfType(Of FenbeTra.RowPicker)())
+                                               For Each oChild As Control In oParent.Controls
+                                                   oFind(oChild)
+                                               Next
+                                           End Sub
+        oFind(oForm)
+        oRows.Single().Selected = True
+    End Sub
+
     ''' <summary>The file stored with each new document of the book that has this subject.</summary>
     Public Shared Function FiledText(ByVal sBook As String, ByVal sSubject As String) As String()
         Dim sItems As String = IO.Path.Combine(Environment.GetEnvironmentVariable("JOINNOW_STORE"), "items")

@@ -18,16 +18,34 @@ Public Class OutlookAddInTests
     End Sub
 
     <Fact>
-    Public Sub AttachOpensTheDocumentPickerForTheOpenMail()
+    Public Sub AttachAttachesTheStoredDocumentPickedInTheOpenWizardUnderItsName()
         Dim oOutlook As New Outlook()
+        Dim oExplorer As OL.Explorer = oOutlook.Application.ActiveExplorer()
+        Dim sSubject As String = "Offer " & Guid.NewGuid().ToString("N")
+        Dim oFiled As OL.MailItem = oOutlook.NewMail(sSubject, "client@example.org")
+        oFiled.Move(oExplorer.CurrentFolder)
+        oExplorer.AddToSelection(oFiled)
+        Outlook.Click(oExplorer.CommandBars("Dorneno").Controls("Save with JOIN Now"),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmLogin", AddressOf Outlook.LogOn),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSaveFile", Outlook.PickBook("Reports")),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")))
         Dim oMail As OL.MailItem = oOutlook.NewMail("Offer", "client@example.org")
         oMail.Display()
 
         Dim lstSeen As List(Of String) = Outlook.Click(oOutlook.Application.ActiveInspector().CommandBars("Standard").Controls("Attach"),
-            ("frmSelectFile", Sub(f) Outlook.Press(f, "btnCancel")))
+            ("frmSelectFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSelectFile", Outlook.PickBook("Reports")),
+            ("frmSelectFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSelectFile", Outlook.PickDocument("REPORTS", sSubject)),
+            ("frmSelectFile", Sub(f) Outlook.Press(f, "btnNext")),
+            ("frmSelectFile", AddressOf Outlook.PickFile),
+            ("frmSelectFile", Sub(f) Outlook.Press(f, "btnNext")))
 
         Assert.Equal({"frmSelectFile"}, lstSeen)
-        Assert.Equal(0, oMail.Attachments.Count)
+        Assert.Equal(sSubject & ".MSG", oMail.Attachments(1).DisplayName)
     End Sub
 
     <Fact>
