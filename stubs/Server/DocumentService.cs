@@ -181,7 +181,7 @@ namespace DocumentServerStandIn
             catch (InvalidOperationException ex) { throw Fault(ex.Message); }
         }
 
-        public string GetExtension(string itemKey) => Item(itemKey).Extension;
+        public string GetExtension(string itemKey) => TemplateFile(itemKey) != null ? ".dorneno" : Item(itemKey).Extension;
 
         public bool SetExtension(string itemKey, string newExtension) =>
             store.Update(itemKey, m => { m.Extension = newExtension ?? ""; return true; });
@@ -239,6 +239,7 @@ namespace DocumentServerStandIn
 
         public string DownloadBlob(string itemKey, ref long fileSize)
         {
+            if (TemplateFile(itemKey) is string template) return Download(template, ref fileSize);
             if (!store.IsStored(itemKey) || !File.Exists(store.BinPath(itemKey))) throw Fault("no stored document '" + itemKey + "'");
             fileSize = store.Size(itemKey);
             string token = Store.NewToken();

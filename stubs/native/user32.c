@@ -4,7 +4,8 @@
  * calls. Windows here are X windows: the X display the program runs on is asked through libX11,
  * loaded at run time. X windows have no Windows class name: the class of the window in front is the
  * one the host program in front names in the environment variable FOREGROUND_WINDOW_CLASS (Excel's
- * main window is "XLMAIN"); GetClassName copies it, or gives 0 when none is named. */
+ * main window is "XLMAIN"); GetClassName copies it, or gives 0 when none is named; GetClassNameW,
+ * which callers declared with CharSet.Unicode get, copies it as UTF-16. */
 #include <stddef.h>
 #include <stdlib.h>
 #include <string.h>
@@ -47,5 +48,14 @@ int GetClassName(void *hWnd, char *lpClassName, int nMaxCount)
     if (len > nMaxCount - 1) len = nMaxCount - 1;
     memcpy(lpClassName, cls, len);
     lpClassName[len] = 0;
+    return len;
+}
+
+int GetClassNameW(void *hWnd, unsigned short *lpClassName, int nMaxCount)
+{
+    char cls[256];
+    int i, len = GetClassName(hWnd, cls, nMaxCount < 256 ? nMaxCount : 256);
+    for (i = 0; i < len; i++) lpClassName[i] = (unsigned char)cls[i];
+    if (nMaxCount > 0 && lpClassName) lpClassName[len] = 0;
     return len;
 }

@@ -107,6 +107,29 @@ Public Class OdmaJobsTests
     End Sub
 
     <Fact>
+    Public Sub SaveAsInWordMergesTheNewDocumentWithTheChosenTemplate()
+        Directory.CreateDirectory(Path.Combine(OdmaUser.Store, "templates"))
+        File.WriteAllText(Path.Combine(OdmaUser.Store, "templates", "Memo.dot"), "Memo " & ChrW(171) & "SUBJECT1" & ChrW(187) & " for " & ChrW(171) & "TEXT4" & ChrW(187))
+        System.Environment.SetEnvironmentVariable("windir", Path.GetDirectoryName(Me.GetType().Assembly.Location))
+        System.Environment.SetEnvironmentVariable("FOREGROUND_WINDOW_CLASS", "OpusApp")
+        Try
+            LogIn()
+            mdlGlobal.CurrentEnvironment.MergeDoc = "1"
+            Dim iReturn As Integer
+            Dim oUser As OdmaUser = New OdmaUser().SavesNewDocument("REPORTS", "SUBJECT1", "Budget", "TEXT4", "Sales").MergesWith("MEMO.DOT")
+            Dim sBin As String = Path.Combine("items", mdlGlobal.Odma2Dorneno(m_oOdma.SaveAs(iReturn, "", ".doc", 0)) & ".bin")
+            Assert.True(oUser.Done)
+            For i As Integer = 1 To 50
+                If File.Exists(Path.Combine(OdmaUser.Store, sBin)) Then Exit For
+                Threading.Thread.Sleep(200)
+            Next
+            Assert.Equal("Memo Budget for Sales", Stored(sBin))
+        Finally
+            System.Environment.SetEnvironmentVariable("FOREGROUND_WINDOW_CLASS", Nothing)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AMandatoryFieldLeftEmptyStopsTheWizard()
         LogIn()
         Dim iReturn As Integer

@@ -84,6 +84,15 @@ Friend Class OdmaUser
                                    End Sub)
     End Function
 
+    ''' <summary>The save wizard's template step: merge with the template of that file name.</summary>
+    Public Function MergesWith(ByVal sTemplate As String) As OdmaUser
+        Return Upon("frmSaveFile", Sub(oForm)
+                                       CType(Find(oForm, "rdbMerge"), RadioButton).Checked = True
+                                       CType(Find(oForm, "cmbTemplates"), ComboBox).SelectedValue = sTemplate
+                                       PressNext(oForm)
+                                   End Sub)
+    End Function
+
     ''' <summary>The save wizard: a file of the existing document with that key, in the book.</summary>
     Public Function SavesFileOfDocument(ByVal sBookKey As String, ByVal sDocumentKey As String) As OdmaUser
         Upon("frmSaveFile", AddressOf PressNext) ' intro
