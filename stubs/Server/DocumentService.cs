@@ -278,6 +278,7 @@ namespace DocumentServerStandIn
             });
         }
 
-        public string FileLockedBy(string blobKey) => store.Find(blobKey)?.LockedBy ?? "";
+        /// <summary>"USER|COMPUTER" of the lock, empty when there is none; every client of the stand-in runs on this machine.</summary>
+        public string FileLockedBy(string blobKey) => store.Find(blobKey) is ItemMeta m && m.LockedBy.Length > 0 ? m.LockedBy + "|" + Environment.MachineName : "";
     }
 }

@@ -167,6 +167,25 @@ Public Class OdmaJobsTests
     End Sub
 
     <Fact>
+    Public Sub AnotherUsersOpenOfALockedDocumentIsToldItIsLocked()
+        Dim sId As String = SaveNewDocument("locked", "SUBJECT1", "Locked by anna")
+        Dim iReturn As Integer
+        Call New OdmaUser().Answer(DialogResult.No) ' no check-out
+        m_oOdma.OpenDoc(iReturn, 0, sId, 0)
+        Assert.Equal(0, iReturn)
+        DornenoOdmaClass.User = Nothing
+        Try
+            Dim oUser As OdmaUser = New OdmaUser().LogsIn("piet", "welcome2").Answer(DialogResult.Cancel)
+            m_oOdma.DoLogin(0)
+            Assert.Equal("", m_oOdma.OpenDoc(iReturn, 0, sId, 0))
+            Assert.Equal(1, iReturn)
+            Assert.Contains(System.Environment.MachineName, Assert.Single(oUser.Messages))
+        Finally
+            DornenoOdmaClass.User = Nothing
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SelectDocPicksTheDocumentInTheOpenWizard()
         Dim sId As String = SaveNewDocument("picked", "SUBJECT1", "Pick me")
         Dim sKey As String = mdlGlobal.Odma2Dorneno(sId)

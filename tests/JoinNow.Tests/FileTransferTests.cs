@@ -44,7 +44,7 @@ namespace JoinNow.Tests
 
                 JoinNowFileTransfer oLock = Transfer(sKey);
                 Assert.True(oLock.LockFile());
-                Assert.Equal(Common.CurrentUser, oLock.LockedBy);
+                Assert.Equal(Common.CurrentUser + "|" + Environment.MachineName, oLock.LockedBy);
                 Assert.True(oLock.UnlockFile());
                 Assert.Equal(string.Empty, oLock.LockedBy);
             }
