@@ -107,6 +107,29 @@ Public Class OdmaJobsTests
     End Sub
 
     <Fact>
+    Public Sub SaveAsInWordMergesTheNewDocumentWithTheChosenTemplate()
+        Directory.CreateDirectory(Path.Combine(OdmaUser.Store, "templates"))
+        File.WriteAllText(Path.Combine(OdmaUser.Store, "templates", "Memo.dot"), "Memo " & ChrW(171) & "SUBJECT1" & ChrW(187) & " for " & ChrW(171) & "TEXT4" & ChrW(187))
+        System.Environment.SetEnvironmentVariable("windir", Path.GetDirectoryName(Me.GetType().Assembly.Location))
+        System.Environment.SetEnvironmentVariable("FOREGROUND_WINDOW_CLASS", "OpusApp")
+        Try
+            LogIn()
+            mdlGlobal.CurrentEnvironment.MergeDoc = "1"
+            Dim iReturn As Integer
+            Dim oUser As OdmaUser = New OdmaUser().SavesNewDocument("REPORTS", "SUBJECT1", "Budget", "TEXT4", "Sales").MergesWith("MEMO.DOT")
+            Dim sBin As String = Path.Combine("items", mdlGlobal.Odma2Dorneno(m_oOdma.SaveAs(iReturn, "", ".doc", 0)) & ".bin")
+            Assert.True(oUser.Done)
+            For i As Integer = 1 To 50
+                If File.Exists(Path.Combine(OdmaUser.Store, sBin)) Then Exit For
+                Threading.Thread.Sleep(200)
+            Next
+            Assert.Equal("Memo Budget for Sales", Stored(sBin))
+        Finally
+            System.Environment.SetEnvironmentVariable("FOREGROUND_WINDOW_CLASS", Nothing)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AMandatoryFieldLeftEmptyStopsTheWizard()
         LogIn()
         Dim iReturn As Integer
@@ -141,6 +164,25 @@ Public Class OdmaJobsTests
         Assert.Equal("", LockedBy(sKey))
         Assert.Equal("", CheckedOutBy(sKey))
         Assert.Equal(New String() {mdlGlobal.LoadString("checkoutMRU"), mdlGlobal.LoadString("AskCheckIn")}, oUser.Messages.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AnotherUsersOpenOfALockedDocumentIsToldItIsLocked()
+        Dim sId As String = SaveNewDocument("locked", "SUBJECT1", "Locked by anna")
+        Dim iReturn As Integer
+        Call New OdmaUser().Answer(DialogResult.No) ' no check-out
+        m_oOdma.OpenDoc(iReturn, 0, sId, 0)
+        Assert.Equal(0, iReturn)
+        DornenoOdmaClass.User = Nothing
+        Try
+            Dim oUser As OdmaUser = New OdmaUser().LogsIn("piet", "welcome2").Answer(DialogResult.Cancel)
+            m_oOdma.DoLogin(0)
+            Assert.Equal("", m_oOdma.OpenDoc(iReturn, 0, sId, 0))
+            Assert.Equal(1, iReturn)
+            Assert.Contains(System.Environment.MachineName, Assert.Single(oUser.Messages))
+        Finally
+            DornenoOdmaClass.User = Nothing
+        End Try
     End Sub
 
     <Fact>
