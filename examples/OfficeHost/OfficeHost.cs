@@ -81,6 +81,13 @@ static class OfficeHost
                 break;
             default:
                 oApp = new PowerPoint.Application { Version = "16.0" };
+                // The system's ODMA manager hands an ODMA name to the document system, which
+                // downloads the document and gives its local file.
+                PowerPoint.Presentations.OdmaManager = sOdmaName =>
+                {
+                    JoinNowFileTransfer oTransfer = new JoinNowFileTransfer(sOdmaName, true, Common.CurrentUser, Common.ActiveEnvironment);
+                    return oTransfer.DownloadFile() == (int)Common.ODMA_Download.ODMA_DOWNLD_OK ? oTransfer.FilePath : sOdmaName;
+                };
                 if (sFile != null) oApp.Presentations.Open(sFile, MsoTriState.msoFalse, MsoTriState.msoFalse, MsoTriState.msoTrue);
                 break;
         }

@@ -1,5 +1,6 @@
 // Stand-in for the Office object model (no host program): Microsoft.Office.Interop.PowerPoint.
 // A presentation opened from a file holds that file's bytes and writes them when it is saved.
+using System;
 using System.IO;
 using Microsoft.Office.Core;
 
@@ -45,11 +46,22 @@ namespace Microsoft.Office.Interop.PowerPoint
         }
 
         /// <summary>
-        /// Reads the file (when there is one under that name) and makes it the active presentation.
-        /// The flags are accepted but not acted on: there is no window and no file lock.
+        /// The host system's ODMA manager: turns an ODMA document name ("::ODMA\...") into the local
+        /// file of that document, as the document system that provides it gives it; set by the host.
+        /// </summary>
+        public static Func<string, string> OdmaManager { get; set; }
+
+        /// <summary>
+        /// Reads the file (when there is one under that name; an ODMA name through the ODMA manager)
+        /// and makes it the active presentation. The flags are accepted but not acted on: there is no
+        /// window and no file lock.
         /// </summary>
         public Presentation Open(string FileName, MsoTriState ReadOnly, MsoTriState Untitled, MsoTriState WithWindow)
         {
+            if (OdmaManager != null && FileName.StartsWith("::ODMA\\", StringComparison.OrdinalIgnoreCase))
+            {
+                FileName = OdmaManager(FileName);
+            }
             Presentation oPresentation = new Presentation(FileName);
             if (File.Exists(FileName))
             {
