@@ -13,14 +13,10 @@ Public Class OdmaDialogsTests
     Private ReadOnly m_oOdma As DornenoOdmaClass
 
     Public Sub New()
-        Assert.NotNull(DialogSteps.Store) ' the settings before the first environment is read
+        Assert.NotNull(OdmaUser.Store) ' the settings before the first environment is read
         m_oOdma = New DornenoOdmaClass
         If DornenoOdmaClass.User Is Nothing Then
-            Dim oSteps As DialogSteps = New DialogSteps().Upon("frmLogin", Sub(oForm)
-                                                                              DialogSteps.Find(oForm, "cmbUserName").Text = "anna"
-                                                                              DialogSteps.Find(oForm, "txtPassWord").Text = "welcome1"
-                                                                              DialogSteps.Click(oForm, "btnLogin")
-                                                                          End Sub)
+            Dim oSteps As OdmaUser = New OdmaUser().LogsIn("anna", "welcome1")
             m_oOdma.DoLogin(0)
             Assert.True(oSteps.Done)
         End If
@@ -33,45 +29,45 @@ Public Class OdmaDialogsTests
     End Property
 
     Private Shared Function Grid(ByVal oForm As Control) As Object
-        Return DialogSteps.Find(oForm, "dgrRelItems")
+        Return OdmaUser.Find(oForm, "dgrRelItems")
     End Function
 
     ' ---- attributes ----
 
     <Fact>
     Public Sub EditAttributesShowsTheStoredValuesAndOkStoresSubjectAndVisibility()
-        DialogSteps.StoreFile("T9ATTR", "REPORTS", "Budget.docx", "Budget 2027", False)
+        OdmaUser.StoreFile("T9ATTR", "REPORTS", "Budget.docx", "Budget 2027", False)
         Dim asShown As New List(Of String)
-        Dim oSteps As DialogSteps = New DialogSteps().Upon("frmFileAttributes", Sub(oForm)
+        Dim oSteps As OdmaUser = New OdmaUser().Upon("frmFileAttributes", Sub(oForm)
                                                                                    For Each sName As String In New String() {"txtSubject", "txtAuthor", "txtBlobDate", "txtItem"}
-                                                                                       asShown.Add(DialogSteps.Find(oForm, sName).Text)
+                                                                                       asShown.Add(OdmaUser.Find(oForm, sName).Text)
                                                                                    Next
-                                                                                   asShown.Add(CStr(DialogSteps.Find(oForm, "lblDornenoWebLink").Tag))
-                                                                                   DialogSteps.Find(oForm, "txtSubject").Text = "Budget 2027, final"
-                                                                                   CType(DialogSteps.Find(oForm, "chkHideDocument"), CheckBox).Checked = True
-                                                                                   DialogSteps.Click(oForm, "btnOk")
+                                                                                   asShown.Add(CStr(OdmaUser.Find(oForm, "lblDornenoWebLink").Tag))
+                                                                                   OdmaUser.Find(oForm, "txtSubject").Text = "Budget 2027, final"
+                                                                                   CType(OdmaUser.Find(oForm, "chkHideDocument"), CheckBox).Checked = True
+                                                                                   OdmaUser.Click(oForm, "btnOk")
                                                                                End Sub)
         m_oOdma.EditAttributes(mdlGlobal.Dorneno2Odma("T9ATTR", "", ".docx", Nothing), 0)
         Assert.True(oSteps.Done)
-        Assert.Equal(New String() {"Budget 2027", "piet", "2026-11-02", "REPORTS", DialogSteps.ServerUrl & "/item.aspx?i=T9ATTR"}, asShown.ToArray())
-        Assert.Equal("Budget 2027, final", CStr(DialogSteps.StoredFile("T9ATTR").Element("SUBJECT")))
+        Assert.Equal(New String() {"Budget 2027", "piet", "2026-11-02", "REPORTS", OdmaUser.ServerUrl & "/item.aspx?i=T9ATTR"}, asShown.ToArray())
+        Assert.Equal("Budget 2027, final", CStr(OdmaUser.StoredFile("T9ATTR").Element("SUBJECT")))
         Assert.Equal("1", Environment.ServerObject.GetItemVisible("T9ATTR"))
     End Sub
 
     <Fact>
     Public Sub AttributesOfAReadOnlyDocumentChangeNothing()
-        DialogSteps.StoreFile("T9READ", "REPORTS", "Minutes.docx", "Minutes", True)
+        OdmaUser.StoreFile("T9READ", "REPORTS", "Minutes.docx", "Minutes", True)
         Dim bReadOnly As Boolean
-        Dim oSteps As DialogSteps = New DialogSteps().Upon("frmFileAttributes", Sub(oForm)
-                                                                                   bReadOnly = CType(DialogSteps.Find(oForm, "txtSubject"), TextBox).ReadOnly
-                                                                                   DialogSteps.Find(oForm, "txtSubject").Text = "Changed"
-                                                                                   CType(DialogSteps.Find(oForm, "chkHideDocument"), CheckBox).Checked = True
-                                                                                   DialogSteps.Click(oForm, "btnOk")
+        Dim oSteps As OdmaUser = New OdmaUser().Upon("frmFileAttributes", Sub(oForm)
+                                                                                   bReadOnly = CType(OdmaUser.Find(oForm, "txtSubject"), TextBox).ReadOnly
+                                                                                   OdmaUser.Find(oForm, "txtSubject").Text = "Changed"
+                                                                                   CType(OdmaUser.Find(oForm, "chkHideDocument"), CheckBox).Checked = True
+                                                                                   OdmaUser.Click(oForm, "btnOk")
                                                                                End Sub)
         m_oOdma.ShowAttributes(mdlGlobal.Dorneno2Odma("T9READ", "", ".docx", Nothing), 0)
         Assert.True(oSteps.Done)
         Assert.True(bReadOnly)
-        Assert.Equal("Minutes", CStr(DialogSteps.StoredFile("T9READ").Element("SUBJECT")))
+        Assert.Equal("Minutes", CStr(OdmaUser.StoredFile("T9READ").Element("SUBJECT")))
         Assert.Equal("0", Environment.ServerObject.GetItemVisible("T9READ"))
     End Sub
 
@@ -79,34 +75,34 @@ Public Class OdmaDialogsTests
 
     <Fact>
     Public Sub SelectingAPdfRenditionShowsTheLinkToItsWebPage()
-        Dim sRecords As String = Path.Combine(DialogSteps.Store, "records")
+        Dim sRecords As String = Path.Combine(OdmaUser.Store, "records")
         Directory.CreateDirectory(sRecords)
         File.WriteAllText(Path.Combine(sRecords, "T9PDFDOC.xml"), "<ITEM><ITEM_KEY>T9PDFDOC</ITEM_KEY><IT_PARENT_KEY>MAILS</IT_PARENT_KEY>" &
                           "<ITEMTYPE_KEY>DOCUMENT</ITEMTYPE_KEY><SUBJECT1>Signed contract</SUBJECT1></ITEM>")
         File.WriteAllText(Path.Combine(sRecords, "T9PDF.xml"), "<ITEM><ITEM_KEY>T9PDF</ITEM_KEY><IT_PARENT_KEY>T9PDFDOC</IT_PARENT_KEY>" &
                           "<ITEMTYPE_KEY>BLOB</ITEMTYPE_KEY><SUBJECT2>contract</SUBJECT2></ITEM>")
-        DialogSteps.StoreFile("T9PDF", "T9PDFDOC", "contract.pdf", "Signed contract", True)
+        OdmaUser.StoreFile("T9PDF", "T9PDFDOC", "contract.pdf", "Signed contract", True)
         Dim sUrl As String = Nothing
-        Dim oNext As Action(Of Form) = Sub(oForm) DialogSteps.Click(oForm, "btnNext")
-        Dim oSteps As DialogSteps = New DialogSteps().Upon("frmSelectFile", oNext).Upon("frmSelectFile", Sub(oForm)
-                                                                                                         Dim tvBooks As TreeView = CType(DialogSteps.Find(oForm, "tvBooks"), TreeView)
+        Dim oNext As Action(Of Form) = Sub(oForm) OdmaUser.Click(oForm, "btnNext")
+        Dim oSteps As OdmaUser = New OdmaUser().Upon("frmSelectFile", oNext).Upon("frmSelectFile", Sub(oForm)
+                                                                                                         Dim tvBooks As TreeView = CType(OdmaUser.Find(oForm, "tvBooks"), TreeView)
                                                                                                          For Each oNode As TreeNode In tvBooks.Nodes
                                                                                                              If CStr(oNode.Tag) = "MAILS" Then tvBooks.SelectedNode = oNode
                                                                                                          Next
                                                                                                          oNext(oForm)
                                                                                                      End Sub) _
             .Upon("frmSelectFile", Sub(oForm)
-                                       DialogSteps.Tick(Grid(oForm), "T9PDFDOC")
+                                       RelItemGrid.Tick(Grid(oForm), "T9PDFDOC")
                                        oNext(oForm)
                                    End Sub) _
             .Upon("LinkMessageBox", Sub(oForm)
                                         sUrl = CType(oForm, LinkMessageBox).WebURL
-                                        DialogSteps.Click(oForm, "btn_ok")
+                                        OdmaUser.Click(oForm, "btn_ok")
                                     End Sub)
         Dim iReturn As Integer
         Dim sId As String = m_oOdma.SelectDoc(iReturn, 0, 0)
         Assert.True(oSteps.Done)
-        Assert.Equal(DialogSteps.ServerUrl & "/item.aspx?i=T9PDF", sUrl)
+        Assert.Equal(OdmaUser.ServerUrl & "/item.aspx?i=T9PDF", sUrl)
         Assert.Equal(2, iReturn)
         Assert.Equal("T9PDF", mdlGlobal.Odma2Dorneno(sId))
     End Sub
@@ -116,9 +112,9 @@ Public Class OdmaDialogsTests
     ''' <summary>The related-item pick as a form field's button opens it; ACT works on it, then OK.</summary>
     Private Function PickRelatedItems(ByVal sField As String, ByVal oAct As Action(Of Form), Optional ByVal bMaxOne As Boolean = False) As frmSelectRelItem
         Dim oPick As New frmSelectRelItem With {.Server = Environment.ServerObject, .User = Environment.User, .Field = sField, .MaxOneSelection = bMaxOne}
-        Dim oSteps As DialogSteps = New DialogSteps().Upon("frmSelectRelItem", Sub(oForm)
+        Dim oSteps As OdmaUser = New OdmaUser().Upon("frmSelectRelItem", Sub(oForm)
                                                                                   oAct(oForm)
-                                                                                  DialogSteps.Click(oForm, "btnOK")
+                                                                                  OdmaUser.Click(oForm, "btnOK")
                                                                               End Sub)
         Assert.Equal(DialogResult.OK, oPick.ShowDialog())
         Assert.True(oSteps.Done)
@@ -130,12 +126,12 @@ Public Class OdmaDialogsTests
         Dim asListed As New List(Of String)
         Dim sLinked As String = Nothing
         Dim oPick As frmSelectRelItem = PickRelatedItems("COMPANY", Sub(oForm)
-                                                                        asListed.AddRange(DialogSteps.Rows(Grid(oForm)))
-                                                                        DialogSteps.Filter(Grid(oForm), "COMPANY", "bak")
+                                                                        asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
+                                                                        RelItemGrid.Filter(Grid(oForm), "COMPANY", "bak")
                                                                         asListed.Add("|")
-                                                                        asListed.AddRange(DialogSteps.Rows(Grid(oForm)))
-                                                                        DialogSteps.Tick(Grid(oForm), "ADR2")
-                                                                        sLinked = DialogSteps.Find(oForm, "lblSelected").Text
+                                                                        asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
+                                                                        RelItemGrid.Tick(Grid(oForm), "ADR2")
+                                                                        sLinked = OdmaUser.Find(oForm, "lblSelected").Text
                                                                     End Sub)
         Assert.Equal(New String() {"ADR1", "ADR2", "|", "ADR2"}, asListed.ToArray())
         Assert.Equal("RELATIONS", oPick.SelectedBookKey)
@@ -146,17 +142,17 @@ Public Class OdmaDialogsTests
     <Fact>
     Public Sub ALargeBookListsNothingUntilAFilterOfThreeCharactersAndAnEmptyResultIsNoError()
         Dim asListed As New List(Of String)
-        Dim oSteps As New DialogSteps
+        Dim oSteps As New OdmaUser
         oSteps.Answer(DialogResult.OK)
         Dim oPick As frmSelectRelItem = PickRelatedItems("TEXT2", Sub(oForm)
-                                                                      asListed.Add(DialogSteps.Rows(Grid(oForm)).Count.ToString())
-                                                                      DialogSteps.Filter(Grid(oForm), "SUBJECT1", "ha")
+                                                                      asListed.Add(RelItemGrid.Rows(Grid(oForm)).Count.ToString())
+                                                                      RelItemGrid.Filter(Grid(oForm), "SUBJECT1", "ha")
                                                                       Application.DoEvents()
-                                                                      asListed.Add(DialogSteps.Rows(Grid(oForm)).Count.ToString())
-                                                                      DialogSteps.Filter(Grid(oForm), "SUBJECT1", "zzz")
-                                                                      asListed.Add(DialogSteps.Rows(Grid(oForm)).Count.ToString())
-                                                                      DialogSteps.Filter(Grid(oForm), "SUBJECT1", "harb")
-                                                                      asListed.AddRange(DialogSteps.Rows(Grid(oForm)))
+                                                                      asListed.Add(RelItemGrid.Rows(Grid(oForm)).Count.ToString())
+                                                                      RelItemGrid.Filter(Grid(oForm), "SUBJECT1", "zzz")
+                                                                      asListed.Add(RelItemGrid.Rows(Grid(oForm)).Count.ToString())
+                                                                      RelItemGrid.Filter(Grid(oForm), "SUBJECT1", "harb")
+                                                                      asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
                                                                   End Sub)
         Assert.Equal(New String() {"0", "0", "0", "FLD1"}, asListed.ToArray())
         Assert.Equal(New String() {mdlGlobal.LoadString("FilterTooShort")}, oSteps.Messages.ToArray())
@@ -166,17 +162,17 @@ Public Class OdmaDialogsTests
     <Fact>
     Public Sub AddressesAndContactsListTheContactsOfTheCompanyFilteredFromThreeCharacters()
         Dim asListed As New List(Of String)
-        Dim oSteps As New DialogSteps
+        Dim oSteps As New OdmaUser
         oSteps.Answer(DialogResult.OK)
         Dim oPick As frmSelectRelItem = PickRelatedItems("COMPANY", Sub(oForm)
-                                                                        Dim chkAddressContact As CheckBox = CType(DialogSteps.Find(oForm, "chkAddressContact"), CheckBox)
+                                                                        Dim chkAddressContact As CheckBox = CType(OdmaUser.Find(oForm, "chkAddressContact"), CheckBox)
                                                                         chkAddressContact.Checked = True
-                                                                        DialogSteps.Filter(Grid(oForm), "COMPANY", "ac")
+                                                                        RelItemGrid.Filter(Grid(oForm), "COMPANY", "ac")
                                                                         Application.DoEvents()
-                                                                        asListed.Add(DialogSteps.Rows(Grid(oForm)).Count.ToString())
-                                                                        DialogSteps.Filter(Grid(oForm), "COMPANY", "acm")
-                                                                        asListed.AddRange(DialogSteps.Rows(Grid(oForm)))
-                                                                        DialogSteps.Tick(Grid(oForm), "CON2")
+                                                                        asListed.Add(RelItemGrid.Rows(Grid(oForm)).Count.ToString())
+                                                                        RelItemGrid.Filter(Grid(oForm), "COMPANY", "acm")
+                                                                        asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
+                                                                        RelItemGrid.Tick(Grid(oForm), "CON2")
                                                                         chkAddressContact.Checked = False ' the choice is kept for the next pick
                                                                     End Sub)
         Assert.Equal(New String() {"0", "CON1", "CON2"}, asListed.ToArray())
@@ -187,8 +183,8 @@ Public Class OdmaDialogsTests
     <Fact>
     Public Sub WithOneSelectionTickingASecondRowReplacesTheFirst()
         Dim oPick As frmSelectRelItem = PickRelatedItems("COMPANY", Sub(oForm)
-                                                                        DialogSteps.Tick(Grid(oForm), "ADR1")
-                                                                        DialogSteps.Tick(Grid(oForm), "ADR2")
+                                                                        RelItemGrid.Tick(Grid(oForm), "ADR1")
+                                                                        RelItemGrid.Tick(Grid(oForm), "ADR2")
                                                                     End Sub, True)
         Assert.Equal(New Object() {"ADR2"}, oPick.Selection.ToArray())
     End Sub
@@ -199,13 +195,13 @@ Public Class OdmaDialogsTests
         Dim oSearch As New frmSelectRelItem With {.MaxOneSelection = True, .Server = Environment.ServerObject}
         oSearch.Text = mdlGlobal.LoadString("SELECT_SUB_LEVEL")
         oSearch.HierarchicalRootBookToSearch = "ORG"
-        Dim oSteps As DialogSteps = New DialogSteps().Upon("frmSelectRelItem", Sub(oForm)
-                                                                                  asListed.AddRange(DialogSteps.Rows(Grid(oForm)))
-                                                                                  DialogSteps.Filter(Grid(oForm), "BOOKNAME", "north")
+        Dim oSteps As OdmaUser = New OdmaUser().Upon("frmSelectRelItem", Sub(oForm)
+                                                                                  asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
+                                                                                  RelItemGrid.Filter(Grid(oForm), "BOOKNAME", "north")
                                                                                   asListed.Add("|")
-                                                                                  asListed.AddRange(DialogSteps.Rows(Grid(oForm)))
-                                                                                  DialogSteps.Tick(Grid(oForm), "ORG_SALES_NORTH")
-                                                                                  DialogSteps.Click(oForm, "btnOK")
+                                                                                  asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
+                                                                                  RelItemGrid.Tick(Grid(oForm), "ORG_SALES_NORTH")
+                                                                                  OdmaUser.Click(oForm, "btnOK")
                                                                               End Sub)
         Assert.Equal(DialogResult.OK, oSearch.ShowDialog())
         Assert.True(oSteps.Done)
@@ -216,10 +212,10 @@ Public Class OdmaDialogsTests
     ' ---- the save wizard's metadata form: e-mail picks and the postcode lookup ----
 
     ''' <summary>Save as into the Mails book up to its form (the steps go on from there).</summary>
-    Private Sub SaveAsUpToTheForm(ByVal oSteps As DialogSteps)
-        Dim oNext As Action(Of Form) = Sub(oForm) DialogSteps.Click(oForm, "btnNext")
+    Private Sub SaveAsUpToTheForm(ByVal oSteps As OdmaUser)
+        Dim oNext As Action(Of Form) = Sub(oForm) OdmaUser.Click(oForm, "btnNext")
         oSteps.Upon("frmSaveFile", oNext).Upon("frmSaveFile", oNext).Upon("frmSaveFile", Sub(oForm)
-                                                                                            Dim tvBooks As TreeView = CType(DialogSteps.Find(oForm, "tvBooks"), TreeView)
+                                                                                            Dim tvBooks As TreeView = CType(OdmaUser.Find(oForm, "tvBooks"), TreeView)
                                                                                             For Each oNode As TreeNode In tvBooks.Nodes
                                                                                                 If CStr(oNode.Tag) = "MAILS" Then tvBooks.SelectedNode = oNode
                                                                                             Next
@@ -228,28 +224,28 @@ Public Class OdmaDialogsTests
     End Sub
 
     Private Shared Function Field(ByVal oForm As Form, ByVal sField As String) As Control
-        Return DialogSteps.Find(DialogSteps.Find(oForm, "FormField" & sField), "txtField")
+        Return OdmaUser.Find(OdmaUser.Find(oForm, "FormField" & sField), "txtField")
     End Function
 
     <Fact>
     Public Sub SavingAMailOfTwoContactsOffersThemAndTheChosenOneFillsTheForm()
         Dim asOffered As New List(Of String)
         Dim asFilled As New List(Of String)
-        Dim oSteps As New DialogSteps
+        Dim oSteps As New OdmaUser
         SaveAsUpToTheForm(oSteps)
         oSteps.Upon("frmMultiSelect", Sub(oForm)
-                                          Dim oList As CheckedListBox = CType(DialogSteps.Find(oForm, "chklstItems"), CheckedListBox)
+                                          Dim oList As CheckedListBox = CType(OdmaUser.Find(oForm, "chklstItems"), CheckedListBox)
                                           For i As Integer = 0 To oList.Items.Count - 1
                                               asOffered.Add(CStr(oList.Items(i).GetType().GetProperty("Key").GetValue(oList.Items(i))))
                                               If asOffered(i) = "CON2" Then oList.SetItemChecked(i, True)
                                           Next
-                                          DialogSteps.Click(oForm, "cmdOk")
+                                          OdmaUser.Click(oForm, "cmdOk")
                                       End Sub) _
               .Upon("frmSaveFile", Sub(oForm)
                                        For Each sField As String In New String() {"COMPANY", "SURNAME", "MAILCITY"}
                                            asFilled.Add(Field(oForm, sField).Text)
                                        Next
-                                       DialogSteps.Click(oForm, "btnCancel")
+                                       OdmaUser.Click(oForm, "btnCancel")
                                    End Sub)
         Dim oMail As New Xml.XmlDocument
         oMail.LoadXml("<OutlookItem Type='Mail'><SUBJECT1>Offer</SUBJECT1><EMAIL1>info@acme.example</EMAIL1><FOLDERNAME>INBOX</FOLDERNAME></OutlookItem>")
@@ -265,18 +261,18 @@ Public Class OdmaDialogsTests
 
     <Fact>
     Public Sub PostcodeButtonFillsStreetAndCityOfThePostcodeAndNumber()
-        File.AppendAllText(Path.Combine(DialogSteps.Store, "settings.txt"), "PostCodeEnabled=1" & ControlChars.Lf)
+        File.AppendAllText(Path.Combine(OdmaUser.Store, "settings.txt"), "PostCodeEnabled=1" & ControlChars.Lf)
         Environment.ServerObject = New clsServerConn(Environment.ServerObject.ServerConn) ' asks the options anew
         Dim asFilled As New List(Of String)
-        Dim oSteps As New DialogSteps
+        Dim oSteps As New OdmaUser
         SaveAsUpToTheForm(oSteps)
         oSteps.Upon("frmSaveFile", Sub(oForm)
                                        Field(oForm, "ZIPCODE").Text = "3511 AB"
                                        Field(oForm, "MAILADDRESS").Text = "24"
-                                       DialogSteps.Click(DialogSteps.Find(oForm, "FormFieldZIPCODE"), "btnSelRelItem")
+                                       OdmaUser.Click(OdmaUser.Find(oForm, "FormFieldZIPCODE"), "btnSelRelItem")
                                        asFilled.Add(Field(oForm, "MAILADDRESS").Text)
                                        asFilled.Add(Field(oForm, "MAILCITY").Text)
-                                       DialogSteps.Click(oForm, "btnCancel")
+                                       OdmaUser.Click(oForm, "btnCancel")
                                    End Sub)
         Dim iReturn As Integer
         m_oOdma.SaveAs(iReturn, "", ".txt", 0)
@@ -310,7 +306,7 @@ Public Class OdmaDialogsTests
         Dim oPick As New frmMultiSelect
         Assert.True(oPick.SetList(RelatedNodes("<R><ADDRESS ADDRESSKEY='A1'><CONTACT CONTACTKEY='C1' CONTACTVAL='Jansen' /><CONTACT CONTACTKEY='C2' CONTACTVAL='de Wit' /></ADDRESS>" &
                                                "<ADDRESS ADDRESSKEY='A2'><CONTACT CONTACTKEY='C3' CONTACTVAL='Bakker' /><CONTACT CONTACTKEY='C1' CONTACTVAL='Jansen' /></ADDRESS></R>", "CONTACT"), "CONTACT"))
-        Dim oList As CheckedListBox = CType(DialogSteps.Find(oPick, "chklstItems"), CheckedListBox)
+        Dim oList As CheckedListBox = CType(OdmaUser.Find(oPick, "chklstItems"), CheckedListBox)
         Assert.Equal(3, oList.Items.Count) ' C1 only once
         oList.SetItemChecked(2, True)
         Assert.Equal(New Object() {"C3"}, oPick.SelectedItems("").ToArray())
@@ -349,10 +345,10 @@ Public Class OdmaDialogsTests
     End Class
 
     Private Shared Function FilterField(ByVal oForm As ControlsForm, ByVal sField As String, ByVal sText As String) As FilterFieldControl
-        For Each oField As FilterFieldControl In DialogSteps.Find(oForm.Filter, "pnlControls").Controls
+        For Each oField As FilterFieldControl In OdmaUser.Find(oForm.Filter, "pnlControls").Controls
             If oField.FieldName = sField Then
-                CType(DialogSteps.Find(oField, "chkFilter"), CheckBox).Checked = True
-                DialogSteps.Find(oField, "txtFilter").Text = sText
+                CType(OdmaUser.Find(oField, "chkFilter"), CheckBox).Checked = True
+                OdmaUser.Find(oField, "txtFilter").Text = sText
                 Return oField
             End If
         Next
@@ -378,7 +374,7 @@ Public Class OdmaDialogsTests
     Public Sub FilterControlMarksAnInvalidNumberWithItsValueAndField()
         Dim oForm As New ControlsForm("RELATIONS")
         Dim oField As FilterFieldControl = FilterField(oForm, "NUM2", "many")
-        Assert.Equal("INVALID many|" & DialogSteps.Find(oField, "chkFilter").Text, oForm.Filter.GetFilter(""))
+        Assert.Equal("INVALID many|" & OdmaUser.Find(oField, "chkFilter").Text, oForm.Filter.GetFilter(""))
         oForm.Close()
     End Sub
 End Class

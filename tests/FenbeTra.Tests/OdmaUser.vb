@@ -17,13 +17,18 @@ Friend Class OdmaUser
 
     ''' <summary>Points the client at the server stand-in that tests/run started.</summary>
     Shared Sub New()
-        Dim sUrl As String = System.Environment.GetEnvironmentVariable("JOINNOW_SERVER")
         For Each sSetting As String In New String() {"ServerLocation", "DornenoWebLocation"}
-            Interaction.SaveSetting("DornenoDirect", "Config", sSetting, sUrl)
+            Interaction.SaveSetting("DornenoDirect", "Config", sSetting, ServerUrl)
         Next
         ' No buttons of the suite in the host program, so GetDocInfo answers the author.
         Registry.CurrentUser.CreateSubKey("Software\VB and VBA Program Settings\DornenoDirect").SetValue("DornenoButtons", 0)
     End Sub
+
+    Public Shared ReadOnly Property ServerUrl() As String
+        Get
+            Return System.Environment.GetEnvironmentVariable("JOINNOW_SERVER")
+        End Get
+    End Property
 
     Public Shared ReadOnly Property Store() As String
         Get
@@ -131,7 +136,7 @@ Friend Class OdmaUser
     End Function
 
     Private Shared Sub PressNext(ByVal oForm As Form)
-        CType(Find(oForm, "btnNext"), Button).PerformClick()
+        Click(oForm, "btnNext")
     End Sub
 
     Public ReadOnly Property Done() As Boolean
@@ -155,9 +160,13 @@ Friend Class OdmaUser
         Next
     End Sub
 
-    Private Shared Function Find(ByVal oParent As Control, ByVal sName As String) As Control
+    Public Shared Function Find(ByVal oParent As Control, ByVal sName As String) As Control
         Return oParent.Controls.Find(sName, True)(0)
     End Function
+
+    Public Shared Sub Click(ByVal oParent As Control, ByVal sButton As String)
+        CType(Find(oParent, sButton), Button).PerformClick()
+    End Sub
 
     Private Shared Iterator Function Controls(Of T As Control)(ByVal oParent As Control) As IEnumerable(Of T)
         For Each oChild As Control In oParent.Controls
@@ -171,5 +180,21 @@ Friend Class OdmaUser
     ''' <summary>The fields of a registered item as the store keeps them (records/KEY.xml).</summary>
     Public Shared Function Record(ByVal sItemKey As String) As Xml.Linq.XElement
         Return Xml.Linq.XElement.Load(Path.Combine(Store, "records", sItemKey & ".xml"))
+    End Function
+
+    ''' <summary>A stored file of a document, as the store keeps it (items/KEY.xml and KEY.bin).</summary>
+    Public Shared Sub StoreFile(ByVal sKey As String, ByVal sParent As String, ByVal sFileName As String, ByVal sSubject As String, ByVal bReadOnly As Boolean)
+        Dim oItem As New Xml.Linq.XElement("ITEM",
+            New Xml.Linq.XElement("ITEMKEY", sKey), New Xml.Linq.XElement("PARENTKEY", sParent),
+            New Xml.Linq.XElement("FILENAME", sFileName), New Xml.Linq.XElement("EXTENSION", Path.GetExtension(sFileName)),
+            New Xml.Linq.XElement("SUBJECT", sSubject), New Xml.Linq.XElement("AUTHOR", "piet"), New Xml.Linq.XElement("DATE", "2026-11-02"),
+            New Xml.Linq.XElement("READONLY", If(bReadOnly, "1", "0")))
+        Directory.CreateDirectory(Path.Combine(Store, "items"))
+        oItem.Save(Path.Combine(Store, "items", sKey & ".xml"))
+        File.WriteAllText(Path.Combine(Store, "items", sKey & ".bin"), sSubject)
+    End Sub
+
+    Public Shared Function StoredFile(ByVal sKey As String) As Xml.Linq.XElement
+        Return Xml.Linq.XElement.Load(Path.Combine(Store, "items", sKey & ".xml"))
     End Function
 End Class
