@@ -12,11 +12,15 @@ namespace JoinNow.Tests
         public static readonly string Url = System.Environment.GetEnvironmentVariable("JOINNOW_SERVER");
         public static readonly string Store = System.Environment.GetEnvironmentVariable("JOINNOW_STORE");
 
-        /// <summary>Points the client's environment at the stand-in, as the README's settings command does.</summary>
+        /// <summary>
+        /// Points the client's environment at the stand-in, as the README's settings command does, and
+        /// gives its user a language (Mono without a locale has none).
+        /// </summary>
         static DocumentServer()
         {
             Interaction.SaveSetting("DornenoDirect", "Config", "ServerLocation", Url);
             Interaction.SaveSetting("DornenoDirect", "Config", "DornenoWebLocation", Url);
+            Interaction.SaveSetting("DornenoDirect", "Login", "Language", "EN");
         }
 
         public static JoinNowEnvironment Environment

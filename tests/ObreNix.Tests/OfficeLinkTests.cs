@@ -6,6 +6,7 @@ using System.Linq;
 using System.Xml.Linq;
 using Dorneno.ObreNix;
 using JoinNow;
+using JoinNow.Tests;
 using Microsoft.VisualBasic;
 using Xunit;
 
@@ -24,17 +25,17 @@ namespace ObreNix.Tests
         [Fact]
         public void GetMailMergeInfoExReturnsTheStoredItemWithoutAskingTheLicence()
         {
-            OfficeLinkServer.SetOption("UseSingleLogon", true);
-            string sKey = OfficeLinkServer.StoreDocument("PROJ1", "letter.docx");
+            DocumentServer.SetOption("UseSingleLogon", true);
+            string sKey = OfficeProgram.StoreDocument("PROJ1", "letter.docx");
             string sItem = null, sMissing = null;
 
-            int iBoxes = OfficeLinkServer.RunClosingWarnings(() =>
+            int iBoxes = OfficeProgram.RunClosingWarnings(() =>
             {
                 DornenoOfficeFile oLink = new DornenoOfficeFile();
                 sItem = oLink.GetMailMergeInfoEx(sKey, "DOCUMENT");
                 sMissing = oLink.GetMailMergeInfoEx("NOSUCHKEY", "DOCUMENT");
             });
-            OfficeLinkServer.SetOption("UseSingleLogon", false);
+            DocumentServer.SetOption("UseSingleLogon", false);
 
             XElement oItem = XElement.Parse(sItem);
             Assert.Equal(sKey, (string)oItem.Element("ITEMKEY"));
@@ -46,27 +47,27 @@ namespace ObreNix.Tests
         [Fact]
         public void TheLicenceGateWarnsOncePerProcessAndDoesNoWork()
         {
-            JoinNowEnvironment oEnvironment = OfficeLinkServer.Environment;
+            JoinNowEnvironment oEnvironment = DocumentServer.Environment;
             string sFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".docx");
             File.WriteAllText(sFile, "letter");
-            int iStored = OfficeLinkServer.StoreFileCount();
+            int iStored = DocumentServer.DocumentCount();
             TraceLines oTrace = new TraceLines();
             Trace.Listeners.Add(oTrace);
             try
             {
                 // No user can sign in: the licence stays unknown, nothing is done and nothing is shown.
                 oEnvironment.User = null;
-                OfficeLinkServer.SetOption("UseSingleLogon", false);
+                DocumentServer.SetOption("UseSingleLogon", false);
                 string sBooksWithoutLogin = null;
-                int iBoxesWithoutLogin = OfficeLinkServer.RunClosingWarnings(() => sBooksWithoutLogin = new DornenoOfficeFile().GetDocumentBooks());
+                int iBoxesWithoutLogin = OfficeProgram.RunClosingWarnings(() => sBooksWithoutLogin = new DornenoOfficeFile().GetDocumentBooks());
                 Assert.Equal(0, iBoxesWithoutLogin);
                 Assert.Equal(string.Empty, sBooksWithoutLogin);
 
                 // Signed in, the server refuses the link library: one warning for the whole process.
-                OfficeLinkServer.SetOption("UseSingleLogon", true);
+                DocumentServer.SetOption("UseSingleLogon", true);
                 int iInsert = -2;
                 string sItemKey = "KEPT", sBooks = null, sFound = null, sAllBooks = null;
-                int iBoxes = OfficeLinkServer.RunClosingWarnings(() =>
+                int iBoxes = OfficeProgram.RunClosingWarnings(() =>
                 {
                     DornenoOfficeFile oLink = new DornenoOfficeFile();
                     iInsert = oLink.InsertFile(sFile, ref sItemKey, "BOOK1", "", "", "", "<ITEM><TEXT1>Letter</TEXT1></ITEM>");
@@ -82,12 +83,12 @@ namespace ObreNix.Tests
                 Assert.Equal(string.Empty, sBooks);
                 Assert.Equal(string.Empty, sFound);
                 Assert.Equal(string.Empty, sAllBooks);
-                Assert.Equal(iStored, OfficeLinkServer.StoreFileCount());
+                Assert.Equal(iStored, DocumentServer.DocumentCount());
             }
             finally
             {
                 Trace.Listeners.Remove(oTrace);
-                OfficeLinkServer.SetOption("UseSingleLogon", false);
+                DocumentServer.SetOption("UseSingleLogon", false);
                 File.Delete(sFile);
             }
         }
@@ -95,8 +96,8 @@ namespace ObreNix.Tests
         [Fact]
         public void EnvironmentsMarkTheOneInUseAndActiveEnvironmentSwitchesByPrefix()
         {
-            JoinNowEnvironment oCurrent = OfficeLinkServer.Environment;
-            Interaction.SaveSetting("DornenoDirect2", "Config", "ServerLocation", OfficeLinkServer.Url);
+            JoinNowEnvironment oCurrent = DocumentServer.Environment;
+            Interaction.SaveSetting("DornenoDirect2", "Config", "ServerLocation", DocumentServer.Url);
             Interaction.SaveSetting("DornenoDirect2", "Config", "Description", "Second");
             try
             {

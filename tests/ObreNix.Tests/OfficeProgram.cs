@@ -3,53 +3,22 @@ using System.IO;
 using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
-using JoinNow;
-using Microsoft.VisualBasic;
+using JoinNow.Tests;
 
 namespace ObreNix.Tests
 {
-    /// <summary>The document server stand-in that tests/run started, its store, and the user's settings for it.</summary>
-    internal static class OfficeLinkServer
+    /// <summary>What the office program does beside the calls: documents in the store, answers to warnings.</summary>
+    internal static class OfficeProgram
     {
-        public static readonly string Url = System.Environment.GetEnvironmentVariable("JOINNOW_SERVER");
-        public static readonly string Store = System.Environment.GetEnvironmentVariable("JOINNOW_STORE");
-
-        /// <summary>Points the client's environment at the stand-in and gives its user a language.</summary>
-        static OfficeLinkServer()
-        {
-            Interaction.SaveSetting("DornenoDirect", "Config", "ServerLocation", Url);
-            Interaction.SaveSetting("DornenoDirect", "Config", "DornenoWebLocation", Url);
-            Interaction.SaveSetting("DornenoDirect", "Login", "Language", "EN");
-        }
-
-        public static JoinNowEnvironment Environment
-        {
-            get { return Common.CurrentEnvironment; }
-        }
-
-        public static void SetOption(string sName, bool bOn)
-        {
-            string sFile = Path.Combine(Store, "settings.txt");
-            var lines = File.Exists(sFile) ? File.ReadAllLines(sFile).Where(l => !l.StartsWith(sName + "=")).ToList() : new System.Collections.Generic.List<string>();
-            lines.Add(sName + "=" + (bOn ? "1" : "0"));
-            File.WriteAllLines(sFile, lines);
-        }
-
         /// <summary>Stores a document under the folder as the server keeps it; its key.</summary>
         public static string StoreDocument(string sFolderKey, string sFileName)
         {
             string sKey = Guid.NewGuid().ToString("N").ToUpper();
-            Directory.CreateDirectory(Path.Combine(Store, "items"));
-            File.WriteAllText(Path.Combine(Store, "items", sKey + ".xml"), "<ITEM><ITEMKEY>" + sKey + "</ITEMKEY><PARENTKEY>" + sFolderKey +
+            Directory.CreateDirectory(Path.Combine(DocumentServer.Store, "items"));
+            File.WriteAllText(Path.Combine(DocumentServer.Store, "items", sKey + ".xml"), "<ITEM><ITEMKEY>" + sKey + "</ITEMKEY><PARENTKEY>" + sFolderKey +
                 "</PARENTKEY><FILENAME>" + sFileName + "</FILENAME><EXTENSION>" + Path.GetExtension(sFileName) + "</EXTENSION></ITEM>");
-            File.WriteAllText(Path.Combine(Store, "items", sKey + ".bin"), "content of " + sFileName);
+            File.WriteAllText(Path.Combine(DocumentServer.Store, "items", sKey + ".bin"), "content of " + sFileName);
             return sKey;
-        }
-
-        public static int StoreFileCount()
-        {
-            string sItems = Path.Combine(Store, "items");
-            return Directory.Exists(sItems) ? Directory.GetFiles(sItems).Length : 0;
         }
 
         /// <summary>
