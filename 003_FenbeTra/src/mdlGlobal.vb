@@ -295,7 +295,7 @@ Public Module mdlGlobal
 
     ''' <summary>
     ''' The ODMA id of the key in the environment (the current one for Nothing): its ODMA prefix,
-    ''' the key and the extension, to which a missing dot is added. An ODMA id given as key is
+    ''' the key, "$" and the name where one is given, and the extension, to which a missing dot is added. An ODMA id given as key is
     ''' rebuilt for the environment.
     ''' </summary>
     Public Function Dorneno2Odma(ByVal sKey As String, ByVal sName As String, ByVal sExtension As String, ByVal oEnvironment As clsEnvironment) As String

@@ -13,7 +13,7 @@ using Outlook = Microsoft.Office.Interop.Outlook;
 /// clicks Save, or clicks it with nothing selected, or opens a new mail and clicks Attach. In the
 /// JOIN Now window it plays the page: it picks the folder (attachments too, deletion as asked), or
 /// the stored documents to attach.
-/// Usage: OutlookHost.exe save FOLDERKEY [delete] | empty | attach KEY=NAME...
+/// Usage: OUTLOOK.exe save FOLDERKEY [delete] | empty | attach KEY=NAME...
 /// </summary>
 static class OutlookHost
 {

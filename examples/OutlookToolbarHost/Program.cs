@@ -8,7 +8,7 @@ using Outlook = Microsoft.Office.Interop.Outlook;
 /// Plays Outlook for the toolbar add-in: an Outlook application whose Inbox holds one received
 /// mail, selected in the explorer, loads the add-in through its entry point as Outlook does, and
 /// then does what the user asks with the add-in's buttons, printing what it sees.
-/// Usage: OutlookToolbarHost.exe save|send|attach|none
+/// Usage: OUTLOOK.exe save|send|attach|none
 ///   save   selects the received mail and clicks "Save with JOIN Now"
 ///   send   opens a new mail to a recipient and clicks "Send &amp; Save"
 ///   attach opens a new mail and clicks "Attach"

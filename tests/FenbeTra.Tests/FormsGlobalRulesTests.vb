@@ -60,6 +60,9 @@ Public Class FormsGlobalRulesTests
         Assert.Equal("::ODMA\DECOSDOCTest\ABC123.docx", sOdma)
         Assert.Equal("ABC123", mdlGlobal.Odma2Dorneno(sOdma, oEnvironment))
         Assert.Equal("TEMPLATE_X", mdlGlobal.Odma2Dorneno("TEMPLATE_X", oEnvironment))
+        Dim sNamed As String = mdlGlobal.Dorneno2Odma("ABC123", "Letter v1.2", ".doc", oEnvironment)
+        Assert.Equal("::ODMA\DECOSDOCTest\ABC123$Letter v1.2.doc", sNamed)
+        Assert.Equal("ABC123", mdlGlobal.Odma2Dorneno(sNamed, oEnvironment))
     End Sub
 
     <Fact>

@@ -111,7 +111,7 @@ Friend Class Outlook
                End Sub
     End Function
 
-    ''' <summary>Picks the file of the open wizard's file picker, as the user clicks its row.</summary>
+    ''' <summary>Picks the file of the open wizard's file picker, as the user ticks its row in Outlook.</summary>
     Public Shared Sub PickFile(ByVal oForm As Form)
         Dim oRows As New List(Of FenbeTra.RowPicker)
         Dim oFind As Action(Of Control) = Sub(oParent)
@@ -122,6 +122,7 @@ Friend Class Outlook
                                            End Sub
         oFind(oForm)
         oRows.Single().Selected = True
+        DirectCast(oRows.Single().Controls.Find("chkFile", False).Single(), CheckBox).Checked = True
     End Sub
 
     ''' <summary>The file stored with each new document of the book that has this subject.</summary>

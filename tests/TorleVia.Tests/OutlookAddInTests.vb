@@ -34,6 +34,9 @@ Public Class OutlookAddInTests
             ("frmSaveFile", Sub(f) Outlook.Press(f, "btnNext")))
         Dim oMail As OL.MailItem = oOutlook.NewMail("Offer", "client@example.org")
         oMail.Display()
+        ' The dialogs take their Outlook branches, as in Outlook's own process.
+        Dim oInOutlook As Reflection.FieldInfo = GetType(FenbeTra.mdlFormsGlobal).GetField("m_iActiveInOutlook", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        oInOutlook.SetValue(Nothing, 1)
 
         Dim lstSeen As List(Of String) = Outlook.Click(oOutlook.Application.ActiveInspector().CommandBars("Standard").Controls("Attach"),
             ("frmSelectFile", Sub(f) Outlook.Press(f, "btnNext")),
@@ -43,6 +46,7 @@ Public Class OutlookAddInTests
             ("frmSelectFile", Sub(f) Outlook.Press(f, "btnNext")),
             ("frmSelectFile", AddressOf Outlook.PickFile),
             ("frmSelectFile", Sub(f) Outlook.Press(f, "btnNext")))
+        oInOutlook.SetValue(Nothing, -1)
 
         Assert.Equal({"frmSelectFile"}, lstSeen)
         Assert.Equal(sSubject & ".MSG", oMail.Attachments(1).DisplayName)

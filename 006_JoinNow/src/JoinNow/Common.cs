@@ -367,7 +367,7 @@ namespace JoinNow
         }
 
         /// <summary>
-        /// The item key in an ODMA path ("::ODMA\DECOSDOC&lt;env&gt;\&lt;key&gt;&lt;ext&gt;"); any other
+        /// The item key in an ODMA path ("::ODMA\DECOSDOC&lt;env&gt;\&lt;key&gt;[$&lt;name&gt;]&lt;ext&gt;"); any other
         /// text, such as a plain key, is a key already.
         /// </summary>
         public static string Odma2Dorneno(string sOdmaKey, JoinNowEnvironment oEnvironment)
@@ -376,10 +376,14 @@ namespace JoinNow
             {
                 return sOdmaKey ?? string.Empty;
             }
-            return Path.GetFileNameWithoutExtension(sOdmaKey.Substring(sOdmaKey.LastIndexOf('\\') + 1));
+            string sKeyPart = sOdmaKey.IndexOf('$') < 0 ? sOdmaKey : sOdmaKey.Substring(0, sOdmaKey.IndexOf('$'));
+            return Path.GetFileNameWithoutExtension(sKeyPart.Substring(sKeyPart.LastIndexOf('\\') + 1));
         }
 
-        /// <summary>The ODMA path of an item key in the environment (the current one when none is given).</summary>
+        /// <summary>
+        /// The ODMA path of an item key in the environment (the current one when none is given); a
+        /// document name given follows the key after a "$".
+        /// </summary>
         public static string Dorneno2Odma(string sItemKey, JoinNowEnvironment oEnvironment, string sDocumentName, string sExtension)
         {
             if (oEnvironment == null)
@@ -390,7 +394,7 @@ namespace JoinNow
             {
                 return string.Empty;
             }
-            return oEnvironment.ODMAPrefix + sItemKey + sExtension;
+            return oEnvironment.ODMAPrefix + sItemKey + (string.IsNullOrEmpty(sDocumentName) ? string.Empty : "$" + sDocumentName) + sExtension;
         }
 
         public static bool IsWebDavPath(string sPath)
