@@ -24,7 +24,7 @@ namespace JoinNow
             Button btnLogin = new Button { Text = "OK", Location = new Point(124, 76) };
             Button btnCancel = new Button { Text = "Cancel", Location = new Point(205, 76), DialogResult = DialogResult.Cancel };
             btnLogin.Click += btnLogin_Click;
-            Controls.AddRange(new Control[] { new Label { Text = "User", Location = new Point(12, 15) }, txtUserName, new Label { Text = "Password", Location = new Point(12, 45) }, txtPassWord, btnLogin, btnCancel });
+            Controls.AddRange(new Control[] { new Label { Text = "User", Location = new Point(12, 15), AutoSize = true }, txtUserName, new Label { Text = "Password", Location = new Point(12, 45), AutoSize = true }, txtPassWord, btnLogin, btnCancel });
             AcceptButton = btnLogin;
             CancelButton = btnCancel;
             txtUserName.Text = sUserName;
