@@ -62,9 +62,9 @@ namespace Scanning.Tests
         }
 
         [Fact]
-        public void InitScansTheFeederIntoTheUsersFolderOnlyAfterALoginUnlessHidden()
+        public void InitScansTheFeederWithoutBlankPagesIntoTheUsersFolderOnlyAfterALoginUnlessHidden()
         {
-            Environment.SetEnvironmentVariable("TWAINDOTNET_PAGES", TestPages.Feeder(TestPages.Page("one"), TestPages.Page("two")));
+            Environment.SetEnvironmentVariable("TWAINDOTNET_PAGES", TestPages.Feeder(TestPages.Page("one"), TestPages.Page(null), TestPages.Page("two")));
             string sRoot = Path.Combine(Path.GetTempPath(), "AlteTixScanSource");
             string sUserFolder = Path.Combine(sRoot, "anna");
             string[] asBefore = Batches(sUserFolder).Concat(Batches(sRoot)).ToArray();
@@ -77,6 +77,8 @@ namespace Scanning.Tests
 
             new global::AlteTix.AlteTix().init(true);
             string sHidden = Assert.Single(Batches(sRoot).Except(asBefore));
+            using (Bitmap bmp = new Bitmap(sHidden))
+                Assert.Equal(3, bmp.GetFrameCount(FrameDimension.Page));
 
             AnswerLogins(new Queue<string>(new[] { "anna|wrong", "anna|welcome1" }), () => new global::AlteTix.AlteTix().init(false));
             string sBatch = Assert.Single(Batches(sUserFolder).Except(asBefore));

@@ -6,6 +6,7 @@ using System.IO;
 using System.Runtime.InteropServices;
 using BitMiracle.LibTiff.Classic;
 using TwainDotNet;
+using Dorneno.Scanning;
 
 namespace DornenoScanning
 {
@@ -46,9 +47,12 @@ namespace DornenoScanning
 		{
 			string sFolder = sScanPath.Replace("%USER%", CurrentUserName ?? String.Empty);
 			m_DataSource = DSM.OpenDefaultSource();
-			List<Bitmap> lPages = new List<Bitmap>(m_DataSource.Acquire(!bHidden));
+			List<Bitmap> lScanned = new List<Bitmap>(m_DataSource.Acquire(!bHidden));
 			try
 			{
+				// 009's blank-page test with the server's thresholds; 0 (a hidden run) keeps every page.
+				Imaging img = new Imaging { MaxEmptyPageComplexity = BlankPageComplexity, MaxEmptyPageComplexityColor = BlankPageComplexityColor };
+				List<Bitmap> lPages = lScanned.FindAll(bmp => img.BitmapOpen(bmp) && !img.BitmapIsEmptyPage);
 				System.Diagnostics.Trace.WriteLine(m_DataSource.Name + ": " + lPages.Count + " pages");
 				if (lPages.Count == 0)
 				{
@@ -61,7 +65,7 @@ namespace DornenoScanning
 			}
 			finally
 			{
-				foreach (Bitmap bmp in lPages)
+				foreach (Bitmap bmp in lScanned)
 				{
 					bmp.Dispose();
 				}
