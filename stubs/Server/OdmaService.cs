@@ -197,14 +197,14 @@ namespace DocumentServerStandIn
             Table("ITEMPROFILE", ProfileFields(profileKey, listView), ProfileColumns);
 
         /// <summary>
-        /// The items that meet FILTER, a where clause of conditions joined by AND ("A.IT_PARENT_KEY =
+        /// The items that meet FILTER, a where clause as SqlCondition reads it ("A.IT_PARENT_KEY =
         /// 'X'", "UPPER(I.TEXT3) LIKE '%A%'", "F IS NULL", "(c OR c)"), with ITEM_KEY and the FIELDS.
         /// </summary>
         public DataSet GetListItems(string fields, string filter, string processName, bool isSaveForm)
         {
             if (processName == "ADDRESSCONTACTLOOKUP") return AddressContactList(fields, filter);
             var columns = (fields ?? "").Split(',').Select(f => Unprefixed(f.Trim())).Where(f => f.Length > 0);
-            var rows = Records().Where(r => Meets(r, filter ?? "")).ToList();
+            var rows = Records().Where(r => SqlCondition.Holds(filter, r)).ToList();
             var ds = Table("ITEM", Enumerable.Empty<XElement>(), new[] { "ITEM_KEY" }.Concat(columns).Distinct().ToArray());
             foreach (var r in rows)
                 ds.Tables[0].Rows.Add(ds.Tables[0].Columns.Cast<DataColumn>().Select(c => (object)F(r, c.ColumnName)).ToArray());
@@ -216,70 +216,6 @@ namespace DocumentServerStandIn
             field = field.Trim();
             if (field.StartsWith("UPPER(", StringComparison.OrdinalIgnoreCase) && field.EndsWith(")")) field = field.Substring(6, field.Length - 7);
             return field.Contains('.') ? field.Substring(field.IndexOf('.') + 1) : field;
-        }
-
-        /// <summary>Splits at SEPARATOR (" AND " / " OR ") outside parentheses and quotes.</summary>
-        static List<string> SplitTop(string clause, string separator)
-        {
-            var parts = new List<string>();
-            int depth = 0, start = 0;
-            bool quoted = false;
-            for (int i = 0; i < clause.Length; i++)
-            {
-                char c = clause[i];
-                if (c == '\'') quoted = !quoted;
-                else if (!quoted && c == '(') depth++;
-                else if (!quoted && c == ')') depth--;
-                else if (!quoted && depth == 0 && string.Compare(clause, i, separator, 0, separator.Length, StringComparison.OrdinalIgnoreCase) == 0)
-                {
-                    parts.Add(clause.Substring(start, i - start));
-                    start = i + separator.Length;
-                    i = start - 1;
-                }
-            }
-            parts.Add(clause.Substring(start));
-            return parts.Select(p => p.Trim()).Where(p => p.Length > 0).ToList();
-        }
-
-        static readonly System.Text.RegularExpressions.Regex Condition = new System.Text.RegularExpressions.Regex(
-            @"^(?<field>(UPPER\()?[\w.]+\)?)\s*(?<op>IS NOT NULL|IS NULL|NOT LIKE|LIKE|<>|>=|<=|=|>|<)\s*(?<value>.*)$",
-            System.Text.RegularExpressions.RegexOptions.IgnoreCase);
-
-        static bool Meets(XElement item, string clause)
-        {
-            foreach (string part in SplitTop(clause, " AND "))
-            {
-                if (part.StartsWith("(") && part.EndsWith(")"))
-                {
-                    if (!SplitTop(part.Substring(1, part.Length - 2), " OR ").Any(p => Meets(item, p))) return false;
-                    continue;
-                }
-                var m = Condition.Match(part);
-                if (!m.Success) throw Fault("filter condition cannot be read: " + part);
-                string value = F(item, Unprefixed(m.Groups["field"].Value)), op = m.Groups["op"].Value.ToUpperInvariant();
-                string given = m.Groups["value"].Value.Trim();
-                if (given.StartsWith("'") && given.EndsWith("'") && given.Length >= 2) given = given.Substring(1, given.Length - 2).Replace("''", "'");
-                bool ok = op switch
-                {
-                    "IS NULL" => value.Length == 0,
-                    "IS NOT NULL" => value.Length > 0,
-                    "LIKE" or "NOT LIKE" => (op == "LIKE") == System.Text.RegularExpressions.Regex.IsMatch(value,
-                        "^" + System.Text.RegularExpressions.Regex.Escape(given).Replace("%", ".*").Replace("_", ".") + "$",
-                        System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline),
-                    _ => Compares(value, given, op),
-                };
-                if (!ok) return false;
-            }
-            return true;
-        }
-
-        /// <summary>Numbers as numbers, other values as text without case.</summary>
-        static bool Compares(string value, string given, string op)
-        {
-            int c = decimal.TryParse(value, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out decimal a) &&
-                    decimal.TryParse(given, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out decimal b)
-                ? a.CompareTo(b) : string.Compare(value, given, StringComparison.OrdinalIgnoreCase);
-            return op switch { "=" => c == 0, "<>" => c != 0, ">" => c > 0, "<" => c < 0, ">=" => c >= 0, _ => c <= 0 };
         }
 
         /// <summary>
@@ -360,6 +296,8 @@ namespace DocumentServerStandIn
                 string key = F(item, "ITEM_KEY"), parent = F(item, "IT_PARENT_KEY");
                 if (!Store.IsUsableKey(key) || Record(key) != null) throw Fault("item '" + key + "' cannot be registered");
                 if (F(item, "ITEM_CREATED") == "%NOW%") item.SetElementValue("ITEM_CREATED", DateTime.Now.ToString("s"));
+                foreach (var field in item.Elements().Where(f => f.Value.StartsWith("CONVERT(", StringComparison.OrdinalIgnoreCase)))
+                    field.Value = SqlCondition.Evaluate(field.Value, item);
                 if (F(item, "IT_SEQUENCE") == "%NEWSEQUENCE%")
                     lock (store)
                         item.SetElementValue("IT_SEQUENCE", 1 + Records().Where(r => F(r, "IT_PARENT_KEY") == parent)

@@ -243,8 +243,9 @@ namespace DocumentServerStandIn
 
     /// <summary>
     /// The SQL conditions the dialogs send: AND, OR, NOT, parentheses; =, &lt;&gt;, &lt;, &gt;, &lt;=,
-    /// &gt;=, LIKE, IS [NOT] NULL; UPPER(x), CONVERT(type, 'text', style); columns with or without
-    /// a table prefix (A.TEXT1), each read from the item's field of that name.
+    /// &gt;=, LIKE, IS [NOT] NULL; UPPER(x), CONVERT(datetime, 'text', style) (the date it names,
+    /// as style 120 writes it); columns with or without a table prefix (A.TEXT1), each read from
+    /// the item's field of that name. Numbers compare as numbers, dates as dates.
     /// </summary>
     static class SqlCondition
     {
@@ -259,14 +260,30 @@ namespace DocumentServerStandIn
         public static bool Holds(string condition, XElement item)
         {
             if (string.IsNullOrWhiteSpace(condition)) return true;
-            var tokens = new List<string>();
-            int at = 0;
-            for (Match m = Token.Match(condition); m.Success && m.Index == at; m = m.NextMatch()) { tokens.Add(m.Groups[1].Value); at = m.Index + m.Length; }
-            if (condition.Substring(at).Trim().Length > 0) throw new FaultException("condition cannot be read at: " + condition.Substring(at));
+            var tokens = Tokens(condition);
             int i = 0;
             bool result = Or(tokens, ref i, item);
             if (i != tokens.Count) throw new FaultException("condition cannot be read at: " + tokens[i]);
             return result;
+        }
+
+        /// <summary>The value that one operand of a condition gives, such as a field's CONVERT(datetime, '2026-12-15 00:00', 120).</summary>
+        public static string Evaluate(string expression, XElement item)
+        {
+            var tokens = Tokens(expression);
+            int i = 0;
+            string result = Operand(tokens, ref i, item);
+            if (i != tokens.Count) throw new FaultException("value cannot be read at: " + tokens[i]);
+            return result;
+        }
+
+        static List<string> Tokens(string condition)
+        {
+            var tokens = new List<string>();
+            int at = 0;
+            for (Match m = Token.Match(condition); m.Success && m.Index == at; m = m.NextMatch()) { tokens.Add(m.Groups[1].Value); at = m.Index + m.Length; }
+            if (condition.Substring(at).Trim().Length > 0) throw new FaultException("condition cannot be read at: " + condition.Substring(at));
+            return tokens;
         }
 
         static bool Is(List<string> t, int i, string word) => i < t.Count && string.Equals(t[i], word, StringComparison.OrdinalIgnoreCase);
@@ -320,7 +337,9 @@ namespace DocumentServerStandIn
             string op = t[i++];
             string right = Operand(t, ref i, item);
             int c = double.TryParse(left, NumberStyles.Float, CultureInfo.InvariantCulture, out double a) && double.TryParse(right, NumberStyles.Float, CultureInfo.InvariantCulture, out double b)
-                ? a.CompareTo(b) : string.Compare(left, right, StringComparison.OrdinalIgnoreCase);
+                ? a.CompareTo(b)
+                : DateTime.TryParse(left, CultureInfo.InvariantCulture, DateTimeStyles.None, out DateTime d) && DateTime.TryParse(right, CultureInfo.InvariantCulture, DateTimeStyles.None, out DateTime e)
+                ? d.CompareTo(e) : string.Compare(left, right, StringComparison.OrdinalIgnoreCase);
             return op switch
             {
                 "=" => c == 0, "<>" => c != 0, "<" => c < 0, ">" => c > 0, "<=" => c <= 0, ">=" => c >= 0,
@@ -341,7 +360,8 @@ namespace DocumentServerStandIn
                 while (Is(t, i, ",")) { i++; args.Add(Operand(t, ref i, item)); }
                 Expect(t, ref i, ")");
                 if (string.Equals(s, "UPPER", StringComparison.OrdinalIgnoreCase)) return args[0].ToUpperInvariant();
-                if (string.Equals(s, "CONVERT", StringComparison.OrdinalIgnoreCase) && args.Count > 1) return args[1];
+                if (string.Equals(s, "CONVERT", StringComparison.OrdinalIgnoreCase) && args.Count > 1)
+                    return DateTime.Parse(args[1], CultureInfo.InvariantCulture).ToString("yyyy-MM-dd HH:mm:ss");
                 throw new FaultException("condition: unknown function " + s);
             }
             return Value(item, s);

@@ -127,13 +127,17 @@ Public Class OdmaDialogsTests
         Dim sLinked As String = Nothing
         Dim oPick As frmSelectRelItem = PickRelatedItems("COMPANY", Sub(oForm)
                                                                         asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
+                                                                        RelItemGrid.Filter(Grid(oForm), "DATE2", "<1-1-2020")
+                                                                        asListed.Add("|")
+                                                                        asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
+                                                                        RelItemGrid.Filter(Grid(oForm), "DATE2", "")
                                                                         RelItemGrid.Filter(Grid(oForm), "COMPANY", "bak")
                                                                         asListed.Add("|")
                                                                         asListed.AddRange(RelItemGrid.Rows(Grid(oForm)))
                                                                         RelItemGrid.Tick(Grid(oForm), "ADR2")
                                                                         sLinked = OdmaUser.Find(oForm, "lblSelected").Text
                                                                     End Sub)
-        Assert.Equal(New String() {"ADR1", "ADR2", "|", "ADR2"}, asListed.ToArray())
+        Assert.Equal(New String() {"ADR1", "ADR2", "|", "ADR1", "|", "ADR2"}, asListed.ToArray())
         Assert.Equal("RELATIONS", oPick.SelectedBookKey)
         Assert.Equal(New Object() {"ADR2"}, oPick.Selection.ToArray())
         Assert.StartsWith("1 ", sLinked)

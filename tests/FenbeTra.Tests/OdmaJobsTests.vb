@@ -11,6 +11,7 @@ Public Class OdmaJobsTests
     Implements IDisposable
 
     Private ReadOnly m_oOdma As DornenoOdmaClass
+    Private m_sBookKey As String = "REPORTS" ' the book SaveNewDocument saves into
 
     Public Sub New()
         Assert.NotNull(OdmaUser.Store) ' the settings before the first environment is read
@@ -32,7 +33,7 @@ Public Class OdmaJobsTests
     Private Function SaveNewDocument(ByVal sContent As String, ByVal ParamArray asFieldValues() As String) As String
         LogIn()
         Dim iReturn As Integer
-        Dim oUser As OdmaUser = New OdmaUser().SavesNewDocument("REPORTS", asFieldValues)
+        Dim oUser As OdmaUser = New OdmaUser().SavesNewDocument(m_sBookKey, asFieldValues)
         Dim sId As String = m_oOdma.SaveAs(iReturn, "", ".txt", 0)
         Assert.Equal(0, iReturn)
         Assert.True(oUser.Done)
@@ -83,12 +84,14 @@ Public Class OdmaJobsTests
 
     <Fact>
     Public Sub SaveAsRegistersTheFileWithTheTypedFields()
-        Dim sId As String = SaveNewDocument("quarterly figures", "SUBJECT1", "Figures Q3", "TEXT4", "Sales")
+        m_sBookKey = "LETTERS"
+        Dim sId As String = SaveNewDocument("quarterly figures", "SUBJECT1", "Figures Q3", "TEXT3", "Sales", "DATE1", "2026-12-15")
         Dim sBlobKey As String = mdlGlobal.Odma2Dorneno(sId)
         Dim xDocument As Xml.Linq.XElement = OdmaUser.Record(CStr(OdmaUser.Record(sBlobKey).Element("IT_PARENT_KEY")))
-        Assert.Equal("REPORTS", CStr(xDocument.Element("IT_PARENT_KEY")))
+        Assert.Equal("LETTERS", CStr(xDocument.Element("IT_PARENT_KEY")))
         Assert.Equal("Figures Q3", CStr(xDocument.Element("SUBJECT1")))
-        Assert.Equal("Sales", CStr(xDocument.Element("TEXT4")))
+        Assert.Equal("Sales", CStr(xDocument.Element("TEXT3")))
+        Assert.Equal("2026-12-15 00:00:00", CStr(xDocument.Element("DATE1"))) ' the date the client's CONVERT(datetime, ...) names
         Assert.Equal("quarterly figures", Stored(Path.Combine("items", sBlobKey & ".bin")))
     End Sub
 

@@ -76,14 +76,23 @@ Friend Class OdmaUser
                                 End Sub)
     End Function
 
-    ''' <summary>The save wizard: a new document in the book, with the field values ("FIELD", "value", ...).</summary>
+    ''' <summary>
+    ''' The save wizard: a new document in the book, with the field values ("FIELD", "value", ...);
+    ''' a date field's value (yyyy-MM-dd) is picked in its date picker.
+    ''' </summary>
     Public Function SavesNewDocument(ByVal sBookKey As String, ByVal ParamArray asFieldValues() As String) As OdmaUser
         Upon("frmSaveFile", AddressOf PressNext) ' intro
         Upon("frmSaveFile", AddressOf PressNext) ' new document
         Upon("frmSaveFile", Sub(oForm) PicksBook(oForm, sBookKey))
         Return Upon("frmSaveFile", Sub(oForm)
                                        For i As Integer = 0 To asFieldValues.Length - 2 Step 2
-                                           Find(Find(oForm, "FormField" & asFieldValues(i)), "txtField").Text = asFieldValues(i + 1)
+                                           Dim oField As Control = Find(oForm, "FormField" & asFieldValues(i))
+                                           If asFieldValues(i).StartsWith("DATE") Then
+                                               CType(Find(oField, "dtpDate"), DateTimePicker).Checked = True
+                                               CType(Find(oField, "dtpDate"), DateTimePicker).Value = Date.ParseExact(asFieldValues(i + 1), "yyyy-MM-dd", Nothing)
+                                           Else
+                                               Find(oField, "txtField").Text = asFieldValues(i + 1)
+                                           End If
                                        Next
                                        PressNext(oForm)
                                    End Sub)
