@@ -208,12 +208,14 @@ namespace DocumentServerStandIn
         }
 
         /// <summary>
-        /// The addresses and contacts whose EMAIL1 is the address: each ADDRESS with its matching
-        /// CONTACTs as children (a contact belongs to the address of its ADDRESSKEY field).
+        /// The addresses and contacts whose EMAIL1 is one of the addresses sent ("Name &lt;address&gt;",
+        /// lists "a; b"): each ADDRESS with its matching CONTACTs as children (a contact belongs to
+        /// the address of its ADDRESSKEY field).
         /// </summary>
         public string GetEmailRelatedData(string emailAddress)
         {
-            var matching = Records().Where(r => F(r, "EMAIL1").Length > 0 && Same(F(r, "EMAIL1"), (emailAddress ?? "").Trim())).ToList();
+            var addresses = Regex.Matches(emailAddress ?? "", @"[^\s<>;,]+@[^\s<>;,]+").Select(m => m.Value).ToList();
+            var matching = Records().Where(r => F(r, "EMAIL1").Length > 0 && addresses.Any(a => Same(F(r, "EMAIL1"), a))).ToList();
             var contacts = matching.Where(r => Same(F(r, "ITEMTYPE_KEY"), "CONTACT")).ToList();
             var addressKeys = matching.Where(r => Same(F(r, "ITEMTYPE_KEY"), "ADDRESS")).Select(r => F(r, "ITEM_KEY"))
                 .Concat(contacts.Select(c => F(c, "ADDRESSKEY"))).Where(k => k.Length > 0).Distinct().ToList();
