@@ -138,7 +138,13 @@ namespace DocumentServerStandIn
             return expected == Decrypt(password) ? 1 : 4;
         }
 
-        public bool IsDornenoDirectUser(string user) => !string.IsNullOrEmpty(user) && PasswordOf(user) != null;
+        /// <summary>A known user; under single logon the client is that user from now on, as after Login.</summary>
+        public bool IsDornenoDirectUser(string user)
+        {
+            if (string.IsNullOrEmpty(user) || PasswordOf(user) == null) return false;
+            if (store.Option("UseSingleLogon") && string.IsNullOrEmpty(session.User)) store.SetUser(session, user);
+            return true;
+        }
 
         public bool ValidateToken() => User.Length > 0;
 
