@@ -27,11 +27,12 @@ static class Program
         Console.WriteLine("logged in: " + (DornenoOdmaClass.User == null ? "(nobody)" : DornenoOdmaClass.User.UserName));
 
         // File > Save As: the wizard registers the document, then the program writes it and saves.
+        // A document that the wizard made (merged with a template) is kept, as Word opens it.
         string id = odma.SaveAs(ref r, "", Path.GetExtension(args[0]), hwnd);
         Console.WriteLine("save as: " + r + " " + id);
         if (r != 0) return 1;
         string path = odma.OpenDoc(ref r, 0, id, hwnd);
-        File.Copy(args[0], path, true);
+        if (!File.Exists(path)) File.Copy(args[0], path);
         odma.SaveDoc(ref r, id);
         Console.WriteLine("close: " + odma.CloseDoc(id, 0, 0, "", 0));
 
