@@ -100,6 +100,7 @@ Public Class FilterControl
                         oFilterFieldCtrl = New FilterFieldControl
                         oFilterFieldCtrl.FieldName = sFieldName
                         oFilterFieldCtrl.Description = ConvertNull(drItemProfile("DECOSSTRING").ToString()).TrimEnd
+                        pnlControls.Controls.Add(oFilterFieldCtrl)
                         ' Convert.ToInt32 throws on a null DISPLAY_WIDTH_LIST, which ends the
                         ' whole load and drops every remaining field.
                         oFilterFieldCtrl.DisplayWidth = Convert.ToInt32(drItemProfile("DISPLAY_WIDTH_LIST"))
@@ -114,7 +115,6 @@ Public Class FilterControl
                                 oFilterFieldCtrl.txtFilter.Text = oFilterFieldCtrl.DisplayValueMask
                             End If
                         End If
-                        pnlControls.Controls.Add(oFilterFieldCtrl)
                         ' Fields are stacked by accumulating their heights. Heights of 25, 25 and
                         ' 40 place the fourth field at 90.
                         oFilterFieldCtrl.Top = iTotalCtlHeight
