@@ -83,6 +83,7 @@ Public Class OdmaDialogsTests
                           "<ITEMTYPE_KEY>BLOB</ITEMTYPE_KEY><SUBJECT2>contract</SUBJECT2></ITEM>")
         OdmaUser.StoreFile("T9PDF", "T9PDFDOC", "contract.pdf", "Signed contract", True)
         Dim sUrl As String = Nothing
+        Dim sTitle As String = Nothing
         Dim oNext As Action(Of Form) = Sub(oForm) OdmaUser.Click(oForm, "btnNext")
         Dim oSteps As OdmaUser = New OdmaUser().Upon("frmSelectFile", oNext).Upon("frmSelectFile", Sub(oForm)
                                                                                                          Dim tvBooks As TreeView = CType(OdmaUser.Find(oForm, "tvBooks"), TreeView)
@@ -92,6 +93,7 @@ Public Class OdmaDialogsTests
                                                                                                          oNext(oForm)
                                                                                                      End Sub) _
             .Upon("frmSelectFile", Sub(oForm)
+                                       sTitle = OdmaUser.Find(oForm, "lblTitle").Text
                                        RelItemGrid.Tick(Grid(oForm), "T9PDFDOC")
                                        oNext(oForm)
                                    End Sub) _
@@ -102,6 +104,7 @@ Public Class OdmaDialogsTests
         Dim iReturn As Integer
         Dim sId As String = m_oOdma.SelectDoc(iReturn, 0, 0)
         Assert.True(oSteps.Done)
+        Assert.Equal("Choose the document", sTitle)
         Assert.Equal(OdmaUser.ServerUrl & "/item.aspx?i=T9PDF", sUrl)
         Assert.Equal(2, iReturn)
         Assert.Equal("T9PDF", mdlGlobal.Odma2Dorneno(sId))
@@ -231,9 +234,11 @@ Public Class OdmaDialogsTests
     Public Sub SavingAMailOfTwoContactsOffersThemAndTheChosenOneFillsTheForm()
         Dim asOffered As New List(Of String)
         Dim asFilled As New List(Of String)
+        Dim sHeading As String = Nothing
         Dim oSteps As New OdmaUser
         SaveAsUpToTheForm(oSteps)
         oSteps.Upon("frmMultiSelect", Sub(oForm)
+                                          sHeading = OdmaUser.Find(oForm, "lblHeading").Text
                                           Dim oList As CheckedListBox = CType(OdmaUser.Find(oForm, "chklstItems"), CheckedListBox)
                                           For i As Integer = 0 To oList.Items.Count - 1
                                               asOffered.Add(CStr(oList.Items(i).GetType().GetProperty("Key").GetValue(oList.Items(i))))
@@ -254,6 +259,7 @@ Public Class OdmaDialogsTests
         Dim iReturn As Integer
         m_oOdma.SaveAs(iReturn, "", ".msg", 0)
         Assert.True(oSteps.Done)
+        Assert.StartsWith("More than one of the contacts belongs to info@acme.example.", sHeading)
         Assert.Equal(New String() {"CON1", "CON2"}, asOffered.ToArray())
         Assert.Equal(New String() {"Acme Trading", "de Wit", "Utrecht"}, asFilled.ToArray())
         Assert.Equal(2, iReturn)
