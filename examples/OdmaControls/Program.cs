@@ -72,6 +72,12 @@ public class ControlsForm : Form
         {
             string where = filter.GetFilter("");
             Console.WriteLine("filter: " + where);
+            if (where.StartsWith("INVALID"))
+            {
+                string[] invalid = where.Replace("INVALID ", "").Split('|');
+                MessageBox.Show(this, mdlGlobal.LoadString("InvalidFilter").Replace("%1", invalid[0]).Replace("%2", invalid[1]), "JOIN Now", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                return;
+            }
             string sql = "IT_PARENT_KEY = '" + bookKey.Replace("'", "''") + "'" + (where.Length > 0 ? " AND " + where : "");
             list.DataSource = Environment.ServerObject.GetListItems("ITEM_KEY, " + filter.GetFields(""), sql, "", false);
         };
