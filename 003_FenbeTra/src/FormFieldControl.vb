@@ -858,8 +858,8 @@ Public Class FormFieldControl
         Dim iPos As Integer
         Dim sTempText As String
         iPos = txtField.Text.LastIndexOf(";")
-        ' m_bDisableCharacterSearch blocks the search here only for root item types. The worker
-        ' thread checks the flag again when it runs.
+        ' m_bDisableCharacterSearch blocks the search here only for root item types.
+        ' CharacterSearch checks the flag again.
         If Not m_bDisableCharacterSearch Or m_Server.RootItemTypes.IndexOf("|" + m_sTableChildType + "|") < 0 Then
             ' Keeps the shared folder tab list in step with this %FOLDER_TAB% field by swapping
             ' the previous key for the newly selected one.
@@ -888,6 +888,9 @@ Public Class FormFieldControl
                 m_bSkipDropDownExpand = False
                 Exit Sub
             End If
+            ' A text filled with search off starts no search. The worker would read the flag only
+            ' once it is on again and, not finding the text in the list, drop the picked key.
+            If m_bDisableCharacterSearch Then Exit Sub
             ' When the previous search loaded the complete list, this waits for that thread while
             ' pumping messages, so a second full load does not overlap it. Filtered searches start
             ' without waiting.

@@ -266,24 +266,36 @@ Public Class OdmaDialogsTests
     End Sub
 
     <Fact>
-    Public Sub PostcodeButtonFillsStreetAndCityOfThePostcodeAndNumber()
+    Public Sub ACompanyPickedAfterTwoFiltersKeepsItsKeyAndThePostcodeButtonFillsStreetAndCity()
         File.AppendAllText(Path.Combine(OdmaUser.Store, "settings.txt"), "PostCodeEnabled=1" & ControlChars.Lf)
         Environment.ServerObject = New clsServerConn(Environment.ServerObject.ServerConn) ' asks the options anew
         Dim asFilled As New List(Of String)
         Dim oSteps As New OdmaUser
         SaveAsUpToTheForm(oSteps)
         oSteps.Upon("frmSaveFile", Sub(oForm)
+                                       OdmaUser.Click(OdmaUser.Find(oForm, "FormFieldCOMPANY"), "btnSelRelItem")
+                                       For i As Integer = 1 To 10 ' time for a search the field may have started
+                                           Application.DoEvents()
+                                           Threading.Thread.Sleep(50)
+                                       Next
+                                       asFilled.Add(CType(OdmaUser.Find(oForm, "FormFieldCOMPANY"), FormFieldControl).FieldAttributes)
                                        Field(oForm, "ZIPCODE").Text = "3511 AB"
                                        Field(oForm, "MAILADDRESS").Text = "24"
                                        OdmaUser.Click(OdmaUser.Find(oForm, "FormFieldZIPCODE"), "btnSelRelItem")
                                        asFilled.Add(Field(oForm, "MAILADDRESS").Text)
                                        asFilled.Add(Field(oForm, "MAILCITY").Text)
                                        OdmaUser.Click(oForm, "btnCancel")
-                                   End Sub)
+                                   End Sub) _
+              .Upon("frmSelectRelItem", Sub(oForm)
+                                            RelItemGrid.Filter(Grid(oForm), "COMPANY", "bak")
+                                            RelItemGrid.Filter(Grid(oForm), "COMPANY", "acme")
+                                            RelItemGrid.Tick(Grid(oForm), "ADR1")
+                                            OdmaUser.Click(oForm, "btnOK")
+                                        End Sub)
         Dim iReturn As Integer
         m_oOdma.SaveAs(iReturn, "", ".txt", 0)
         Assert.True(oSteps.Done)
-        Assert.Equal(New String() {"Oudegracht 24", "Utrecht"}, asFilled.ToArray())
+        Assert.Equal(New String() {" BOOKKEYS='RELATIONS' KEY='ADR1'", "Oudegracht 24", "Utrecht"}, asFilled.ToArray())
     End Sub
 
     <Fact>
