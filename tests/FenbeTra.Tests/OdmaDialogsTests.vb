@@ -83,6 +83,7 @@ Public Class OdmaDialogsTests
                           "<ITEMTYPE_KEY>BLOB</ITEMTYPE_KEY><SUBJECT2>contract</SUBJECT2></ITEM>")
         OdmaUser.StoreFile("T9PDF", "T9PDFDOC", "contract.pdf", "Signed contract", True)
         Dim sUrl As String = Nothing
+        Dim sTitle As String = Nothing
         Dim oNext As Action(Of Form) = Sub(oForm) OdmaUser.Click(oForm, "btnNext")
         Dim oSteps As OdmaUser = New OdmaUser().Upon("frmSelectFile", oNext).Upon("frmSelectFile", Sub(oForm)
                                                                                                          Dim tvBooks As TreeView = CType(OdmaUser.Find(oForm, "tvBooks"), TreeView)
@@ -92,6 +93,7 @@ Public Class OdmaDialogsTests
                                                                                                          oNext(oForm)
                                                                                                      End Sub) _
             .Upon("frmSelectFile", Sub(oForm)
+                                       sTitle = OdmaUser.Find(oForm, "lblTitle").Text
                                        RelItemGrid.Tick(Grid(oForm), "T9PDFDOC")
                                        oNext(oForm)
                                    End Sub) _
@@ -102,6 +104,7 @@ Public Class OdmaDialogsTests
         Dim iReturn As Integer
         Dim sId As String = m_oOdma.SelectDoc(iReturn, 0, 0)
         Assert.True(oSteps.Done)
+        Assert.Equal("Choose the document", sTitle)
         Assert.Equal(OdmaUser.ServerUrl & "/item.aspx?i=T9PDF", sUrl)
         Assert.Equal(2, iReturn)
         Assert.Equal("T9PDF", mdlGlobal.Odma2Dorneno(sId))
@@ -235,9 +238,11 @@ Public Class OdmaDialogsTests
     Public Sub SavingAMailOfTwoContactsOffersThemAndTheChosenOneFillsTheForm()
         Dim asOffered As New List(Of String)
         Dim asFilled As New List(Of String)
+        Dim sHeading As String = Nothing
         Dim oSteps As New OdmaUser
         SaveAsUpToTheForm(oSteps)
         oSteps.Upon("frmMultiSelect", Sub(oForm)
+                                          sHeading = OdmaUser.Find(oForm, "lblHeading").Text
                                           Dim oList As CheckedListBox = CType(OdmaUser.Find(oForm, "chklstItems"), CheckedListBox)
                                           For i As Integer = 0 To oList.Items.Count - 1
                                               asOffered.Add(CStr(oList.Items(i).GetType().GetProperty("Key").GetValue(oList.Items(i))))
@@ -258,30 +263,43 @@ Public Class OdmaDialogsTests
         Dim iReturn As Integer
         m_oOdma.SaveAs(iReturn, "", ".msg", 0)
         Assert.True(oSteps.Done)
+        Assert.StartsWith("More than one of the contacts belongs to info@acme.example.", sHeading)
         Assert.Equal(New String() {"CON1", "CON2"}, asOffered.ToArray())
         Assert.Equal(New String() {"Acme Trading", "de Wit", "Utrecht"}, asFilled.ToArray())
         Assert.Equal(2, iReturn)
     End Sub
 
     <Fact>
-    Public Sub PostcodeButtonFillsStreetAndCityOfThePostcodeAndNumber()
+    Public Sub ACompanyPickedAfterTwoFiltersKeepsItsKeyAndThePostcodeButtonFillsStreetAndCity()
         File.AppendAllText(Path.Combine(OdmaUser.Store, "settings.txt"), "PostCodeEnabled=1" & ControlChars.Lf)
         Environment.ServerObject = New clsServerConn(Environment.ServerObject.ServerConn) ' asks the options anew
         Dim asFilled As New List(Of String)
         Dim oSteps As New OdmaUser
         SaveAsUpToTheForm(oSteps)
         oSteps.Upon("frmSaveFile", Sub(oForm)
+                                       OdmaUser.Click(OdmaUser.Find(oForm, "FormFieldCOMPANY"), "btnSelRelItem")
+                                       For i As Integer = 1 To 10 ' time for a search the field may have started
+                                           Application.DoEvents()
+                                           Threading.Thread.Sleep(50)
+                                       Next
+                                       asFilled.Add(CType(OdmaUser.Find(oForm, "FormFieldCOMPANY"), FormFieldControl).FieldAttributes)
                                        Field(oForm, "ZIPCODE").Text = "3511 AB"
                                        Field(oForm, "MAILADDRESS").Text = "24"
                                        OdmaUser.Click(OdmaUser.Find(oForm, "FormFieldZIPCODE"), "btnSelRelItem")
                                        asFilled.Add(Field(oForm, "MAILADDRESS").Text)
                                        asFilled.Add(Field(oForm, "MAILCITY").Text)
                                        OdmaUser.Click(oForm, "btnCancel")
-                                   End Sub)
+                                   End Sub) _
+              .Upon("frmSelectRelItem", Sub(oForm)
+                                            RelItemGrid.Filter(Grid(oForm), "COMPANY", "bak")
+                                            RelItemGrid.Filter(Grid(oForm), "COMPANY", "acme")
+                                            RelItemGrid.Tick(Grid(oForm), "ADR1")
+                                            OdmaUser.Click(oForm, "btnOK")
+                                        End Sub)
         Dim iReturn As Integer
         m_oOdma.SaveAs(iReturn, "", ".txt", 0)
         Assert.True(oSteps.Done)
-        Assert.Equal(New String() {"Oudegracht 24", "Utrecht"}, asFilled.ToArray())
+        Assert.Equal(New String() {" BOOKKEYS='RELATIONS' KEY='ADR1'", "Oudegracht 24", "Utrecht"}, asFilled.ToArray())
     End Sub
 
     <Fact>
