@@ -263,7 +263,7 @@ Public Class OdmaDialogsTests
         Dim iReturn As Integer
         m_oOdma.SaveAs(iReturn, "", ".msg", 0)
         Assert.True(oSteps.Done)
-        Assert.StartsWith("More than one of the contacts belongs to info@acme.example.", sHeading)
+        Assert.StartsWith("More than one of the contacts belongs to Acme Sales <info@acme.example>.", sHeading)
         Assert.Equal(New String() {"CON1", "CON2"}, asOffered.ToArray())
         Assert.Equal(New String() {"Acme Trading", "de Wit", "Utrecht"}, asFilled.ToArray())
         Assert.Equal(2, iReturn)
