@@ -1,7 +1,8 @@
 // Stand-in for the document server (runs on this machine only): the web methods of the ODMA
 // dialogs around related items - books of addresses, contacts and folders, lists of items under
-// an SQL condition, sub-books of hierarchical books, e-mail related data, postcodes - and of the
-// attributes dialog (subject, visibility), on the seed of OdmaSeed.xml and the store.
+// an SQL condition, sub-books of hierarchical books, the drop-down lists of related-item fields,
+// e-mail related data, postcodes - and of the attributes dialog (subject, visibility), on the seed
+// of OdmaSeed.xml and the store.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -54,6 +55,22 @@ namespace DocumentServerStandIn
         [OperationContract(Action = Ns + "SearchSubBooks")]
         [return: MessageParameter(Name = "SearchSubBooksResult"), XmlElement("SearchSubBooksResult")]
         DataSet SearchSubBooks(string bookKey, string filter, int level, int maxResults);
+
+        [OperationContract(Action = Ns + "GetItemTimeStamp")]
+        [return: MessageParameter(Name = "GetItemTimeStampResult")]
+        string GetItemTimeStamp(string itemKey);
+
+        [OperationContract(Action = Ns + "LoadTableInBooksHierarchy")]
+        [return: MessageParameter(Name = "LoadTableInBooksHierarchyResult"), XmlElement("LoadTableInBooksHierarchyResult")]
+        DataSet LoadTableInBooksHierarchy(string tableKey, string tableChildType, string text, bool largeTable, int tableLevel, string concatedValues, string parentKey, bool findFromHierarchy);
+
+        [OperationContract(Action = Ns + "LoadTableInBook")]
+        [return: MessageParameter(Name = "LoadTableInBookResult"), XmlElement("LoadTableInBookResult")]
+        DataSet LoadTableInBook(string tableKey, string tableChildType, string text, bool largeTable, int tableLevel, string concatedValues, string parentKey);
+
+        [OperationContract(Action = Ns + "LoadTable")]
+        [return: MessageParameter(Name = "LoadTableResult"), XmlElement("LoadTableResult")]
+        DataSet LoadTable(string tableKey, string tableChildType, string text, bool largeTable, int tableLevel, string concatedValues);
 
         [OperationContract(Action = Ns + "GetRelItemFieldValues")]
         [return: MessageParameter(Name = "GetRelItemFieldValuesResult")]
@@ -186,17 +203,74 @@ namespace DocumentServerStandIn
         public DataSet GetHierarchicalBookListItems(string bookKey, bool deepestLevel, string[] columns, string[] filters, string fields,
             string filter, string processName, string prefix, bool hideProcessed)
         {
+            var books = BookTree(bookKey);
+            columns ??= Array.Empty<string>();
+            string where = string.Join(" AND ", columns.Select((c, i) => "UPPER(" + c + ") LIKE '%" + (filters?.ElementAtOrDefault(i) ?? "").ToUpperInvariant().Replace("'", "''") + "%'")
+                .Prepend(string.IsNullOrWhiteSpace(filter) ? "1=1" : "(" + filter + ")"));
+            return List(fields, r => books.Contains(F(r, "IT_PARENT_KEY")) && SqlCondition.Holds(where, r));
+        }
+
+        /// <summary>The book and the books below it at any depth.</summary>
+        static HashSet<string> BookTree(string bookKey)
+        {
             var books = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { bookKey ?? "" };
             for (int n = 0; n != books.Count;)
             {
                 n = books.Count;
                 books.UnionWith(SeedRows("BOOKS").Where(b => books.Contains(A(b, "IT_PARENT_KEY"))).Select(b => A(b, "ITEM_KEY")));
             }
-            columns ??= Array.Empty<string>();
-            string where = string.Join(" AND ", columns.Select((c, i) => "UPPER(" + c + ") LIKE '%" + (filters?.ElementAtOrDefault(i) ?? "").ToUpperInvariant().Replace("'", "''") + "%'")
-                .Prepend(string.IsNullOrWhiteSpace(filter) ? "1=1" : "(" + filter + ")"));
-            return List(fields, r => books.Contains(F(r, "IT_PARENT_KEY")) && SqlCondition.Holds(where, r));
+            return books;
         }
+
+        // ---- drop-down lists of related-item fields (company, contact, folder) ----
+
+        /// <summary>
+        /// The items a field's drop-down list offers for TABLEKEY: those of the book (with the books
+        /// below it when HIERARCHY), or, for an item (a company), the contacts whose ADDRESSKEY it is.
+        /// </summary>
+        IEnumerable<XElement> TableItems(string tableKey, bool hierarchy)
+        {
+            if (IsBookKey(tableKey))
+            {
+                var books = hierarchy ? BookTree(tableKey) : new HashSet<string>(StringComparer.OrdinalIgnoreCase) { tableKey };
+                return Records().Where(r => books.Contains(F(r, "IT_PARENT_KEY")));
+            }
+            if (Record(tableKey) != null) return Records().Where(r => Same(F(r, "ITEMTYPE_KEY"), "CONTACT") && F(r, "ADDRESSKEY") == tableKey);
+            throw Fault("unknown table '" + tableKey + "'");
+        }
+
+        /// <summary>The text an item shows in a list: its field that comes first in the lists of its book's profile.</summary>
+        static string DisplayText(XElement item) =>
+            F(item, ProfileFields(ProfileOf(F(item, "IT_PARENT_KEY")), true)
+                .OrderBy(f => int.TryParse(A(f, "LIST_SEQUENCE"), out int n) ? n : int.MaxValue).Select(f => A(f, "FIELD")).FirstOrDefault() ?? "ITEM_KEY");
+
+        /// <summary>DISPLAYMEMBER (the item's text) and VALUEMEMBER (its key) of the items whose text starts with TEXT, in text order.</summary>
+        DataSet DropDownTable(string tableKey, string text, bool hierarchy) =>
+            Table("TABLE", TableItems(tableKey, hierarchy).Select(r => (Text: DisplayText(r), Key: F(r, "ITEM_KEY")))
+                .Where(r => r.Text.StartsWith(text ?? "", StringComparison.OrdinalIgnoreCase)).OrderBy(r => r.Text, StringComparer.OrdinalIgnoreCase)
+                .Select(r => new XElement("ROW", new XAttribute("DISPLAYMEMBER", r.Text), new XAttribute("VALUEMEMBER", r.Key))),
+                "DISPLAYMEMBER", "VALUEMEMBER");
+
+        /// <summary>
+        /// When the list of TABLEKEY last changed, as yyyyMMddHHmmssfff: the latest write of the seed
+        /// and of the registered records it lists (the client keeps the list while this stays).
+        /// </summary>
+        public string GetItemTimeStamp(string itemKey)
+        {
+            var times = TableItems(itemKey, true).Select(r => RecordPath(F(r, "ITEM_KEY"))).Append(RecordPath(itemKey))
+                .Where(File.Exists).Select(File.GetLastWriteTime).Append(File.GetLastWriteTime(Path.Combine(AppContext.BaseDirectory, "OdmaSeed.xml")));
+            return times.Max().ToString("yyyyMMddHHmmssfff", CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>The list of the book and, with FINDFROMHIERARCHY, of the books below it; levels are of word tables, which the seed has not.</summary>
+        public DataSet LoadTableInBooksHierarchy(string tableKey, string tableChildType, string text, bool largeTable, int tableLevel, string concatedValues,
+            string parentKey, bool findFromHierarchy) => DropDownTable(tableKey, text, findFromHierarchy);
+
+        public DataSet LoadTableInBook(string tableKey, string tableChildType, string text, bool largeTable, int tableLevel, string concatedValues, string parentKey) =>
+            DropDownTable(tableKey, text, false);
+
+        public DataSet LoadTable(string tableKey, string tableChildType, string text, bool largeTable, int tableLevel, string concatedValues) =>
+            DropDownTable(tableKey, text, false);
 
         /// <summary>"FIELD=value|..." of the related item's fields that the document book's profile has.</summary>
         public string GetRelItemFieldValues(string relItemTypeKey, string relItemKey, string documentBookKey)
