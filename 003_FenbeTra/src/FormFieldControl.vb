@@ -902,6 +902,12 @@ Public Class FormFieldControl
                 End If
             End If
 
+            ' The worker fills the shared list through its Invoke. The list's window must exist
+            ' on this (the form's) thread first: Mono makes a missing one on the calling thread,
+            ' where it never paints, so the list would show as an empty box.
+            If Not m_DropDownBox Is Nothing AndAlso Not m_DropDownBox.IsHandleCreated Then
+                Dim hList As IntPtr = m_DropDownBox.Handle
+            End If
             ' Parameters reach the worker only through these fields, so they must be set before
             ' Start.
             m_sSearchText = sText
