@@ -303,6 +303,40 @@ Public Class OdmaDialogsTests
     End Sub
 
     <Fact>
+    Public Sub TypingInTheCompanyBoxListsTheMatchingCompanyAndThePickKeepsItsKey()
+        Dim asSeen As New List(Of String)
+        Dim oSteps As New OdmaUser
+        SaveAsUpToTheForm(oSteps)
+        oSteps.Upon("frmSaveFile", Sub(oForm)
+                                       Field(oForm, "SUBJECT1").Text = "Order"
+                                       Dim lstCombo As ListBox = CType(OdmaUser.Find(oForm, "lstFormCombo"), ListBox)
+                                       Field(oForm, "COMPANY").Focus() ' entering the box fills its list
+                                       Field(oForm, "COMPANY").Text = "acm"
+                                       For i As Integer = 1 To 100
+                                           If lstCombo.Visible AndAlso lstCombo.SelectedIndex >= 0 Then Exit For
+                                           Application.DoEvents()
+                                           Threading.Thread.Sleep(50)
+                                       Next
+                                       asSeen.Add(String.Join("|", lstCombo.Items.Cast(Of Object)().Select(Function(o) lstCombo.GetItemText(o))))
+                                       asSeen.Add(lstCombo.GetItemText(lstCombo.SelectedItem))
+                                       GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(lstCombo, New Object() {EventArgs.Empty})
+                                       asSeen.Add(Field(oForm, "COMPANY").Text)
+                                       OdmaUser.Click(oForm, "btnNext") ' Finish
+                                   End Sub)
+        Dim iReturn As Integer
+        Dim sId As String = m_oOdma.SaveAs(iReturn, "", ".txt", 0)
+        Assert.True(oSteps.Done)
+        Assert.Equal(New String() {"Acme Trading|Bakker Bouw", "Acme Trading", "Acme Trading"}, asSeen.ToArray())
+        Dim xCompany As Xml.Linq.XElement = OdmaUser.Record(CStr(OdmaUser.Record(mdlGlobal.Odma2Dorneno(sId)).Element("IT_PARENT_KEY"))).Element("COMPANY")
+        Assert.Equal("ADR1", CStr(xCompany.Attribute("KEY")))
+        ' The list the client cached, in its temporary folder (the working folder when none is set).
+        Dim sTempPath As String = JoinNow.Common.ActiveEnvironment.DornenoConfig(JoinNow.RegSettingKey.TempPath)
+        For Each sCached As String In Directory.GetFiles(If(sTempPath = "", ".", sTempPath), "DD_*_RELATIONS_ADDRESS.xml")
+            File.Delete(sCached)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub PostcodeSearchTextNeedsFourDigitsTwoLettersAndANumberOnTheRightSide()
         Dim oForm As New FormControl With {.Server = Environment.ServerObject}
         Assert.Equal(mdlGlobal.LoadString("wrongpostalcode"), oForm.DoPostalCodeSearch("AB3511"))
