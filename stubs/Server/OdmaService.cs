@@ -95,7 +95,8 @@ namespace DocumentServerStandIn
 
     public sealed partial class DornenoDirect
     {
-        static readonly XElement Seed = XElement.Load(Path.Combine(AppContext.BaseDirectory, "OdmaSeed.xml"));
+        static readonly string SeedFile = Path.Combine(AppContext.BaseDirectory, "OdmaSeed.xml");
+        static readonly XElement Seed = XElement.Load(SeedFile);
 
         static IEnumerable<XElement> SeedRows(string group) => Seed.Elements(group).Elements();
 

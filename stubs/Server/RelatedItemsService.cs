@@ -258,7 +258,7 @@ namespace DocumentServerStandIn
         public string GetItemTimeStamp(string itemKey)
         {
             var times = TableItems(itemKey, true).Select(r => RecordPath(F(r, "ITEM_KEY"))).Append(RecordPath(itemKey))
-                .Where(File.Exists).Select(File.GetLastWriteTime).Append(File.GetLastWriteTime(Path.Combine(AppContext.BaseDirectory, "OdmaSeed.xml")));
+                .Where(File.Exists).Select(File.GetLastWriteTime).Append(File.GetLastWriteTime(SeedFile));
             return times.Max().ToString("yyyyMMddHHmmssfff", CultureInfo.InvariantCulture);
         }
 
