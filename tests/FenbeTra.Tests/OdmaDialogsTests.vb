@@ -310,25 +310,39 @@ Public Class OdmaDialogsTests
         oSteps.Upon("frmSaveFile", Sub(oForm)
                                        Field(oForm, "SUBJECT1").Text = "Order"
                                        Dim lstCombo As ListBox = CType(OdmaUser.Find(oForm, "lstFormCombo"), ListBox)
-                                       Field(oForm, "COMPANY").Focus() ' entering the box fills its list
-                                       Field(oForm, "COMPANY").Text = "acm"
-                                       For i As Integer = 1 To 100
-                                           If lstCombo.Visible AndAlso lstCombo.SelectedIndex >= 0 Then Exit For
-                                           Application.DoEvents()
-                                           Threading.Thread.Sleep(50)
-                                       Next
+                                       Dim txtCompany As Control = Field(oForm, "COMPANY")
+                                       txtCompany.Focus() ' entering the box fills its list
+                                       Dim Search = Sub(sTyped As String, sFound As String)
+                                                        txtCompany.Text &= sTyped
+                                                        For i As Integer = 1 To 100
+                                                            If lstCombo.Visible AndAlso lstCombo.GetItemText(lstCombo.SelectedItem) = sFound Then Exit For
+                                                            Application.DoEvents()
+                                                            Threading.Thread.Sleep(50)
+                                                        Next
+                                                    End Sub
+                                       Dim Raise = Sub(oControl As Control, sEvent As String, oArgs As EventArgs)
+                                                       GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl, New Object() {oArgs})
+                                                   End Sub
+                                       Search("acm", "Acme Trading")
                                        asSeen.Add(String.Join("|", lstCombo.Items.Cast(Of Object)().Select(Function(o) lstCombo.GetItemText(o))))
                                        asSeen.Add(lstCombo.GetItemText(lstCombo.SelectedItem))
-                                       GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(lstCombo, New Object() {EventArgs.Empty})
-                                       asSeen.Add(Field(oForm, "COMPANY").Text)
+                                       ' A ';' (the key Mono gives for it) takes the highlighted company and starts a second one.
+                                       Raise(txtCompany, "OnKeyDown", New KeyEventArgs(Keys.OemSemicolon))
+                                       txtCompany.Text &= ";"
+                                       Raise(txtCompany, "OnKeyUp", New KeyEventArgs(Keys.OemSemicolon))
+                                       asSeen.Add(txtCompany.Text)
+                                       asSeen.Add(CType(OdmaUser.Find(oForm, "FormFieldCOMPANY"), FormFieldControl).FieldAttributes)
+                                       Search("bak", "Bakker Bouw")
+                                       Raise(lstCombo, "OnClick", EventArgs.Empty)
+                                       asSeen.Add(txtCompany.Text)
                                        OdmaUser.Click(oForm, "btnNext") ' Finish
                                    End Sub)
         Dim iReturn As Integer
         Dim sId As String = m_oOdma.SaveAs(iReturn, "", ".txt", 0)
         Assert.True(oSteps.Done)
-        Assert.Equal(New String() {"Acme Trading|Bakker Bouw", "Acme Trading", "Acme Trading"}, asSeen.ToArray())
+        Assert.Equal(New String() {"Acme Trading|Bakker Bouw", "Acme Trading", "Acme Trading;", " BOOKKEYS='' KEY='ADR1'", "Bakker Bouw"}, asSeen.ToArray())
         Dim xCompany As Xml.Linq.XElement = OdmaUser.Record(CStr(OdmaUser.Record(mdlGlobal.Odma2Dorneno(sId)).Element("IT_PARENT_KEY"))).Element("COMPANY")
-        Assert.Equal("ADR1", CStr(xCompany.Attribute("KEY")))
+        Assert.Equal("ADR2", CStr(xCompany.Attribute("KEY")))
         ' The list the client cached, in its temporary folder (the working folder when none is set).
         Dim sTempPath As String = JoinNow.Common.ActiveEnvironment.DornenoConfig(JoinNow.RegSettingKey.TempPath)
         For Each sCached As String In Directory.GetFiles(If(sTempPath = "", ".", sTempPath), "DD_*_RELATIONS_ADDRESS.xml")
