@@ -1,8 +1,8 @@
 /* Plain stand-in for user32.dll, the Windows window manager library (not to be had here).
  * Mono loads it as libuser32.so through the dllmap in the .config of the assembly that declares the
  * P/Invoke (JoinNow.exe.config, WelriNor.dll.config, FenbeTra.dll.config); only the functions that
- * the code on its paths calls. Windows here are X windows: the X display the program runs on is asked through libX11,
- * loaded at run time. X windows have no Windows class name: the class of the window in front is the
+ * the code on its paths calls. Windows here are X windows: the X display the program runs on is
+ * asked through libX11, loaded at run time. X windows have no Windows class name: the class of the window in front is the
  * one the host program in front names in the environment variable FOREGROUND_WINDOW_CLASS (Excel's
  * main window is "XLMAIN"); GetClassName copies it, or gives 0 when none is named; GetClassNameW,
  * which callers declared with CharSet.Unicode get, copies it as UTF-16. */

@@ -320,20 +320,17 @@ Public Class OdmaDialogsTests
                                                             Threading.Thread.Sleep(50)
                                                         Next
                                                     End Sub
-                                       Dim Raise = Sub(oControl As Control, sEvent As String, oArgs As EventArgs)
-                                                       GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl, New Object() {oArgs})
-                                                   End Sub
                                        Search("acm", "Acme Trading")
                                        asSeen.Add(String.Join("|", lstCombo.Items.Cast(Of Object)().Select(Function(o) lstCombo.GetItemText(o))))
                                        asSeen.Add(lstCombo.GetItemText(lstCombo.SelectedItem))
                                        ' A ';' (the key Mono gives for it) takes the highlighted company and starts a second one.
-                                       Raise(txtCompany, "OnKeyDown", New KeyEventArgs(Keys.OemSemicolon))
+                                       OdmaUser.Raise(txtCompany, "OnKeyDown", New KeyEventArgs(Keys.OemSemicolon))
                                        txtCompany.Text &= ";"
-                                       Raise(txtCompany, "OnKeyUp", New KeyEventArgs(Keys.OemSemicolon))
+                                       OdmaUser.Raise(txtCompany, "OnKeyUp", New KeyEventArgs(Keys.OemSemicolon))
                                        asSeen.Add(txtCompany.Text)
                                        asSeen.Add(CType(OdmaUser.Find(oForm, "FormFieldCOMPANY"), FormFieldControl).FieldAttributes)
                                        Search("bak", "Bakker Bouw")
-                                       Raise(lstCombo, "OnClick", EventArgs.Empty)
+                                       OdmaUser.Raise(lstCombo, "OnClick", EventArgs.Empty)
                                        asSeen.Add(txtCompany.Text)
                                        OdmaUser.Click(oForm, "btnNext") ' Finish
                                    End Sub)

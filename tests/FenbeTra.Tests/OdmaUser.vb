@@ -177,6 +177,11 @@ Friend Class OdmaUser
         CType(Find(oParent, sButton), Button).PerformClick()
     End Sub
 
+    ''' <summary>Raises an event of the control as its own input does (sEvent: "OnKeyDown", "OnClick", ...).</summary>
+    Public Shared Sub Raise(ByVal oControl As Control, ByVal sEvent As String, ByVal oArgs As EventArgs)
+        GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl, New Object() {oArgs})
+    End Sub
+
     Private Shared Iterator Function Controls(Of T As Control)(ByVal oParent As Control) As IEnumerable(Of T)
         For Each oChild As Control In oParent.Controls
             If TypeOf oChild Is T Then Yield CType(oChild, T)

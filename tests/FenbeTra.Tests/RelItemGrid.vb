@@ -17,7 +17,7 @@ Friend Class RelItemGrid
             If oGrid.Columns(i).DataField = sField Then oGrid.Columns(i).FilterText = sText
         Next
         CType(Member(oGrid, "_filterActive"), FieldInfo).SetValue(oGrid, True)
-        GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oGrid, New Object() {New KeyPressEventArgs(ChrW(13))})
+        OdmaUser.Raise(CType(oGrid, Control), "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
         CType(Member(oGrid, "_filterActive"), FieldInfo).SetValue(oGrid, False)
     End Sub
 
