@@ -209,14 +209,12 @@ Public Module mdlGlobal
         JoinNow.Common.LogError(ex, sWhere)
     End Sub
 
-    Private ReadOnly m_rmStrings As New Resources.ResourceManager("JoinNow.Strings", GetType(JoinNow.Common).Assembly) With {.IgnoreCase = True}
-
     ''' <summary>
     ''' A text of the shared string table (JoinNow's Strings) in the user's language; empty when
     ''' the table has none, so that callers can fall back (frmSelectFile uses "document" then).
     ''' </summary>
     Public Function LoadString(ByVal sId As String) As String
-        Return If(m_rmStrings.GetString(sId), String.Empty)
+        Return If(JoinNow.Common.FindString(sId), String.Empty)
     End Function
 
     ''' <summary>Nothing and DBNull give an empty string, anything else its text.</summary>

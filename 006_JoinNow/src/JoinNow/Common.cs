@@ -300,6 +300,12 @@ namespace JoinNow
             return m_rmStrings.GetString(sId, oCulture) ?? sId;
         }
 
+        /// <summary>A text of the string table in the user's language; null when it has none.</summary>
+        public static string FindString(string sId)
+        {
+            return m_rmStrings.GetString(sId);
+        }
+
         public static void LogError(Exception ex, string sWhere)
         {
             Trace.WriteLine(string.Format("{0}: {1}", sWhere, ex));
