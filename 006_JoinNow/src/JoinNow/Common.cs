@@ -382,7 +382,7 @@ namespace JoinNow
             {
                 return sOdmaKey ?? string.Empty;
             }
-            string sKeyPart = sOdmaKey.IndexOf('$') < 0 ? sOdmaKey : sOdmaKey.Substring(0, sOdmaKey.IndexOf('$'));
+            string sKeyPart = sOdmaKey.Split('$')[0];
             return Path.GetFileNameWithoutExtension(sKeyPart.Substring(sKeyPart.LastIndexOf('\\') + 1));
         }
 
