@@ -173,7 +173,7 @@ namespace Dorneno.DornenoDoc
           OnOutOfMemoryExceptionCaught((Exception)o);
       }
       else
-        Write(o.ToString(), category);
+        Write(Convert.ToString(o), category);
     }
 
     public override void Write(string message)
@@ -192,10 +192,10 @@ namespace Dorneno.DornenoDoc
       WriteLog(message, category);
     }
 
-    private static string m_sLastMessage = "";
+    private string m_sLastMessage = "";
     /// <summary>
-    /// A message identical to the previous one is dropped, compared across all listener instances
-    /// because the field is static. A dropped message leaves m_StackFrame set, so the next log line
+    /// A message identical to the previous one written by this listener instance is dropped.
+    /// A dropped message leaves m_StackFrame set, so the next log line
     /// reports the wrong caller.
     /// </summary>
     private void WriteLog(string message, string category)
