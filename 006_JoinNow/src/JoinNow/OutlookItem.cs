@@ -267,6 +267,7 @@ namespace JoinNow
             catch (Exception ex) 
             { 
                 System.Diagnostics.Trace.Write(ex);
+                sSavePath = null;
             }
 
             return sSavePath; 
@@ -389,7 +390,7 @@ namespace JoinNow
                                 {
                                     iDialogResult = fileTransfer.DownloadFile();
 
-                                    if (iDialogResult == (int)Common.ODMA_Download.ODMA_DOWNLD_OK)
+                                    if (iDialogResult == (int)Common.ODMA_Download.ODMA_DOWNLD_OK || iDialogResult == (int)Common.ODMA_Download.ODMA_DOWNLD_ALREADY)
                                     {
                                         sFileName = oJoinBlob.FileName.Trim();
 
@@ -465,7 +466,12 @@ namespace JoinNow
                         oAttachment.AttachmentNumber = i;
                         oAttachment.AttachmentName = Item.Attachments[i].FileName;
 
-                        contentID = Item.Attachments[i].PropertyAccessor.GetProperty(ATTACHMENTCONTENTIDPROP).ToString();
+                        contentID = string.Empty;
+                        try
+                        {
+                            contentID = Item.Attachments[i].PropertyAccessor.GetProperty(ATTACHMENTCONTENTIDPROP).ToString();
+                        }
+                        catch (Exception exProp) { System.Diagnostics.Trace.Write(exProp); }
 
                         // An attachment counts as embedded when the HTML body contains a cid:
                         // reference to either its file name or its content ID.
