@@ -522,6 +522,7 @@ public class JoinNowFileTransfer
         string sZipFile = null;
         bool bResult = false;
         bool bRemoveTempCopy = true;
+        bool bRegistered = false;
 
         try
         {
@@ -542,7 +543,8 @@ public class JoinNowFileTransfer
             sFileOnClient = System.IO.DornenoTempFile.GetTempFileName(m_sTempPath, System.IO.Path.GetExtension(FilePath));
             Trace.Write("UploadFileInternally: sFileOnClient=" + sFileOnClient);
 
-            if (RegisterOrWaitForFileUpload(FileKey))
+            bRegistered = RegisterOrWaitForFileUpload(FileKey);
+            if (bRegistered)
             {
                 // If the working copy cannot be made, upload straight from the original and turn
                 // off the temp-copy delete so the finally block never deletes the user's document.
@@ -575,13 +577,8 @@ public class JoinNowFileTransfer
                     }
                 }
 
-                // The marker is removed only on success, so after a failed attempt the next retry
-                // within 45 seconds waits on this process's own marker and then returns false
-                // until the marker is a minute old.
-                if (bResult)
-                {
-                    UnregisterFileUpload(FileKey);
-                }
+                // The marker is removed in the finally block after every attempt, so a retry does
+                // not wait on this process's own marker.
             }
             else
             {
@@ -609,6 +606,11 @@ public class JoinNowFileTransfer
             if (!string.IsNullOrEmpty(sZipFile))
             {
                 System.IO.File.Delete(sZipFile);
+            }
+
+            if (bRegistered)
+            {
+                UnregisterFileUpload(FileKey);
             }
 
             // Runs on every path, including the one where another process held the upload marker.
@@ -680,7 +682,7 @@ public class JoinNowFileTransfer
 
     /// <summary>
     /// Returns true only after writing its own start marker; the caller must remove it through
-    /// UnregisterFileUpload, which here happens only when the upload succeeded.
+    /// UnregisterFileUpload, which here happens after every attempt.
     /// </summary>
     private bool RegisterOrWaitForFileUpload(string sItemKey)
     {

@@ -71,5 +71,20 @@ namespace JoinNow.Tests
             Assert.Equal(0, oFileChecksum.FailedFileUploadCount);
             Assert.Equal("short and longer", Encoding.UTF8.GetString(DocumentServer.Content(sKey)));
         }
+
+        [Fact]
+        public void AnUploadRetriedAfterAFailedAttemptIsStored()
+        {
+            string sKey = StoredDocument(Encoding.UTF8.GetBytes("first version"));
+            JoinNowFileTransfer oTransfer = Transfer(sKey);
+            oTransfer.DownloadFile();
+            File.AppendAllText(oTransfer.FilePath, ", changed");
+            bool bFail = true;
+            oTransfer.OnBeforeFileUploaded += (sender, sCopy) => { if (bFail) { bFail = false; throw new IOException("disk full"); } };
+
+            Assert.False(oTransfer.UploadFileInternally());
+            Assert.True(oTransfer.UploadFileInternally());
+            Assert.Equal("first version, changed", Encoding.UTF8.GetString(DocumentServer.Content(sKey)));
+        }
     }
 }
