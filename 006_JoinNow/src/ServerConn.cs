@@ -1333,10 +1333,10 @@ public class ServerConn
 
         try
         {
-            // IndexOf(...) > 0 does not match a key found at position 0 of the list. A key that is
+            // A key found anywhere in the list, including position 0, uses the external lookup. A key that is
             // not present falls back to the plain lookup. The & operator evaluates both sides.
-            if (ExternalBookList.Length > 0
-                & ExternalBookList.IndexOf(sTableBookKey) > 0)
+            if (ExternalBookList.Length > 0 & !string.IsNullOrEmpty(sTableBookKey)
+                & ExternalBookList.IndexOf(sTableBookKey) >= 0)
             {
                 return Server.GetExternalRelItemFieldValues
                 (sRelItemTypeKey, sRelItemKey,
