@@ -342,7 +342,11 @@ namespace Dorneno.Scanning
                                                 pBitmap.Dispose();
                                             }
                                         }
-                                        catch { }
+                                        catch (Exception ex)
+                                        {
+                                            Trace.Write(ex);
+                                            m_bIsEmptyPage = false;
+                                        }
                                         if (!m_bIsEmptyPage)
                                         {
                                             break;
