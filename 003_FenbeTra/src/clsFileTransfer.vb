@@ -371,6 +371,7 @@ Public Class clsFileTransfer
         Dim sUploadId As String
         Dim bBufferArray() As Byte = Nothing
         Dim bUpLoadReturnCode As Boolean = False
+        Dim bRegistered As Boolean = False
         Dim iOldProgress As Integer
         Dim iProgress As Integer
         Dim cfsCompressedFile As System.IO.FileStream
@@ -412,7 +413,8 @@ Public Class clsFileTransfer
                 If mdlGlobal.Compress(sTempFileName, sCompressedFileName) = True Then
                     sUploadId = Server.StartFileUpload(Key)
 
-                    If RegisterOrWaitForFileUpload(Key) Then
+                    bRegistered = RegisterOrWaitForFileUpload(Key)
+                    If bRegistered Then
 
 
                         cfsCompressedFile = New System.IO.FileStream(sCompressedFileName, System.IO.FileMode.Open)
@@ -460,12 +462,8 @@ Public Class clsFileTransfer
                             oFileTransferProgress.SetProgress(100, "save")
                         End If
 
-                        ' The local marker is cleared only after every part was accepted. After a
-                        ' failed part it stays and expires through the one minute rule in
-                        ' RegisterOrWaitForFileUpload.
                         If bUpLoadReturnCode Then
                             bUpLoadReturnCode = Server.EndFileUpload(Key, sUploadId, Me.CreateVersion)
-                            Me.EndFileUpload(Key)
                         End If
 
                     Else
@@ -487,6 +485,11 @@ Public Class clsFileTransfer
             'delete compression files
             System.IO.File.Delete(sTempFileName)
             System.IO.File.Delete(sCompressedFileName)
+
+            ' The local marker is cleared after every attempt, so a retry does not wait on it.
+            If bRegistered Then
+                Me.EndFileUpload(Key)
+            End If
 
             If ShowProgress Then
                 oFileTransferProgress.FadeOut()
