@@ -2223,7 +2223,7 @@ Public Class FormFieldControl
     Private Sub UpdateSelectedItems(ByVal sItemKey As String)
         Try
             Dim dsSelectedItem As DataSet
-            If m_Server.FilterAsXML AndAlso m_Server.ExternalBookList.IndexOf(m_sTableKey) > 0 Then
+            If m_Server.FilterAsXML AndAlso m_sTableKey <> String.Empty AndAlso m_Server.ExternalBookList.IndexOf(m_sTableKey) >= 0 Then
                 Dim sFilterXMLString As String = "<FILTERSQL>A.IT_PARENT_KEY = '" & Microsoft.VisualBasic.Strings.Replace(m_sTableKey, "'", "''") & "'</FILTERSQL><FILTERXML FIELDNAME='ITEM_KEY' FILTERVALUE='=" & XMLEncode(ConvertNull(sItemKey)) & "'/>"
                 dsSelectedItem = m_Server.GetFilteredListItems("A.*", sFilterXMLString, String.Empty, False, "A", m_sTableKey)
             Else
