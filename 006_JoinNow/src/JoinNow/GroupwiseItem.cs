@@ -279,11 +279,12 @@ namespace JoinNow
       catch (Exception ex)  
       {
         Trace.Write(ex);
+        sStoragePath = null;
       }
 
-      // This returns null if no active environment is set. Otherwise the path is returned even
-      // when the handler did not write the file.
-      return sStoragePath; // String will be empty if an error ocurred
+      // This returns null if no active environment is set or an error occurred. Otherwise the
+      // path is returned even when the handler did not write the file.
+      return sStoragePath;
     }
 
     // Save an attachment from current groupwise item
