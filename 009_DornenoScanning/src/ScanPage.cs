@@ -303,6 +303,10 @@ namespace Dorneno.Scanning
                                             Trace.WriteLine(String.Format("PDF source page number {0} is empty (converted unsupported image format).", m_iSourcePageNumber));
                                         }
                                     }
+                                    else
+                                    {
+                                        m_bIsEmptyPage = false;
+                                    }
                                 }
                                 else
                                 {
@@ -359,6 +363,7 @@ namespace Dorneno.Scanning
                     catch (Exception ex)
                     {
                         Trace.Write(ex);
+                        m_bIsEmptyPage = false;
                     }
                     // Always release the extracted images, whatever the result, so repeated checks
                     // do not hold on to GDI memory. The array field itself is not cleared.
