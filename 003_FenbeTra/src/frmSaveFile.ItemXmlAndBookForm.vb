@@ -265,9 +265,9 @@ Partial Public Class frmSaveFile
     End Sub
 
     Private Function MayExit() As Boolean
-        Dim s As String = String.Empty
+        Dim sMessage As String = String.Empty
 
-        s = Form.MayExit()
+        sMessage = Form.MayExit()
 
         If HierarchicalBookSelector.MandatorySubBook Then
             ' Validate the hierarchical book is not selected with filed
@@ -275,27 +275,27 @@ Partial Public Class frmSaveFile
                 ' The "mandatoryfault" heading is added only when the form reported nothing;
                 ' otherwise the label is appended to the form's message. Asterisks are removed
                 ' from the label.
-                If IsNullOrEmpty(s) Then
-                    s = LoadString("mandatoryfault") & vbNewLine & HierarchicalBookSelector.lblBookFieldDesc.Text.Replace("*", "") & vbNewLine
+                If IsNullOrEmpty(sMessage) Then
+                    sMessage = LoadString("mandatoryfault") & vbNewLine & HierarchicalBookSelector.lblBookFieldDesc.Text.Replace("*", "") & vbNewLine
                 Else
-                    s = s & HierarchicalBookSelector.lblBookFieldDesc.Text.Replace("*", "") & vbNewLine
+                    sMessage = sMessage & HierarchicalBookSelector.lblBookFieldDesc.Text.Replace("*", "") & vbNewLine
                 End If
             End If
         End If
 
         ' Step validation runs only when the earlier checks passed, so one message is shown at a
         ' time.
-        If s = String.Empty Then
+        If sMessage = String.Empty Then
             If m_iVisibleStep = STEP_FILTER Then
-                s = oSelectRelItem.MayExit()
+                sMessage = oSelectRelItem.MayExit()
             ElseIf m_iVisibleStep = STEP_SELECTLINKEDDOCUMENTITEM Then
-                s = oSelectLinkDocs.MayExit()
+                sMessage = oSelectLinkDocs.MayExit()
             End If
         End If
-        If s <> "" Then
+        If sMessage <> "" Then
             'JOIN 2537
             '09/06/06 ODMA activation does not work with a file that begins with the term "Microsoft Office"
-            MsgBox(s, MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "JOIN Now")
+            MsgBox(sMessage, MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "JOIN Now")
             MayExit = False
         Else
             ' When the addressee is not alive, saving proceeds only if the user answers Yes.
@@ -331,11 +331,11 @@ Partial Public Class frmSaveFile
         ActiveInGroupwise = (m_iClientHwnd = 0 And (ws_mail_allusers_subscribe Or m_bGroupwiseNoHwnd))
 
         If ActiveInOutlook Then
-            Dim fn As String = GetOutlookFolderName()
-            If fn.Length > 0 Then
+            Dim sFolderName As String = GetOutlookFolderName()
+            If sFolderName.Length > 0 Then
                 ' The Outlook folder name selects a per-folder remembered book, stored under
                 ' "<folder>.Save".
-                sBookKeySelected = User.UserSetting(fn & ".Save")
+                sBookKeySelected = User.UserSetting(sFolderName & ".Save")
             End If
         End If
 
@@ -494,12 +494,12 @@ Partial Public Class frmSaveFile
                     ToggleHierarchicalBookSelector(True, bookInfo.ExclusiveDocumentBookKey, Form.FolderItemKey,
                                                    bookInfo.MandatorySubBook)
                 Else
-                    Dim bInfo As BookInfo = RetrieveBookInfo(Me.SelectedDocumentBookKey, m_htBookItemTypes)
+                    Dim oBookInfo As BookInfo = RetrieveBookInfo(Me.SelectedDocumentBookKey, m_htBookItemTypes)
 
                     ' If it is a hierarchical subbok show the sub level radio list
-                    If bInfo.HierachicalBook Then
+                    If oBookInfo.HierachicalBook Then
                         ToggleHierarchicalBookSelector(True, Me.SelectedDocumentBookKey, Form.FolderItemKey,
-                                                       bInfo.MandatorySubBook)
+                                                       oBookInfo.MandatorySubBook)
                     Else
                         ToggleHierarchicalBookSelector(False)
                     End If
@@ -579,10 +579,7 @@ Partial Public Class frmSaveFile
             Dim iDifferenceInHeight As Integer = iTotalPanelHeight - Form.Top
 
             Form.Location = New System.Drawing.Point(Form.Location.X, iTotalPanelHeight)
-            Dim oFormControl As FormControl = Form
-            With oFormControl
-                .Height -= iDifferenceInHeight
-            End With
+            Form.Height -= iDifferenceInHeight
             HierarchicalBookSelector.Location = New System.Drawing.Point(25, 10)
             HierarchicalBookSelector.Visible = True
             HierarchicalBookSelector.Server = Server

@@ -90,7 +90,6 @@ Partial Public Class frmSaveFile
                 Else 'Old file format
                     Dim sDdmerge As String
                     Dim sMergeTemplateFile As String
-                    Dim sArguments As String
 
                     sDdmerge = IO.Path.Combine(System.Environment.GetEnvironmentVariable("windir"), "ddmerge.exe")
                     sDocumentFile = sEncyFile
@@ -104,35 +103,34 @@ Partial Public Class frmSaveFile
                     System.IO.File.Move(sTemplateFile, sMergeTemplateFile)
 
                     Dim iArg As Integer
-                    Dim m_sArguments As New StringBuilder
+                    Dim sbArguments As New StringBuilder
 
                     ' Seven quoted arguments in a fixed order; positions 4 and 5 stay as empty ""
                     ' so later values keep their place, e.g. "tpl" "doc" "lang" "" "" "1" "1".
                     For iArg = 1 To 7
-                        If m_sArguments.Length > 0 Then m_sArguments.Append(" ")
-                        m_sArguments.Append("""")
+                        If sbArguments.Length > 0 Then sbArguments.Append(" ")
+                        sbArguments.Append("""")
 
                         Select Case iArg
                             Case 1
-                                m_sArguments.Append(sMergeTemplateFile)
+                                sbArguments.Append(sMergeTemplateFile)
                             Case 2
-                                m_sArguments.Append(sDocumentFile)
+                                sbArguments.Append(sDocumentFile)
                             Case 3
-                                m_sArguments.Append(User.GetLanguageAsString)
+                                sbArguments.Append(User.GetLanguageAsString)
                             Case 6
-                                m_sArguments.Append("1")
+                                sbArguments.Append("1")
                             Case 7
-                                m_sArguments.Append("1")
+                                sbArguments.Append("1")
                         End Select
 
-                        m_sArguments.Append("""")
+                        sbArguments.Append("""")
                     Next
 
                     ' Merge DOT file with ENCY file
-                    sArguments = m_sArguments.ToString
                     ' Blocks until ddmerge exits, because the merged template file is moved right
                     ' after and must be complete.
-                    Diagnostics.Process.Start(sDdmerge, sArguments).WaitForExit()
+                    Diagnostics.Process.Start(sDdmerge, sbArguments.ToString).WaitForExit()
                     ' Move merged file with WVD
                     System.IO.File.Move(sMergeTemplateFile, sDornenoFile)
                 End If
@@ -140,8 +138,8 @@ Partial Public Class frmSaveFile
             fttrans.CreateVersion = True
             ' The upload runs on its own thread, so this method returns before it ends, and
             ' exceptions inside UploadFile are not caught by this Try.
-            Dim t2 As New System.Threading.Thread(AddressOf fttrans.UploadFile)
-            t2.Start()
+            Dim oUploadThread As New System.Threading.Thread(AddressOf fttrans.UploadFile)
+            oUploadThread.Start()
         Catch ex As Exception
             LogError(ex, "frmSaveFile.MergeItemWithDot")
         End Try
@@ -239,7 +237,7 @@ Partial Public Class frmSaveFile
             Dim NTVNode As TreeNode
             Dim sItemType As String = "DOCUMENT"
             Dim oBookInfo As BookInfo
-            Dim m_UseStrictFilterCondition As Boolean
+            Dim bHasStrictFilterColumn As Boolean
 
             ' Retrieve Book Itemtype
             If Not m_htBookItemTypes(sParentKey) Is Nothing Then sItemType = RetrieveBookInfo(sParentKey, m_htBookItemTypes).ItemType
@@ -254,7 +252,7 @@ Partial Public Class frmSaveFile
                 DSBooks = Server.GetBooks(sParentKey, "CONTAINER", "C")
             End If
             ' BOL4 is optional; without it every node gets False.
-            m_UseStrictFilterCondition = DSBooks.Tables(0).Columns.Contains("BOL4")
+            bHasStrictFilterColumn = DSBooks.Tables(0).Columns.Contains("BOL4")
 
             For Each DRBook In DSBooks.Tables(0).Select()
                 NTVNode = New TreeNode
@@ -274,7 +272,7 @@ Partial Public Class frmSaveFile
                     NTVNode.ImageIndex = NTVNode.Parent.ImageIndex
                     NTVNode.SelectedImageIndex = NTVNode.Parent.SelectedImageIndex
                 End If
-                If m_UseStrictFilterCondition Then
+                If bHasStrictFilterColumn Then
                     m_htUseStrictFilterCondition(NTVNode.Tag) = ConvertNull(DRBook("BOL4")).TrimEnd
                 Else
                     m_htUseStrictFilterCondition(NTVNode.Tag) = False
@@ -358,7 +356,7 @@ Partial Public Class frmSaveFile
     ''' Set while Height is changed, because that raises SizeChanged, which calls LocationChanged
     ''' again.
     ''' </summary>
-    Private lListBoxResizing As Boolean
+    Private m_bListBoxResizing As Boolean
 
     Private Sub lstFormCombo_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFormCombo.SizeChanged
         lstFormCombo_LocationChanged(sender, e)
@@ -369,7 +367,7 @@ Partial Public Class frmSaveFile
         Dim ItemCount As Integer
 
         Try
-            If Not lListBoxResizing Then
+            If Not m_bListBoxResizing Then
                 ' At most 8 items are shown.
                 ItemCount = IIf(8 < lstFormCombo.Items.Count, 8, lstFormCombo.Items.Count)
                 ' Rows that fit below the list's top; e.g. client height 300, top 200, item height
@@ -378,15 +376,15 @@ Partial Public Class frmSaveFile
                 MaxHeight = Floor((Me.ClientSize.Height - lstFormCombo.Top - 4) / lstFormCombo.ItemHeight)
                 ' The list is only shrunk here, never made taller.
                 If MaxHeight < ItemCount Then
-                    lListBoxResizing = True
+                    m_bListBoxResizing = True
                     lstFormCombo.Height = MaxHeight * lstFormCombo.ItemHeight + 4
-                    lListBoxResizing = False
+                    m_bListBoxResizing = False
                 End If
             End If
         Catch ex As Exception
             LogError(ex, "frmSaveFile.lstFormCombo_LocationChanged")
             ' Cleared again so a failed resize does not block later ones.
-            lListBoxResizing = False
+            m_bListBoxResizing = False
         End Try
     End Sub
 
@@ -425,7 +423,7 @@ Partial Public Class frmSaveFile
     ''' Only on the details step (3), and not while the left mouse button is down.
     ''' </summary>
     Private Sub HideFormDropDown()
-        If m_iVisibleStep = 3 Then 'Details
+        If m_iVisibleStep = STEP_ITEMDATA Then 'Details
             If lstFormCombo.Visible Then
                 If Not MouseButtons.Equals(MouseButtons.Left) Then
                     If Not (lstFormCombo.Tag Is Nothing) Then

@@ -290,7 +290,7 @@ Partial Public Class frmSaveFile
             ' On leaving step 1 the choice is saved and the file list replaced. A complete Outlook
             ' message clears the list, while attachments go through FilesAndMetaData so their flag
             ' lands in column 3.
-            If m_iVisibleStep = 1 Then
+            If m_iVisibleStep = STEP_TYPE Then
                 'store complete email
                 If Not MailAttachments Is Nothing AndAlso rdbCompleteMsg.Checked Then
                     User.UserSetting("StoreCompleteEmail") = "1"
@@ -313,18 +313,18 @@ Partial Public Class frmSaveFile
     End Sub
 
     Private Function GetAttachmentArrayList() As String(,)
-        Dim iLength As Integer = Me.chkAttachments.Items.Count - 1
-        Dim iNumOfFiles As Integer
+        Dim iLastIndex As Integer = Me.chkAttachments.Items.Count - 1
+        Dim iIndex As Integer
         ' Each attachment gets three columns: name, empty metadata, and checked state as text. An
         ' empty list gives an upper bound of -1 and so no rows.
-        Dim arrAttachmentLines(iLength, 2) As String
+        Dim arrAttachmentLines(iLastIndex, 2) As String
 
-        For iNumOfFiles = 0 To iLength
+        For iIndex = 0 To iLastIndex
 
-            arrAttachmentLines(iNumOfFiles, 0) = (ConvertNull(Me.chkAttachments.Items(iNumOfFiles))).ToString
-            arrAttachmentLines(iNumOfFiles, 1) = String.Empty
+            arrAttachmentLines(iIndex, 0) = ConvertNull(Me.chkAttachments.Items(iIndex))
+            arrAttachmentLines(iIndex, 1) = String.Empty
 
-            arrAttachmentLines(iNumOfFiles, 2) = Me.chkAttachments.GetItemChecked(iNumOfFiles)
+            arrAttachmentLines(iIndex, 2) = Me.chkAttachments.GetItemChecked(iIndex)
 
         Next
 
@@ -349,7 +349,7 @@ Partial Public Class frmSaveFile
                         Else
                             Me.DeleteMailCheckBox.Checked = False
                         End If
-                    ElseIf m_iVisibleStep = 1 Then
+                    ElseIf m_iVisibleStep = STEP_TYPE Then
                         If Me.DeleteMailCheckBox.Checked AndAlso Me.DeleteMailCheckBox.Visible = True Then
                             User.UserSetting("DeleteMails") = "1"
                         Else
@@ -397,7 +397,7 @@ Partial Public Class frmSaveFile
 
 
             'Validate user's selection and go back if a property is required
-            If m_iVisibleStep = 3 AndAlso ValidateItem() = False Then
+            If m_iVisibleStep = STEP_ITEMDATA AndAlso ValidateItem() = False Then
                 Exit Sub
             End If
 
@@ -549,7 +549,7 @@ Partial Public Class frmSaveFile
             Else
 
 
-                If m_iVisibleStep = 2 Then
+                If m_iVisibleStep = STEP_BOOK Then
 
                     ' A node with a blank tag cannot take new items, so the user stays on step 2.
                     If Convert.ToString(tvBooks.SelectedNode.Tag).TrimEnd = "" Then
@@ -588,7 +588,7 @@ Partial Public Class frmSaveFile
 
                 End If
 
-                If m_iVisibleStep = 1 Then
+                If m_iVisibleStep = STEP_TYPE Then
                     User.UserSetting("IsNewItemSelected") = IIf(rdbNewItem.Checked, "1", "0")
                     User.UserSetting("IsNewItemsSelected") = IIf(rdbNewItems.Checked, "1", "0")
                 End If
@@ -640,7 +640,7 @@ Partial Public Class frmSaveFile
             If Me.rdbNewItem.Checked AndAlso (Me.SelectedFolderBookKey.Length > 0 And Me.SelectedDocumentBookKey.Length = 0) Then
 
                 Select Case m_iVisibleStep
-                    Case 2
+                    Case STEP_BOOK
                         m_iVisibleStep = STEP_FILTER
                         Return True
 
@@ -653,11 +653,11 @@ Partial Public Class frmSaveFile
                         'If folder has a document bookline to add the items to
                         If (oBookInfo.HasExclusiveDocumentBook) Then
 
-                            m_iVisibleStep = 3
+                            m_iVisibleStep = STEP_ITEMDATA
                             Me.SelectedDocumentBookKey = oBookInfo.ExclusiveDocumentBookKey
                         Else
 
-                            m_iVisibleStep = 2
+                            m_iVisibleStep = STEP_BOOK
                         End If
                         Return True
                 End Select

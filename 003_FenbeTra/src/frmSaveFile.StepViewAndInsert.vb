@@ -23,10 +23,10 @@ Partial Public Class frmSaveFile
     Private Sub UpdateWindow(Optional ByVal bStepBack As Boolean = False)
 
         pnlWizard.Visible = (m_iVisibleStep = 0)
-        pnlStepTypeSelect.Visible = (m_iVisibleStep = 1)
-        pnlStep1.Visible = (m_iVisibleStep = 2)
-        pnlSaveItem.Visible = (m_iVisibleStep = 3)
-        pnlMerge1.Visible = ((m_iVisibleStep = 4) Or (m_iVisibleStep = STEP_SELECTMERGE))
+        pnlStepTypeSelect.Visible = (m_iVisibleStep = STEP_TYPE)
+        pnlStep1.Visible = (m_iVisibleStep = STEP_BOOK)
+        pnlSaveItem.Visible = (m_iVisibleStep = STEP_ITEMDATA)
+        pnlMerge1.Visible = ((m_iVisibleStep = STEP_NEWMERGE) Or (m_iVisibleStep = STEP_SELECTMERGE))
         pnlStepFilter.Visible = (m_iVisibleStep = STEP_FILTER)
         pnlStepSelectItem.Visible = (m_iVisibleStep = STEP_SELECTLINKEDDOCUMENTITEM)
         btnPrev.Enabled = (m_iVisibleStep > 0)
@@ -46,18 +46,18 @@ Partial Public Class frmSaveFile
         ' This cleans up what the page just left behind. It closes the form's drop-down list, and
         ' when an existing item was chosen it clears the form so stale field values do not carry
         ' over.
-        If m_iPrevStep = 3 Then
+        If m_iPrevStep = STEP_ITEMDATA Then
             If lstFormCombo.Visible = True Then
                 lstFormCombo.Visible = False
             End If
-        ElseIf m_iPrevStep = 1 Then
+        ElseIf m_iPrevStep = STEP_TYPE Then
             If rdbSelectItem.Checked AndAlso Form IsNot Nothing Then
                 Form.ClearControls()
             End If
         End If
 
         Select Case m_iVisibleStep
-            Case 1
+            Case STEP_TYPE
                 lblTitle.Text = LoadString("saveas")
                 lblSubTitle.Text = LoadString("saveassub")
                 rdbNewItem.TabIndex = 0
@@ -88,7 +88,7 @@ Partial Public Class frmSaveFile
                 End If
 
                 btnNext.Enabled = (rdbNewItem.Checked Or rdbSelectItem.Checked Or rdbNewItems.Checked)
-            Case 2
+            Case STEP_BOOK
                 ' Folder books are listed only while the history holds at most two steps and the
                 ' server allows them.
                 m_bShowFolderBooks = (StepHistory.Count <= 2) And Server.ShowFolderBooks
@@ -105,7 +105,7 @@ Partial Public Class frmSaveFile
                     btnNext.Enabled = CheckBookRights(Convert.ToString(tvBooks.SelectedNode.Tag).TrimEnd)
                     tvBooks.Focus()
                 End If
-            Case 3
+            Case STEP_ITEMDATA
                 ' Check-out is offered only when the user may check in and out and the form is not
                 ' running inside the shell, Outlook or GroupWise.
                 If User.MayCheckInOut And Not ActiveInShellIntegration And Not ActiveInOutlook And Not ActiveInGroupwise Then
@@ -158,7 +158,7 @@ Partial Public Class frmSaveFile
                 End If
 
                 btnNext.Text = LoadString(IIf(m_iVisibleStep = TotalSteps(), "finish", "next"))
-            Case 4, STEP_SELECTMERGE
+            Case STEP_NEWMERGE, STEP_SELECTMERGE
                 lblTitle.Text = LoadString("mergeitem")
                 lblSubTitle.Text = LoadString("mergeitemsub")
                 rdbNoMerge.TabIndex = 0
@@ -287,9 +287,9 @@ Partial Public Class frmSaveFile
                                 Form.ExclusiveDocumentBook = True
                                 SelectedDocumentBookKey = oReturnValue.ExclusiveDocumentBookKey
 
-                                m_iVisibleStep = 3
+                                m_iVisibleStep = STEP_ITEMDATA
                             Else
-                                m_iVisibleStep = 2
+                                m_iVisibleStep = STEP_BOOK
                             End If
 
                             ' The nested call shows the chosen step. The rest of this call then
@@ -305,8 +305,8 @@ Partial Public Class frmSaveFile
 
         ' On the item form, Enter and Escape must reach the form fields instead of pressing Next
         ' or Cancel. If step 3 was advanced above, both buttons are restored.
-        AcceptButton = IIf(m_iVisibleStep = 3, Nothing, btnNext)
-        CancelButton = IIf(m_iVisibleStep = 3, Nothing, btnCancel)
+        AcceptButton = IIf(m_iVisibleStep = STEP_ITEMDATA, Nothing, btnNext)
+        CancelButton = IIf(m_iVisibleStep = STEP_ITEMDATA, Nothing, btnCancel)
 
         ' This must stay last. The next call compares m_iPrevStep with the new step to tell a
         ' forward move from a return. The nested UpdateWindow from the join branch also sets it.
@@ -318,14 +318,13 @@ Partial Public Class frmSaveFile
         Dim bClearBooks As Boolean
 
         Select Case m_iVisibleStep
-            Case 3
+            Case STEP_ITEMDATA
                 ' Leaving the item form clears the book and folder binding, so re-entry rebuilds
                 ' them from the current selection.
                 SelectedDocumentBookKey = String.Empty
                 Form.FolderItemKey = String.Empty
                 Form.FolderBooKKey = String.Empty
-            ' The literal 13 is STEP_FILTER and must change with it.
-            Case 13 'Filter Step
+            Case STEP_FILTER 'Filter Step
                 bClearBooks = rdbSelectItem.Checked
         End Select
 
@@ -530,7 +529,7 @@ Partial Public Class frmSaveFile
     Private Function ProcessValidateItemMessage(ByVal sMessage As String) As String
         Dim sReturn As String = String.Empty
         Dim messageArray() As String
-        Dim icommaPos As Integer
+        Dim iPipePos As Integer
         Dim idx As Integer
         Dim sKey As String
         Dim htDuplicates As Hashtable = Nothing
@@ -546,10 +545,10 @@ Partial Public Class frmSaveFile
                     ' place are skipped.
                     For idx = 0 To UBound(messageArray) - 1
                         If messageArray(idx).Length > 0 Then
-                            icommaPos = messageArray(idx).IndexOf("|")
-                            If icommaPos > 0 Then
-                                sKey = messageArray(idx).Substring(0, icommaPos)
-                                sMessage = messageArray(idx).Substring(icommaPos + 1)
+                            iPipePos = messageArray(idx).IndexOf("|")
+                            If iPipePos > 0 Then
+                                sKey = messageArray(idx).Substring(0, iPipePos)
+                                sMessage = messageArray(idx).Substring(iPipePos + 1)
                                 If htDuplicates.ContainsKey(sMessage) Then
                                     htDuplicates(sMessage) &= sKey & vbCrLf
                                 Else
