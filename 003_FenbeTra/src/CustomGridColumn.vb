@@ -13,7 +13,7 @@ Public Class CustomGridColumn
         If GetColumnValueObject.GetType Is GetType(System.DBNull) Then
             Return ""
         End If
-        ColumnValue = CType(GetColumnValueObject, Object)
+        ColumnValue = GetColumnValueObject
 
         ColumnValueString = CType(ColumnValue, String)
 

@@ -2,9 +2,7 @@ Public Class FileDescription
     Inherits System.Windows.Forms.UserControl
 
     Public Function GetFileDescription() As String
-        Dim sReturnValue As String
-        sReturnValue = txtFileDescription.Text
-        GetFileDescription = sReturnValue
+        Return txtFileDescription.Text
     End Function
 
     Friend Property Mandatory() As Boolean

@@ -150,30 +150,30 @@ Public Class FilterControl
 
             ' Every control in the panel is cast to FilterFieldControl. A failure is logged, and
             ' the filter built so far is returned.
-            For Each oFilterfieldvtl As FilterFieldControl In pnlControls.Controls
+            For Each oFilterFieldCtrl As FilterFieldControl In pnlControls.Controls
 
                 sCurrentPart = ""
 
-                If oFilterfieldvtl.chkFilter.Checked Then        'If the field is checked-on for filtering
-                    Select Case oFilterfieldvtl.Type                'Take action depending on the field type
+                If oFilterFieldCtrl.chkFilter.Checked Then        'If the field is checked-on for filtering
+                    Select Case oFilterFieldCtrl.Type                'Take action depending on the field type
                         Case FieldType.DatePicker        'Date/Time
-                            p = oFilterfieldvtl.dtpFilter.Value
+                            p = oFilterFieldCtrl.dtpFilter.Value
                         Case FieldType.checkbox                    'Boolean
-                            If String.Compare(oFilterfieldvtl.FieldName, "PROCESSED", True) = 0 Then
+                            If String.Compare(oFilterFieldCtrl.FieldName, "PROCESSED", True) = 0 Then
                                 ' PROCESSED is stored as J/N, while other boolean fields use 1/0.
-                                p = IIf(oFilterfieldvtl.chkValue.Checked, "J", "N")
+                                p = IIf(oFilterFieldCtrl.chkValue.Checked, "J", "N")
                             Else
-                                p = IIf(oFilterfieldvtl.chkValue.Checked, "1", "0")
+                                p = IIf(oFilterFieldCtrl.chkValue.Checked, "1", "0")
                             End If
                         Case Else                                'Everything else, plain text
-                            p = oFilterfieldvtl.txtFilter.Text
+                            p = oFilterFieldCtrl.txtFilter.Text
                     End Select
 
                     sCurrentPart = GetFilterQuery(p,
-                                                  oFilterfieldvtl.FieldName,
-                                                  oFilterfieldvtl.DataBaseType,
+                                                  oFilterFieldCtrl.FieldName,
+                                                  oFilterFieldCtrl.DataBaseType,
                                                   sTableSqlPrefix,
-                                                  oFilterfieldvtl.cmbOperator.Text,
+                                                  oFilterFieldCtrl.cmbOperator.Text,
                                                   UseStrictFilterCondition,
                                                   bFilterAsXML)
                 End If
@@ -181,10 +181,10 @@ Public Class FilterControl
                 If sCurrentPart <> conEmpty Then
                     If String.Compare(sCurrentPart, "INVALID", True) = 0 Then
                         ' INC000005026347 Report: Fields are not working correct
-                        sFilter = "INVALID " & p & "|" & oFilterfieldvtl.chkFilter.Text
+                        sFilter = "INVALID " & p & "|" & oFilterFieldCtrl.chkFilter.Text
                         Return sFilter
                     ElseIf UseStrictFilterCondition And sCurrentPart.StartsWith("StrictFilter") Then
-                        sFilter = sCurrentPart & "|" & oFilterfieldvtl.chkFilter.Text
+                        sFilter = sCurrentPart & "|" & oFilterFieldCtrl.chkFilter.Text
                         Return sFilter
                     Else
                         ' The separator goes only between SQL parts, never before the first one.
@@ -194,7 +194,7 @@ Public Class FilterControl
                         sFilter &= sCurrentPart
                     End If
                 End If
-            Next oFilterfieldvtl
+            Next oFilterFieldCtrl
         Catch ex As Exception
             Call LogError(ex, "FilterControl.GetFilter")
         End Try

@@ -111,7 +111,7 @@ Public Class FilterFieldControl
    Public WriteOnly Property DisplayWidth() As Integer
       Set(ByVal Value As Integer)
          Dim WidthMax As Integer = 40
-         Dim PixelsPerChar As Single
+         Dim TextPixelWidth As Single
          Dim ScrollBarWidth As Integer
          Dim Width As Integer
 
@@ -129,9 +129,9 @@ Public Class FilterFieldControl
             ' Width is the count of 'N' glyphs times the measured width of one 'N'. For example,
             ' 20 chars at 7.5 px each gives 150 px. The result is then capped at the control's own
             ' width.
-            PixelsPerChar = CInt(Value * oGraphics.MeasureString("N", Me.txtFilter.Font).Width) ' Assume 'N' is the widest character
+            TextPixelWidth = CInt(Value * oGraphics.MeasureString("N", Me.txtFilter.Font).Width) ' Assume 'N' is the widest character
 
-            Width = CInt(PixelsPerChar)
+            Width = CInt(TextPixelWidth)
             If Width > Me.Width Then
                Width = Me.Width
             End If

@@ -561,7 +561,7 @@ Public Class FormControl
     Sub SetRelatedData(ByVal sRelData As String)
 
         Dim aRelFields() As String
-        Dim aRelFields2() As String
+        Dim aFieldValue() As String
         Dim itel As Integer
         Dim oCtl As Control
         Dim oFormFieldCtl As FormFieldControl
@@ -584,9 +584,9 @@ Public Class FormControl
                             ' Each non-empty segment must contain "=". Without it, index 1 is out
                             ' of range and the exception reaches the caller. With "A=b=c", only
                             ' "b" is used.
-                            aRelFields2 = Split(aRelFields(itel), "=")
+                            aFieldValue = Split(aRelFields(itel), "=")
 
-                            oFormFieldCtl.InsertRelatedText(aRelFields2(0), aRelFields2(1).Trim())
+                            oFormFieldCtl.InsertRelatedText(aFieldValue(0), aFieldValue(1).Trim())
 
 
                             ' Fields with the %FOLDER_TAB% macro are linked to the table value
@@ -675,7 +675,7 @@ Public Class FormControl
 
         sMyReturn = ""
 
-        Dim cDontOverwriteStreetNames As Boolean = Server.PostalCodeDontOverwriteStreetNames
+        Dim bDontOverwriteStreetNames As Boolean = Server.PostalCodeDontOverwriteStreetNames
 
         Try
             If Not ctlMailAddress Is Nothing Then
@@ -730,7 +730,7 @@ Public Class FormControl
                 ' becomes "A" + "|MAILADDRESS=<typed>|" + "C". Segments after the third are
                 ' dropped, and a result with fewer than three segments returns without filling any
                 ' field.
-                If cDontOverwriteStreetNames AndAlso (String.Compare(sMailStreet, sNumberPart) <> 0) Then
+                If bDontOverwriteStreetNames AndAlso (String.Compare(sMailStreet, sNumberPart) <> 0) Then
 
                     Dim sMyarray As String() = Split(sPostCode, "|")
                     If sMyarray.Length < 3 Then
@@ -766,7 +766,7 @@ Public Class FormControl
     Public Function DoPostalCodeSearch(ByVal sEnteredText As String) As String
         Dim sMyReturn As String = ""
 
-        Dim iHouseNum As Int16
+        Dim iPostCodeNumber As Int16
         Dim sZipCode As String
         Dim sPostCode As String
         Dim bError As Boolean
@@ -783,7 +783,7 @@ Public Class FormControl
                 ' 16-bit number, the next two are kept as text and the rest is the house number.
                 ' For example, "1234AB56" gives 1234, "AB" and "56". A non-numeric start throws,
                 ' and the Catch turns that into the wrongpostalcode message.
-                iHouseNum = Convert.ToInt16(sEnteredText.Substring(0, 4))
+                iPostCodeNumber = Convert.ToInt16(sEnteredText.Substring(0, 4))
                 sZipCode = sEnteredText.Substring(4, 2)
                 sPostCode = sEnteredText.Substring(6)
             Else
@@ -800,7 +800,7 @@ Public Class FormControl
 
             'Begin van de range voor de zoekopdracht
 
-            sLow = (CStr(CInt(iHouseNum)) + sZipCode & IIf((iHouseNumber Mod 2) = 0, "1", "0"))
+            sLow = (CStr(CInt(iPostCodeNumber)) + sZipCode & IIf((iHouseNumber Mod 2) = 0, "1", "0"))
 
             'Eind van de range voor de zoekopdracht
 

@@ -249,8 +249,8 @@ Public Class FormFieldControl
 #Region "Methods"
 
     Public Sub SetLayout(ByRef drFormField As DataRow)
-        Dim sDocumentType As String
-        Dim sDocumentTypeBookKey As String
+        Dim sItemType As String
+        Dim sRelItemType As String
         Dim bCheckForContacts As Boolean = True
         Dim sTooltipText As String
         Dim iPosAppliesTo As Integer
@@ -362,15 +362,15 @@ Public Class FormFieldControl
                 If ExclusiveDocumentBook Then
                     m_bReadonly = True
                 End If
-            ElseIf IsCustomItemTypeTableField(sDocumentType, sDocumentTypeBookKey) Then
-                m_sTableChildType = sDocumentType
-                If sDocumentTypeBookKey.Length = 0 Then
+            ElseIf IsCustomItemTypeTableField(sItemType, sRelItemType) Then
+                m_sTableChildType = sItemType
+                If sRelItemType.Length = 0 Then
                     'The field is linked to a family item type; $AUTHOR for instance
-                    m_sTableKey = ConvertNull(GetLastUsedBookKey(sDocumentType))
+                    m_sTableKey = ConvertNull(GetLastUsedBookKey(sItemType))
                 Else
                     'This may be a LINK REL ITEMS field without a macro
                     m_bIsLinkRelItemsTableField = True
-                    m_sTableChildType = sDocumentTypeBookKey
+                    m_sTableChildType = sRelItemType
                     m_sTableKey = ""
                 End If
                 If m_sTableKey Is Nothing OrElse m_sTableKey.Length = 0 Then
@@ -483,7 +483,7 @@ Public Class FormFieldControl
         Dim sAddressBooks As String
         Dim xmlAddressBooks As New XmlDocument
         Dim xnFirstNode As XmlNode
-        Dim xmlItem As MenuItem
+        Dim cmBookItem As MenuItem
         Dim ctlContextMenu As ContextMenu
         Dim iBookKeyCounter As Integer
         Dim iBookKey As Integer
@@ -528,34 +528,34 @@ Public Class FormFieldControl
                 For iBookKey = 0 To iBookKeyCounter - 1
                     sBookKey = GetXmlNodeValue(xmlFirstNode.ChildNodes(iBookKey), "ITEM_KEY")
                     sBookText = GetXmlNodeValue(xmlFirstNode.ChildNodes(iBookKey), "TEXT1")
-                    Dim bIsHierarchical As Boolean
+                    Dim bIsLargeBook As Boolean
                     Try
-                        bIsHierarchical = GetXmlNodeValue(xmlFirstNode.ChildNodes(iBookKey), "BOL3") = "1"
+                        bIsLargeBook = GetXmlNodeValue(xmlFirstNode.ChildNodes(iBookKey), "BOL3") = "1"
                     Catch
-                        bIsHierarchical = False
+                        bIsLargeBook = False
                     End Try
                     Try
                         bIsStrictFilteredTable = (GetXmlNodeValue(xmlFirstNode.ChildNodes(iBookKey), "BOL4") = "1")
                     Catch
                         bIsStrictFilteredTable = False
                     End Try
-                    xmlItem = ctlContextMenu.MenuItems.Add(sBookText, New EventHandler(AddressOf ContextMenu_Clicked))
+                    cmBookItem = ctlContextMenu.MenuItems.Add(sBookText, New EventHandler(AddressOf ContextMenu_Clicked))
                     m_sDropDownBookKeys(iBookKey) = sBookKey
                     ' The large-table flag stored per book is the BOL3 value read above.
-                    m_bLargeBooks(iBookKey) = bIsHierarchical
+                    m_bLargeBooks(iBookKey) = bIsLargeBook
                     m_bStrictFilteredBooks(iBookKey) = bIsStrictFilteredTable
                     'When there is no value provided in .xml defaults file
                     If m_sTableKey = "" And iBookKey = 0 Then
                         sFirstBookKey = m_sDropDownBookKeys(iBookKey)
                         m_bLargeTable = m_bLargeBooks(iBookKey)
                         m_bStrictFilteredTable = m_bStrictFilteredBooks(iBookKey)
-                        xmlItem.Checked = True
+                        cmBookItem.Checked = True
                     ElseIf m_sTableKey = m_sDropDownBookKeys(iBookKey) Then
                         m_bLargeTable = m_bLargeBooks(iBookKey)
                         m_bStrictFilteredTable = m_bStrictFilteredBooks(iBookKey)
-                        xmlItem.Checked = True
+                        cmBookItem.Checked = True
                     Else
-                        xmlItem.Checked = False
+                        cmBookItem.Checked = False
                     End If
 
                 Next
@@ -927,7 +927,7 @@ Public Class FormFieldControl
     Private Sub CharacterSearchThreadingFunction()
         Dim sText As String
         Dim bForceSearch As Boolean
-        Dim tdsAddressBooks As DataSet
+        Dim dsTableValues As DataSet
         Dim sOriginalText As String
         Try
             ' A deeper table level searches only when every level above it has a value.
@@ -957,11 +957,11 @@ Public Class FormFieldControl
 
                         ' The large and strict-filtered flags both request server-side filtering
                         ' by the search text.
-                        tdsAddressBooks = m_Server.GetTable(m_sTableKey, m_sTableChildType, sText, m_bLargeTable Or m_bStrictFilteredTable, m_iTableLevel, m_htPrevTableLevels, m_sBookKey, m_bHierachicalBook)
-                        If Not tdsAddressBooks Is Nothing Then
+                        dsTableValues = m_Server.GetTable(m_sTableKey, m_sTableChildType, sText, m_bLargeTable Or m_bStrictFilteredTable, m_iTableLevel, m_htPrevTableLevels, m_sBookKey, m_bHierachicalBook)
+                        If Not dsTableValues Is Nothing Then
                             m_DropDownBox.DisplayMember = "DISPLAYMEMBER"
                             m_DropDownBox.ValueMember = "VALUEMEMBER"
-                            m_DropDownBox.Invoke(New ShowListBox(AddressOf ShowDropDown), tdsAddressBooks)
+                            m_DropDownBox.Invoke(New ShowListBox(AddressOf ShowDropDown), dsTableValues)
                             m_DropDownBox.Invoke(New FormFieldControl.SetListIndex(AddressOf SetListBoxIndex), sOriginalText, False)
                         End If
                         If sText = "" Then
@@ -1496,14 +1496,14 @@ Public Class FormFieldControl
                 If (m_ftFieldType = FieldType.DateTime) Then
                     If sValue.Length > 0 Then
                         dtmValue = Timestamp2Date(sValue, True)
-                        If CDate(dtmValue) <> Nothing Then
-                            dtpDate.Value = CDate(dtmValue)
+                        If dtmValue <> Nothing Then
+                            dtpDate.Value = dtmValue
                             dtpDate.Checked = True
                             ' The time is set only when the part after the first eight characters
                             ' evaluates to non-zero, so a bare date keeps the time picker
                             ' unchecked.
                             If Not Val(sValue.Substring(8)) = 0 Then
-                                dtpTime.Value = CDate(dtmValue)
+                                dtpTime.Value = dtmValue
                                 dtpTime.Checked = True
                             End If
                         End If
@@ -1876,7 +1876,7 @@ Public Class FormFieldControl
                         End If
                     Next
                     ' The selected value is added to KEY when it is not already included.
-                    If Not CStr(m_sSelectedTableValue) Is Nothing And m_sSelectedTableValue <> "" And sRelItemContact.IndexOf(m_sSelectedTableValue) < 0 Then
+                    If Not m_sSelectedTableValue Is Nothing And m_sSelectedTableValue <> "" And sRelItemContact.IndexOf(m_sSelectedTableValue) < 0 Then
                         sRelItemContact = sRelItemContact & IIf(sRelItemContact.Length > 0, "|", "") & m_sSelectedTableValue
                     End If
                 Else
@@ -1891,7 +1891,7 @@ Public Class FormFieldControl
 
                 Dim sText As String = String.Empty
                 ' Check that m_sSelectedTableValue is neither nothing nor an empty string
-                If CStr(m_sSelectedTableValue) <> "" And Not m_sSelectedTableValue Is Nothing Then
+                If m_sSelectedTableValue <> "" And Not m_sSelectedTableValue Is Nothing Then
                     sText = " BOOKKEYS='" & XMLEncode(sRes) & "'"
                     ' FOLDERTAB takes precedence over ADDRESSCONTACTLINK.
                     If Not FolderTabsAttributes.Length = 0 Then
@@ -2068,20 +2068,20 @@ Public Class FormFieldControl
     Private Sub btnSelRelItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelRelItem.Click
         Dim oSelectRelItem As frmSelectRelItem
         Dim oRes As DialogResult
-        Dim dsExecuteQuery As String
+        Dim sRelData As String
         Dim sPrevFieldData As String = String.Empty
-        Dim oRetValue As Object
+        Dim oFormControl As Object
         Dim bExecuteRelatedSearch As Boolean
         Dim sFieldValues As String
-        Dim arrPrvTmp() As String
-        Dim arrPrvTmpCtl() As String
-        Dim iIntCtrl As Integer
+        Dim arrPrevFieldData() As String
+        Dim arrFieldAndValue() As String
+        Dim iField As Integer
         Dim sResult As String = String.Empty
         Try
             bExecuteRelatedSearch = True
             If m_sField = "ZIPCODE" Then
-                oRetValue = Me.Parent.Parent.Parent
-                sFieldValues = CStr(oRetValue.DoPostalCodeSearch())
+                oFormControl = Me.Parent.Parent.Parent
+                sFieldValues = CStr(oFormControl.DoPostalCodeSearch())
                 If sFieldValues <> "" Then
                     MsgBox(sFieldValues, MsgBoxStyle.Information, "JOIN Now")
                 End If
@@ -2124,7 +2124,7 @@ Public Class FormFieldControl
                     If m_sRelItemKeys.Count > 0 Then
                         m_sSelectedTableValue = m_sRelItemKeys(0).ToString
 
-                        oRetValue = Me.Parent.Parent.Parent
+                        oFormControl = Me.Parent.Parent.Parent
 
                         If bExecuteRelatedSearch Then
                             'This was done to solve the issue, when a COMPANY with multiple contact was jumped
@@ -2135,53 +2135,53 @@ Public Class FormFieldControl
                                 Dim arrValues() As String = m_sSelectedTableValue.Split("|")
                                 Dim sContact As String = arrValues(0)
                                 m_sSelectedTableValue = arrValues(1)
-                                dsExecuteQuery = m_Server.GetRelItemFieldValues(m_sTableChildType, m_sSelectedTableValue, m_sBookKey)
-                                sPrevFieldData = dsExecuteQuery
+                                sRelData = m_Server.GetRelItemFieldValues(m_sTableChildType, m_sSelectedTableValue, m_sBookKey)
+                                sPrevFieldData = sRelData
                                 ' Search is off while related data fills the form, so the other
                                 ' field changes do not start lookups. CurrentFldControl must point
                                 ' to this field first.
                                 m_bDisableCharacterSearch = True
-                                oRetValue.CurrentFldControl = Me
+                                oFormControl.CurrentFldControl = Me
 
                                 'Bug Fix for Ticket ID 9750 -- The text value selected by the user is also filled along with address when the field is already filled with some text and then an address is selected.
-                                oRetValue.SetRelatedData(dsExecuteQuery)
+                                oFormControl.SetRelatedData(sRelData)
 
                                 m_bDisableCharacterSearch = False
-                                dsExecuteQuery = m_Server.GetRelItemFieldValues("CONTACT", sContact, m_sBookKey)
+                                sRelData = m_Server.GetRelItemFieldValues("CONTACT", sContact, m_sBookKey)
                             ElseIf m_sFolderTabKeys.Count > 0 Then
-                                dsExecuteQuery = m_Server.GetRelItemFieldValues(m_sTableChildType, m_sSelectedTableValue, m_sBookKey, CStr(m_sFolderTabKeys(0)))
+                                sRelData = m_Server.GetRelItemFieldValues(m_sTableChildType, m_sSelectedTableValue, m_sBookKey, CStr(m_sFolderTabKeys(0)))
                             Else
-                                dsExecuteQuery = m_Server.GetRelItemFieldValues(m_sTableChildType, m_sSelectedTableValue, m_sBookKey, String.Empty, m_sTableKey)
+                                sRelData = m_Server.GetRelItemFieldValues(m_sTableChildType, m_sSelectedTableValue, m_sBookKey, String.Empty, m_sTableKey)
                             End If
-                            If dsExecuteQuery.Length > 0 Then
+                            If sRelData.Length > 0 Then
                                 If Not sPrevFieldData.Length = 0 Then
-                                    m_sPreviousFieldData = sPrevFieldData & "|" & dsExecuteQuery
+                                    m_sPreviousFieldData = sPrevFieldData & "|" & sRelData
                                     sPrevFieldData = String.Empty
                                 Else
-                                    m_sPreviousFieldData = dsExecuteQuery
+                                    m_sPreviousFieldData = sRelData
                                 End If
                             End If
                         End If
                         If bExecuteRelatedSearch Then
                             m_bDisableCharacterSearch = True
-                            oRetValue.CurrentFldControl = Me
-                            oRetValue.SetRelatedData(dsExecuteQuery)
+                            oFormControl.CurrentFldControl = Me
+                            oFormControl.SetRelatedData(sRelData)
                             m_bDisableCharacterSearch = False
                         End If
                     Else
 
                         ' The selection was emptied, so every field filled by the last related
                         ' data is cleared. For example, "NAME=x|CITY=y" becomes "NAME=|CITY=".
-                        arrPrvTmp = Split(m_sPreviousFieldData, "|")
-                        For iIntCtrl = 0 To UBound(arrPrvTmp)
-                            If arrPrvTmp(iIntCtrl) <> "" Then
-                                arrPrvTmpCtl = Split(arrPrvTmp(iIntCtrl), "=")
-                                sResult = sResult & arrPrvTmpCtl(0) & "=|"
+                        arrPrevFieldData = Split(m_sPreviousFieldData, "|")
+                        For iField = 0 To UBound(arrPrevFieldData)
+                            If arrPrevFieldData(iField) <> "" Then
+                                arrFieldAndValue = Split(arrPrevFieldData(iField), "=")
+                                sResult = sResult & arrFieldAndValue(0) & "=|"
                             End If
                         Next
                         If sResult.EndsWith("|") Then sResult = sResult.Substring(0, sResult.Length - 1)
-                        oRetValue = Me.Parent.Parent.Parent
-                        oRetValue.SetRelatedData(sResult)
+                        oFormControl = Me.Parent.Parent.Parent
+                        oFormControl.SetRelatedData(sResult)
                     End If
                 End If
                 ' Read even when the dialog was cancelled.
@@ -2253,11 +2253,11 @@ Public Class FormFieldControl
 
     Private Sub ReturnKeycodeForChar(ByVal sChar As String, ByRef iKeyCode As Integer, ByRef iShiftState As Keys)
         Dim lRet As Integer
-        Dim bX() As Byte
+        Dim btCharBytes() As Byte
         Dim iAsciiNum As Integer
         Try
-            bX = System.Text.Encoding.Default.GetBytes(sChar)
-            CopyMemory(iAsciiNum, bX(0), 2)
+            btCharBytes = System.Text.Encoding.Default.GetBytes(sChar)
+            CopyMemory(iAsciiNum, btCharBytes(0), 2)
             ' VkKeyScanW returns the virtual key in the low byte and the shift state in the high
             ' byte, for the current keyboard layout.
             lRet = VkKeyScanW(iAsciiNum)
@@ -2285,12 +2285,12 @@ Public Class FormFieldControl
 
     Private Function IsFormField(ByVal sOtherFieldName As String, ByRef drMyFormField As DataRow) As Boolean
         Dim drOther As DataRow
-        Dim bIsTableConFld As Boolean = False
+        Dim bIsFormField As Boolean = False
         Try
             If sOtherFieldName.Length > 0 And Not drMyFormField Is Nothing Then
                 For Each drOther In drMyFormField.Table.Rows
                     If String.Compare(ConvertNull(drOther("FIELD")).TrimEnd, sOtherFieldName, True) = 0 Then
-                        bIsTableConFld = True
+                        bIsFormField = True
                         Exit For
                     End If
                 Next
@@ -2298,7 +2298,7 @@ Public Class FormFieldControl
         Catch ex As Exception
             LogError(ex, "FormFieldControl.IsFormField")
         End Try
-        Return bIsTableConFld
+        Return bIsFormField
     End Function
 
     Private Sub txtField_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtField.KeyPress

@@ -374,10 +374,10 @@ Public Class HierarchicalBookSelector
 
     Private Sub LoadDropDownsWithSearchedBooks(ByVal alBooks As ArrayList)
         If Not alBooks Is Nothing Then
-            Dim nHeightAdded As Integer = 0
+            Dim nRowsAdded As Integer = 0
             Dim nRows As Integer = 0
             'remove current selection
-            nHeightAdded = RemoveDropDowns(0) * -1
+            nRowsAdded = RemoveDropDowns(0) * -1
 
             'now add first book
             Dim i As Integer
@@ -388,11 +388,11 @@ Public Class HierarchicalBookSelector
                 CreateDropDown(pnlControls, i, CStr(alBooks.Item(i)), CStr(alBooks.Item(i + 1)))
             Next
             nRows = i
-            nHeightAdded = nHeightAdded + nRows
+            nRowsAdded = nRowsAdded + nRows
 
             ' The sender here is a new Object rather than a ComboBox. The handler call that
             ' follows may then raise a second event, for a child level below the last selection.
-            RaiseEvent SelectedItemChanged(New Object, New BookSelectionChangedEventArgs(CStr(alBooks.Item(alBooks.Count - 1)), CmbFixHeight, nHeightAdded))
+            RaiseEvent SelectedItemChanged(New Object, New BookSelectionChangedEventArgs(CStr(alBooks.Item(alBooks.Count - 1)), CmbFixHeight, nRowsAdded))
             ' Level i - 1 is the deepest level built by the loop. Running the handler on it sets
             ' SelectedHierarchyBook and adds a child level if that book has one.
             Dim cb As Control = FindControl(pnlControls, DropDownBaseName & (i - 1).ToString)
@@ -400,7 +400,7 @@ Public Class HierarchicalBookSelector
                 Call cmbSubBook_SelectedIndexChanged(cb, New System.EventArgs)
             End If
 
-            Me.Height = Me.Height + (CmbFixHeight * nHeightAdded)
+            Me.Height = Me.Height + (CmbFixHeight * nRowsAdded)
         End If
 
     End Sub

@@ -31,7 +31,6 @@ Public Class LinkMessageBox
     Private Sub linklbl_msg_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linklbl_msg.LinkClicked
         ' Empty by default, so the link does nothing until an address is set.
         If WebURL.Length > 0 Then
-            Dim p As New Process
             System.Diagnostics.Process.Start(WebURL)
         End If
     End Sub

@@ -421,9 +421,9 @@ Public Class OutlookItem
                         sEmail = oExchangeUser.PrimarySmtpAddress
                     End If
                 ElseIf oAddress.AddressEntryUserType = OutlookAddressEntryUserType.olExchangeDistributionListAddressEntry Then
-                    Dim sDistrList As Object = oAddress.GetExchangeDistributionList()
-                    If sDistrList IsNot Nothing Then
-                        sEmail = sDistrList.PrimarySmtpAddress
+                    Dim oDistrList As Object = oAddress.GetExchangeDistributionList()
+                    If oDistrList IsNot Nothing Then
+                        sEmail = oDistrList.PrimarySmtpAddress
                     End If
                 End If
             End If
@@ -435,17 +435,13 @@ Public Class OutlookItem
 
 
     Private Function getToEmail() As String
-        Dim sEmailTo As String
         ' Recipient type 1 is To.
-        sEmailTo = getRecipientEmail(1)
-        Return sEmailTo
+        Return getRecipientEmail(1)
     End Function
 
     Private Function getCCEmail() As String
-        Dim sEmailTo As String
         ' Recipient type 2 is CC.
-        sEmailTo = getRecipientEmail(2)
-        Return sEmailTo
+        Return getRecipientEmail(2)
     End Function
 
     Private Function GetAttachments() As String

@@ -343,7 +343,6 @@ Public Class SelectRelItemControl
     ''' </summary>
     Public Function UpdateSelectedItems(ByVal sItemKey As String, ByVal bAdded As Boolean) As Integer
         Try
-            Dim iSelectedItems As Integer = 0
             Dim drNewRows() As DataRow
             Dim drDeleteRows() As DataRow
 
@@ -367,8 +366,7 @@ Public Class SelectRelItemControl
                 End If
 
             End If
-            iSelectedItems = SelectedItems.Tables(0).Rows.Count
-            Return iSelectedItems
+            Return SelectedItems.Tables(0).Rows.Count
         Catch ex As Exception
             LogError(ex, "UpdateSelectedItems")
         End Try
@@ -408,7 +406,7 @@ Public Class SelectRelItemControl
         Dim drDatarow As DataRowView
         Dim dcDatacolumn As C1DataColumn
         Dim iColumnIndex As Integer
-        Dim iColumnWidth As Integer, sTemp As String
+        Dim iColumnWidth As Integer, sFieldName As String
         Dim i As Integer
         Dim iLastColumnIndex As Integer
 
@@ -553,20 +551,20 @@ Public Class SelectRelItemControl
                     bIsInputMaskField = False
                     ' Field names are trimmed and upper-cased. The profile field SEQUENCE is bound
                     ' to the list column IT_SEQUENCE.
-                    sTemp = ConvertNull(drDatarow("FIELD")).TrimEnd.ToUpper
+                    sFieldName = ConvertNull(drDatarow("FIELD")).TrimEnd.ToUpper
 
-                    If String.Compare(sTemp, "SEQUENCE", True) = 0 Then
-                        sTemp = "IT_SEQUENCE"
+                    If String.Compare(sFieldName, "SEQUENCE", True) = 0 Then
+                        sFieldName = "IT_SEQUENCE"
                     End If
 
                     ' A field listed twice in the profile is added once; the first in
                     ' LIST_SEQUENCE order wins.
-                    If (alColumnNames.IndexOf(sTemp) < 0) Then
+                    If (alColumnNames.IndexOf(sFieldName) < 0) Then
 
-                        alColumnNames.Add(sTemp)
+                        alColumnNames.Add(sFieldName)
                         dcDatacolumn = New C1.Win.C1TrueDBGrid.C1DataColumn
                         dcDatacolumn.Caption = FirstUpper(ConvertNull(drDatarow("DECOSSTRING")).TrimEnd)
-                        dcDatacolumn.DataField = sTemp
+                        dcDatacolumn.DataField = sFieldName
 
                         If mdlFormsGlobal.GetFieldType(dcDatacolumn.DataField) = FieldType.adDBDate Then
                             dcDatacolumn.NumberFormat = "Short Date"
@@ -757,8 +755,8 @@ Public Class SelectRelItemControl
             Dim sValue As String
             Dim sItemType As String
             Dim i As Integer
-            Dim x As New Resources.ResourceManager(GetType(frmSelectRelItem))
-            Dim sDefault As String = x.GetString("sDefault")
+            Dim rm As New Resources.ResourceManager(GetType(frmSelectRelItem))
+            Dim sDefault As String = rm.GetString("sDefault")
             Dim bIsFolder As Boolean
             Dim bCheckHidingOfOldVersions As Boolean = False
 
@@ -1214,7 +1212,7 @@ Public Class SelectRelItemControl
 
                         FormatDataGrid(dsTree, False)
                     Else
-                        Dim dcFolderTabColumn As C1DataColumn
+                        Dim dcColumn As C1DataColumn
                         Dim iColumnIndex As Integer
 
                         Try
@@ -1233,13 +1231,13 @@ Public Class SelectRelItemControl
                         'col[0] the checkbox column
                         iColumnIndex = 0
 
-                        dcFolderTabColumn = CreateGridColumn(" ", String.Empty, "0", C1.Win.C1TrueDBGrid.PresentationEnum.CheckBox)
-                        AddGridColumn(dcFolderTabColumn, iColumnIndex, True, 15, 13)
+                        dcColumn = CreateGridColumn(" ", String.Empty, "0", C1.Win.C1TrueDBGrid.PresentationEnum.CheckBox)
+                        AddGridColumn(dcColumn, iColumnIndex, True, 15, 13)
                         iColumnIndex += 1
 
                         If dt.Columns.Contains("BOOKNAME") Then
-                            dcFolderTabColumn = CreateGridColumn(LoadString("sublevel"), "BOOKNAME", String.Empty, C1.Win.C1TrueDBGrid.PresentationEnum.Normal)
-                            AddGridColumn(dcFolderTabColumn, iColumnIndex, True, 50, 0)
+                            dcColumn = CreateGridColumn(LoadString("sublevel"), "BOOKNAME", String.Empty, C1.Win.C1TrueDBGrid.PresentationEnum.Normal)
+                            AddGridColumn(dcColumn, iColumnIndex, True, 50, 0)
                             iColumnIndex += 1
                         End If
 
@@ -1948,7 +1946,7 @@ Public Class SelectRelItemControl
     ''' adds nothing and returns iPosition unchanged.
     ''' </summary>
     Private Function AddHierarchicalDropdown(ByVal sDataField As String, ByVal iPosition As Integer, ByVal sTag As String, ByVal bShowSelection As Boolean) As Integer
-        Dim dcFolderTabColumn As C1DataColumn
+        Dim dcSubBookColumn As C1DataColumn
         Dim dsSubBooks As DataSet
         Dim sCaption As String
 
@@ -1961,20 +1959,20 @@ Public Class SelectRelItemControl
 
                 iPosition = iPosition + 1
 
-                dcFolderTabColumn = New C1DataColumn
+                dcSubBookColumn = New C1DataColumn
                 dsSubBooks = Server.GetSubBooks(sTag, "")
                 sCaption = GetSubBookFieldDescFromDataSet(dsSubBooks)
 
-                dcFolderTabColumn.Caption = sCaption
+                dcSubBookColumn.Caption = sCaption
                 ' The dropdown is bound to IT_PARENT_KEY, so its filter text narrows the list by
                 ' parent book. The Tag keeps the book whose children it lists.
-                dcFolderTabColumn.DataField = "IT_PARENT_KEY"
-                dcFolderTabColumn.Tag = sTag
-                dcFolderTabColumn.ValueItems.Presentation = C1.Win.C1TrueDBGrid.PresentationEnum.ComboBox
-                dcFolderTabColumn.ValueItems.Translate = True
-                dcFolderTabColumn.ValueItems.CycleOnClick = False
+                dcSubBookColumn.DataField = "IT_PARENT_KEY"
+                dcSubBookColumn.Tag = sTag
+                dcSubBookColumn.ValueItems.Presentation = C1.Win.C1TrueDBGrid.PresentationEnum.ComboBox
+                dcSubBookColumn.ValueItems.Translate = True
+                dcSubBookColumn.ValueItems.CycleOnClick = False
 
-                dgrRelItems.Columns.Insert(iPosition, dcFolderTabColumn)
+                dgrRelItems.Columns.Insert(iPosition, dcSubBookColumn)
                 dgrRelItems.Splits(0).DisplayColumns.Item(iPosition).Style = dgrRelItems.Styles(13)
                 dgrRelItems.Splits(0).DisplayColumns.Item(iPosition).Visible = True
                 dgrRelItems.Splits(0).DisplayColumns.Item(iPosition).Width = 125

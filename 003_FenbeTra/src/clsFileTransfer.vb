@@ -116,11 +116,11 @@ Public Class clsFileTransfer
         Dim sUrlToFile As String
         Dim iReturnValue As Integer
 
-        Dim sLastReportedServerFileSize As String
+        Dim sServerFileName As String
         Dim oFileTransferProgress As clsFileTransferProgress
         Dim iServerFileSize As Long = 0
         Dim iChunkSize As Integer
-        Dim oPercentComplete As Integer
+        Dim iPercentComplete As Integer
         Dim iOldProgress As Integer
         Dim sChunkSize As String = Environment.DornenoConfig(RegSettingKey.rsDownLoadPacketSize)
         Try
@@ -144,20 +144,20 @@ Public Class clsFileTransfer
 
             'start the download of the file
             If Template.Equals("") Then
-                sLastReportedServerFileSize = Server.DownloadFile(Key, iServerFileSize)
+                sServerFileName = Server.DownloadFile(Key, iServerFileSize)
             Else
-                sLastReportedServerFileSize = Server.GetDotMergeFile(Key, Template, iServerFileSize)
+                sServerFileName = Server.GetDotMergeFile(Key, Template, iServerFileSize)
             End If
-            Trace.WriteLine("Downloaded file : " & sLastReportedServerFileSize)
+            Trace.WriteLine("Downloaded file : " & sServerFileName)
             ' A size of -1 with no file name is the server's signal that the download limit is
             ' reached. Nothing is written and 1 is returned.
-            If iServerFileSize = -1 AndAlso sLastReportedServerFileSize = "" Then
+            If iServerFileSize = -1 AndAlso sServerFileName = "" Then
                 MessageBox.Show(LoadString("downloadlimitreached"), "JOIN Now", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Else
                 If ShowProgress Then
                     oFileTransferProgress.SetProgress(15, "download")
                 End If
-                sUrlToFile = Server.DownloadUrl + "/" + sLastReportedServerFileSize
+                sUrlToFile = Server.DownloadUrl + "/" + sServerFileName
 
                 ' The temporary file is created before the existence check and is deleted further
                 ' down in both branches.
@@ -206,12 +206,12 @@ Public Class clsFileTransfer
                             iBytesRead += Convert.ToInt64(iChunkSize)
                             ' Download progress spans 15 to 85. For example, 500 of 1000 bytes
                             ' gives 70 * 500 / 1000 + 15 = 50.
-                            oPercentComplete = CInt(((70 * iBytesRead) / iServerFileSize) + 15)
-                            If oPercentComplete <> iOldProgress Then
+                            iPercentComplete = CInt(((70 * iBytesRead) / iServerFileSize) + 15)
+                            If iPercentComplete <> iOldProgress Then
                                 If ShowProgress Then
-                                    oFileTransferProgress.SetProgress(oPercentComplete, "download")
+                                    oFileTransferProgress.SetProgress(iPercentComplete, "download")
                                 End If
-                                iOldProgress = oPercentComplete
+                                iOldProgress = iPercentComplete
                             End If
 
                             writer.Flush()
@@ -225,7 +225,7 @@ Public Class clsFileTransfer
                         bytesRange = Nothing
 
                     Catch se As Exception
-                        If sLastReportedServerFileSize = "" Then
+                        If sServerFileName = "" Then
                             MsgBox(LoadString("filenotfound"), MsgBoxStyle.Critical)
                         Else
                             MsgBox(LoadString("generaldownloadfault").Replace("%1", se.ToString), MsgBoxStyle.Critical, "JOIN Now")
@@ -236,7 +236,7 @@ Public Class clsFileTransfer
                         oFileTransferProgress.SetProgress(85, "decompress")
                     End If
                     'expire the download
-                    Server.EndFileDownload(Key, sLastReportedServerFileSize)
+                    Server.EndFileDownload(Key, sServerFileName)
 
 
                     ' Decompress to the path

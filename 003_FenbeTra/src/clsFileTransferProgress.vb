@@ -79,7 +79,7 @@ Public Class clsFileTransferProgress
     End Sub
 
     Public Delegate Sub SetProgressDelegate(ByVal iPct As Integer, ByVal sStringResId As String)
-    Dim i As Int32
+    Dim m_iLastStatusResId As Int32
     Public Sub SetProgress(ByVal iPct As Integer, ByVal sStringResId As String)
         If Me.InvokeRequired Then
             Dim d As New SetProgressDelegate(AddressOf SetProgress)
@@ -93,9 +93,9 @@ Public Class clsFileTransferProgress
             Me.pgbFileTransfer.Value = iPct
 
             Me.lblPct.Text = iPct & "%"
-            If i <> sStringResId Then
+            If m_iLastStatusResId <> sStringResId Then
                 Me.lblStatus.Text = LoadString(sStringResId)
-                i = sStringResId
+                m_iLastStatusResId = sStringResId
             End If
             Me.Refresh()
         End If

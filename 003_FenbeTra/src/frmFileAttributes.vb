@@ -98,11 +98,10 @@ Public Class frmFileAttributes
 
     Private Sub lblDornenoWebLink_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lblDornenoWebLink.LinkClicked
         Dim sWebLink As String
-        Dim oProc As New Process
 
         On Error GoTo ErrorHandler
         sWebLink = lblDornenoWebLink.Tag
-        oProc.Start(sWebLink)
+        Process.Start(sWebLink)
         Exit Sub
 
 ErrorHandler:

@@ -487,7 +487,7 @@ Public Class frmSelectFile
                 If Not dsBlobs Is Nothing AndAlso dsBlobs.Tables.Count > 0 Then
                     ctlFilePicker = AddFilePickerControl(pnlStep4, "ctlFilePicker", dsBlobs)
                     If Not ctlFilePicker Is Nothing Then
-                        GetBlobs = CType(ctlFilePicker, FilePickerControl).TotalBlobItems
+                        GetBlobs = ctlFilePicker.TotalBlobItems
                     End If
                 End If
                 If GetBlobs = 0 Then
@@ -594,12 +594,9 @@ Public Class frmSelectFile
                     'Used for editor slot
                     sProcessName = mdlGlobal.DornenoGetHwndProcessName(m_iHwnd)
                     If sProcessName = "" Then
-                        Dim ProcessCollection As New Process
                         Dim Permission As New System.Security.Permissions.SecurityPermission(Security.Permissions.PermissionState.Unrestricted)
-                        Dim psProcessName As String
                         Permission.Assert()
-                        psProcessName = System.Diagnostics.Process.GetCurrentProcess.ProcessName
-                        sProcessName = psProcessName
+                        sProcessName = System.Diagnostics.Process.GetCurrentProcess.ProcessName
                         Permission.RevertAssert()
                     End If
                 End If
@@ -665,8 +662,7 @@ Public Class frmSelectFile
 
         If Not dsBooks Is Nothing AndAlso dsBooks.Tables.Count > 0 Then
 
-            For Each drTemp As Data.DataRow In dsBooks.Tables(0).Select
-                drBooks = drTemp
+            For Each drBooks In dsBooks.Tables(0).Select
                 nNode = New System.Windows.Forms.TreeNode
                 nNode.Text = ConvertNull(drBooks.Item("TEXT1")).TrimEnd
                 nNode.Tag = ConvertNull(drBooks.Item("ITEM_KEY")).TrimEnd

@@ -45,7 +45,7 @@ Public Class frmSelectRelItem
     Private m_bActiveInOfficeLink As Boolean = False
     Private m_htBookRights As New Hashtable
     Private m_bCreateNewButtonClicked As Boolean = False
-    Private m_sSelectedHierarcghicalBookPath As String = String.Empty
+    Private m_sSelectedHierarchicalBookPath As String = String.Empty
     Private m_sHierarchicalRootBookToSearch As String = String.Empty
     Private m_sMetaDataBooKey As String = String.Empty
     Private m_sExclusiveParentFolderKey As String = String.Empty
@@ -87,10 +87,10 @@ Public Class frmSelectRelItem
 
     Public Property SelectedHierarchicalBookPath() As String
         Get
-            Return m_sSelectedHierarcghicalBookPath
+            Return m_sSelectedHierarchicalBookPath
         End Get
         Set(ByVal Value As String)
-            m_sSelectedHierarcghicalBookPath = Value
+            m_sSelectedHierarchicalBookPath = Value
         End Set
     End Property
 #End Region
@@ -183,8 +183,7 @@ Public Class frmSelectRelItem
                 ElseIf Field = "TEXT2" Then
                     sText = LoadString("folders")
                 ElseIf Not String.IsNullOrEmpty(Field) Then
-                    Dim sCleanText As String = Field
-                    sText = LoadString(sCleanText.ToLower)
+                    sText = LoadString(Field.ToLower)
                 End If
                 ' The window title holds a %1 placeholder that is filled with the plural name of
                 ' the item kind.
@@ -556,7 +555,7 @@ Public Class frmSelectRelItem
 #Region "btnOK_Click"
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Me.DialogResult = Windows.Forms.DialogResult.OK
-        m_sSelectedHierarcghicalBookPath = oSelectRelItem.SelectedHierarchicalBookPath
+        m_sSelectedHierarchicalBookPath = oSelectRelItem.SelectedHierarchicalBookPath
         ' Hide keeps the form alive, so the caller can still read Selection, FolderTabSelection
         ' and SelectedHierarchicalBookPath after ShowDialog returns.
         Me.Selection = oSelectRelItem.Selection

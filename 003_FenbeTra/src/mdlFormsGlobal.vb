@@ -729,7 +729,7 @@ Public Module mdlFormsGlobal
         Dim bHasTime As Boolean
         Dim sOperAndValue As String
         Dim sOperAndValueLike As String = String.Empty
-        Dim saFields As String()
+        Dim saRestrictedOperators As String()
         Dim i As Integer
 
         Dim dFilterDate As Date
@@ -746,11 +746,11 @@ Public Module mdlFormsGlobal
             ' every comparison operator therefore returns the marker.
             If bUseStrictFilterCondition And Len(oFilterText) > 0 And _
                 String.Compare(oFilterText.GetType.Name, "String", True) = 0 Then
-                saFields = SQL_STRICT_FILTER_RESTRICTION.Split("|")
+                saRestrictedOperators = SQL_STRICT_FILTER_RESTRICTION.Split("|")
                 strFilterValue = oFilterText.ToString
 
-                For i = 0 To saFields.Length - 1
-                    If (strFilterValue.ToUpper.IndexOf(saFields(i)) >= 0) Then
+                For i = 0 To saRestrictedOperators.Length - 1
+                    If (strFilterValue.ToUpper.IndexOf(saRestrictedOperators(i)) >= 0) Then
                         Return "StrictFilterOperator"
                     End If
                 Next
@@ -925,7 +925,7 @@ Public Module mdlFormsGlobal
         Dim iPos, iPrevPos As Integer
         Dim bPM As Boolean
         Dim dFilterDate As Date = Date.MinValue
-        Dim sTemp, sDate, x As String
+        Dim sTemp, sDate, sMonthAbbr As String
 
         Dim sDateParts(3) As String
         bUsedTime = False
@@ -975,15 +975,15 @@ Public Module mdlFormsGlobal
 
                 ' More than three parts: skip the empty ones
                 If sDateParts.Length > 3 Then
-                    Dim pom As New ArrayList
+                    Dim alDateParts As New ArrayList
                     For i = 0 To sDateParts.Length - 1
                         If sDateParts(i).Length > 0 Then
-                            pom.Add(sDateParts(i))
+                            alDateParts.Add(sDateParts(i))
                         End If
                     Next i
 
                     For i = 0 To 2
-                        sDateParts(i) = pom(i).ToString
+                        sDateParts(i) = alDateParts(i).ToString
                     Next i
 
                 ElseIf sDateParts.Length = 1 And sDate.Length = 8 Then
@@ -1026,25 +1026,25 @@ Public Module mdlFormsGlobal
                     ' DE, IT, ES: 'MAA' and 'MRT' give 3, and 'DEZ' gives 12. A part shorter
                     ' than three characters throws and yields Date.MinValue.
                     If iMonth = 0 Then
-                        x = sDateParts(1).ToUpper.Trim.Substring(0, 3)
-                        iMonth = Array.IndexOf(sMonths_EN, x) + 1
+                        sMonthAbbr = sDateParts(1).ToUpper.Trim.Substring(0, 3)
+                        iMonth = Array.IndexOf(sMonths_EN, sMonthAbbr) + 1
                         If iMonth = 0 Then
-                            iMonth = Array.IndexOf(sMonths_EN, x) + 1
+                            iMonth = Array.IndexOf(sMonths_EN, sMonthAbbr) + 1
                         End If
                         If iMonth = 0 Then
-                            iMonth = Array.IndexOf(sMonths_NL, x) + 1
+                            iMonth = Array.IndexOf(sMonths_NL, sMonthAbbr) + 1
                         End If
                         If iMonth = 0 Then
-                            iMonth = Array.IndexOf(sMonths_FR, x) + 1
+                            iMonth = Array.IndexOf(sMonths_FR, sMonthAbbr) + 1
                         End If
                         If iMonth = 0 Then
-                            iMonth = Array.IndexOf(sMonths_DE, x) + 1
+                            iMonth = Array.IndexOf(sMonths_DE, sMonthAbbr) + 1
                         End If
                         If iMonth = 0 Then
-                            iMonth = Array.IndexOf(sMonths_IT, x) + 1
+                            iMonth = Array.IndexOf(sMonths_IT, sMonthAbbr) + 1
                         End If
                         If iMonth = 0 Then
-                            iMonth = Array.IndexOf(sMonths_ES, x) + 1
+                            iMonth = Array.IndexOf(sMonths_ES, sMonthAbbr) + 1
                         End If
                     End If
 
@@ -1646,11 +1646,11 @@ Public Module mdlFormsGlobal
                 sc.CopyTo(saVals, 0)
                 SaveReg(CONTENTCONTROLVALUES, String.Join(Convert.ToChar(1), saVals))
                 'is the ddmerge property value not = 1 the get from register
-                Dim saveData As Object = GetDocProperty("DDMerge", doc)
+                Dim oDDMerge As Object = GetDocProperty("DDMerge", doc)
 
                 ' The blob key is handled only when the DDMerge property is missing or is not
                 ' '1'.
-                If saveData Is Nothing OrElse saveData <> "1" Then
+                If oDDMerge Is Nothing OrElse oDDMerge <> "1" Then
                     SetBlobItemKey(doc, True, bSaveAsUI)
                 End If
             End If
@@ -1981,11 +1981,11 @@ Public Module mdlFormsGlobal
     ''' Pass in the value that CorrectDefaultExtension stored. Word versions below 12 are left
     ''' alone.
     ''' </summary>
-    Public Sub RestoreDefaultExtension(ByRef m_WordApp As Object, ByVal sDefaultFormat As String)
+    Public Sub RestoreDefaultExtension(ByRef oWordApp As Object, ByVal sDefaultFormat As String)
         'used the changing format from dorneno?  accept to old format anyway
         Try
-            If Val(m_WordApp.Version) >= 12 Then
-                m_WordApp.DefaultSaveFormat = sDefaultFormat
+            If Val(oWordApp.Version) >= 12 Then
+                oWordApp.DefaultSaveFormat = sDefaultFormat
             End If
         Catch ex As Exception
             LogError(ex, "DornenoDirectDot.RestoreDefaultExtension")
@@ -1998,20 +1998,20 @@ Public Module mdlFormsGlobal
     ''' handed to RestoreDefaultExtension. Returns True only when the format was changed and the
     ''' extension was stored in OverruleExtension.
     ''' </summary>
-    Public Function CorrectDefaultExtension(ByRef m_WordApp As Object, ByRef sOriginalSaveFormat As String) As Boolean
+    Public Function CorrectDefaultExtension(ByRef oWordApp As Object, ByRef sOriginalSaveFormat As String) As Boolean
         Dim sExt As String
         Dim sDefExt As String
 
         Try
-            If Val(m_WordApp.Version) >= 12 Then
-                sOriginalSaveFormat = m_WordApp.DefaultSaveFormat
-                sExt = IO.Path.GetExtension(m_WordApp.ActiveDocument.Name)
+            If Val(oWordApp.Version) >= 12 Then
+                sOriginalSaveFormat = oWordApp.DefaultSaveFormat
+                sExt = IO.Path.GetExtension(oWordApp.ActiveDocument.Name)
                 If sExt.Length > 0 Then
-                    sDefExt = GetDefaultSaveFormat(m_WordApp)
+                    sDefExt = GetDefaultSaveFormat(oWordApp)
 
                     If sDefExt.Length > 0 And String.Compare(sDefExt, sExt, True) <> 0 Then
                         CurrentEnvironment.OverruleExtension = sExt
-                        SetDefaultSaveFormat(m_WordApp, sExt)
+                        SetDefaultSaveFormat(oWordApp, sExt)
                         Return True
                     End If
                 End If
@@ -2028,7 +2028,7 @@ Public Module mdlFormsGlobal
     ''' Converters that list a single extension have no space and are never matched. With no
     ''' match, the bare extension is set.
     ''' </summary>
-    Private Sub SetDefaultSaveFormat(ByRef m_WordApp As Object, ByVal sExtension As String)
+    Private Sub SetDefaultSaveFormat(ByRef oWordApp As Object, ByVal sExtension As String)
         Dim i As Integer
         Dim sExts As String
         Try
@@ -2039,18 +2039,18 @@ Public Module mdlFormsGlobal
             If String.Compare(sExtension, "DOCX", True) = 0 Then
                 sExtension = ""
             Else
-                For i = 1 To m_WordApp.FileConverters.Count
-                    sExts = m_WordApp.FileConverters(i).Extensions()
+                For i = 1 To oWordApp.FileConverters.Count
+                    sExts = oWordApp.FileConverters(i).Extensions()
                     If sExts.IndexOf(" ") > 0 Then
                         sExts = sExts.Split(" "c)(0)
                         If String.Compare(sExts, sExtension, True) = 0 Then
-                            m_WordApp.DefaultSaveFormat = m_WordApp.FileConverters(i).ClassName()
+                            oWordApp.DefaultSaveFormat = oWordApp.FileConverters(i).ClassName()
                             Return
                         End If
                     End If
                 Next
             End If
-            m_WordApp.DefaultSaveFormat = sExtension
+            oWordApp.DefaultSaveFormat = sExtension
 
         Catch ex As Exception
             LogError(ex, "DornenoDirectDot.SetDefaultSaveFormat")
@@ -2062,19 +2062,19 @@ Public Module mdlFormsGlobal
     ''' converter's first extension. Without a converter the format name is used, so 'DOCX'
     ''' gives '.DOCX', which the caller compares case-insensitively.
     ''' </summary>
-    Private Function GetDefaultSaveFormat(ByRef m_WordApp As Object) As String
+    Private Function GetDefaultSaveFormat(ByRef oWordApp As Object) As String
         Dim sCurrentExt As String
         Dim i As Integer
 
         Try
             sCurrentExt = ""
-            Dim sCurrentFormat As String = m_WordApp.DefaultSaveFormat
+            Dim sCurrentFormat As String = oWordApp.DefaultSaveFormat
 
             If sCurrentFormat.Length = 0 Then sCurrentFormat = "DOCX"
 
-            For i = 1 To m_WordApp.FileConverters.Count
-                If String.Compare(m_WordApp.FileConverters(i).ClassName, sCurrentFormat, True) = 0 Then
-                    sCurrentExt = m_WordApp.FileConverters(i).Extensions()
+            For i = 1 To oWordApp.FileConverters.Count
+                If String.Compare(oWordApp.FileConverters(i).ClassName, sCurrentFormat, True) = 0 Then
+                    sCurrentExt = oWordApp.FileConverters(i).Extensions()
                     If sCurrentExt.IndexOf(" ") > 0 Then sCurrentExt = sCurrentExt.Split(" "c)(0)
                     Exit For
                 End If

@@ -387,10 +387,10 @@ L0:
             Else
                 ' An id carrying an environment prefix switches CurrentEnvironment, and the switch
                 ' stays in place for all later calls.
-                Dim sEnvironment As String = GetOdmaPrefix(sDocId)
+                Dim sPrefix As String = GetOdmaPrefix(sDocId)
 
-                If sEnvironment.Length > 0 Then
-                    oSetting = GetEnvironmentFromOdmaPrefix(sEnvironment)
+                If sPrefix.Length > 0 Then
+                    oSetting = GetEnvironmentFromOdmaPrefix(sPrefix)
                     If Not (oSetting Is Nothing) Then
                         If CurrentEnvironment.ODMAPrefix <> oSetting.ODMAPrefix Then
                             CurrentEnvironment = oSetting
@@ -485,22 +485,22 @@ L0:
 
 
 
-                        Dim sError As String
+                        Dim sLockedBy As String
                         If (Not ActiveInOutlook) AndAlso (Not ActiveInGroupWise) Then
-                            sError = m_fileTransfer.LockedBy
+                            sLockedBy = m_fileTransfer.LockedBy
 
                             ' User does not have a lock on this file?
                             ' Locker user name is stored in uppercase.
                             ' LockedBy stores the computer name also.
-                            If (sError.Length > 0) AndAlso (Not sError.ToUpper.StartsWith(CurrentEnvironment.User.UserName.ToUpper & "|")) Then
-                                Dim iSplitIndex As Integer = sError.IndexOf("|")
+                            If (sLockedBy.Length > 0) AndAlso (Not sLockedBy.ToUpper.StartsWith(CurrentEnvironment.User.UserName.ToUpper & "|")) Then
+                                Dim iSplitIndex As Integer = sLockedBy.IndexOf("|")
                                 ' With no "|" or a "|" at position 0 there is no prompt. Otherwise
                                 ' the text after "|" fills %2. OK opens the file anyway and Cancel
                                 ' aborts.
                                 If iSplitIndex > 0 Then
-                                    sError = sError.Substring(iSplitIndex + 1)
+                                    sLockedBy = sLockedBy.Substring(iSplitIndex + 1)
                                     Dim sFileName As String = ServerObject.GetDocumentName(sDocId)
-                                    If MessageBox.Show(LoadString("fileislocked").Replace("%1", sFileName).Replace("%2", sError), "JOIN Now", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Cancel Then
+                                    If MessageBox.Show(LoadString("fileislocked").Replace("%1", sFileName).Replace("%2", sLockedBy), "JOIN Now", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Cancel Then
                                         m_fileTransfer.TearDown()
                                         lReturn = 1
                                         OpenDoc = ""
@@ -718,7 +718,7 @@ L0:
             ' Closes all connection made to a dociD.
 
             Dim fileTransferClass As clsFileTransfer
-            Dim x As Integer
+            Dim iVersionIndex As Integer
             Dim sPrefix As String = String.Empty
             Try
                 If m_OdmaVersion >= 200 AndAlso m_htOpenedFiles.ContainsKey(sDocId) Then m_htOpenedFiles.Remove(sDocId)
@@ -759,9 +759,9 @@ L0:
                 If Not (m_sNewVersionKeys Is Nothing) Then
                     For Each sKey As String In m_sNewVersionKeys
                         If sKey = sDocId Then
-                            m_sNewVersionKeys(x) = ""
+                            m_sNewVersionKeys(iVersionIndex) = ""
                         End If
-                        x = x + 1
+                        iVersionIndex = iVersionIndex + 1
                     Next
                 End If
                 fileTransferClass = New clsFileTransfer(sDocId, True, oEnv.User.UserName, "", oEnv)
@@ -1314,14 +1314,14 @@ L0:
             Get
                 Return CurrentEnvironment.User
             End Get
-            Set(ByVal sUser As clsUser)
-                If sUser Is Nothing Then
+            Set(ByVal oUser As clsUser)
+                If oUser Is Nothing Then
                     CurrentEnvironment.User = Nothing
                     Exit Property
                 End If
-                If Not (sUser Is Nothing) AndAlso Not (sUser.Environment Is Nothing) Then
-                    If sUser.Environment.ODMAPrefix = CurrentEnvironment.ODMAPrefix Then
-                        CurrentEnvironment.User = sUser
+                If Not (oUser Is Nothing) AndAlso Not (oUser.Environment Is Nothing) Then
+                    If oUser.Environment.ODMAPrefix = CurrentEnvironment.ODMAPrefix Then
+                        CurrentEnvironment.User = oUser
                         Exit Property
                     End If
                 End If
