@@ -378,12 +378,12 @@ public class JoinNowEnvironment
 
     }
 
-    private long static_DornenoConfig_lBlockSize;
-    private string static_DornenoConfig_sDornenoWebLocation;
-    private string static_DornenoConfig_sServerLocation;
-    private string static_DornenoConfig_sTempPath;
-    private string static_DornenoConfig_sErrorLogFile;
-    private string static_DornenoConfig_sCheckOutByDefault;
+    private long m_lBlockSize;
+    private string m_sDornenoWebLocation;
+    private string m_sServerLocation;
+    private string m_sTempPath;
+    private string m_sErrorLogFile;
+    private string m_sCheckOutByDefault;
 
     /// <summary>Returns the configuration values as saved in the registry.</summary>
     /// <returns>String containing the requested setting, or an empty string if nothing was specified</returns>
@@ -399,111 +399,111 @@ public class JoinNowEnvironment
             case RegSettingKey.BlockSize:
                 {
                     // Zero means not yet loaded.
-                    if (static_DornenoConfig_lBlockSize == default(long))
+                    if (m_lBlockSize == default(long))
                     {
-                        static_DornenoConfig_lBlockSize = Convert.ToInt64("");
+                        m_lBlockSize = Convert.ToInt64("");
                     }
 
-                    if (static_DornenoConfig_lBlockSize < 1)
+                    if (m_lBlockSize < 1)
                     {
                         // Values below 1 fall back to 524288 bytes, 512 KB.
-                        static_DornenoConfig_lBlockSize = 524288;
+                        m_lBlockSize = JoinNowFileTransfer.DefaultBlockSize;
                     }
 
-                    returnValue = Convert.ToString(static_DornenoConfig_lBlockSize);
+                    returnValue = Convert.ToString(m_lBlockSize);
                     break;
                 }
 
             case RegSettingKey.DornenoWebLocation:
                 {
-                    if (string.IsNullOrEmpty(static_DornenoConfig_sDornenoWebLocation))
+                    if (string.IsNullOrEmpty(m_sDornenoWebLocation))
                     {
                         // Reads the "DECOSWEB" value, not "DornenoWebLocation" as the
                         // DornenoWebLocation property does, so the two can differ. The result is
                         // cached per instance; an empty result is read again on the next call
                         // because only a non-empty value counts as cached.
-                        static_DornenoConfig_sDornenoWebLocation = Interaction.GetSetting(this.EnvironmentKey, "Config", "DECOSWEB", "");
+                        m_sDornenoWebLocation = Interaction.GetSetting(this.EnvironmentKey, "Config", "DECOSWEB", "");
                     }
 
-                    returnValue = static_DornenoConfig_sDornenoWebLocation;
+                    returnValue = m_sDornenoWebLocation;
                     break;
                 }
 
             case RegSettingKey.ServerLocation:
                 {
-                    if (string.IsNullOrEmpty(static_DornenoConfig_sServerLocation))
+                    if (string.IsNullOrEmpty(m_sServerLocation))
                     {
-                        static_DornenoConfig_sServerLocation = Interaction.GetSetting(this.EnvironmentKey, "Config", "SERVERLOC", "");
+                        m_sServerLocation = Interaction.GetSetting(this.EnvironmentKey, "Config", "SERVERLOC", "");
                     }
 
-                    returnValue = static_DornenoConfig_sServerLocation;
+                    returnValue = m_sServerLocation;
                     break;
                 }
 
             case RegSettingKey.TempPath:
                 {
-                    if (string.IsNullOrEmpty(static_DornenoConfig_sTempPath))
+                    if (string.IsNullOrEmpty(m_sTempPath))
                     {
-                        static_DornenoConfig_sTempPath = Interaction.GetSetting(this.EnvironmentKey, "Config", "TEMPPATH", "");
+                        m_sTempPath = Interaction.GetSetting(this.EnvironmentKey, "Config", "TEMPPATH", "");
 
                         // When no temp path is stored it stays empty; creating "" fails, so the
                         // fallback below uses a folder named after EnvironmentKey under the system
                         // temp path.
-                        if (static_DornenoConfig_sTempPath.Length == 0)
+                        if (m_sTempPath.Length == 0)
                         {
-                            static_DornenoConfig_sTempPath = "";
+                            m_sTempPath = "";
                         }
 
-                        if (!System.IO.Directory.Exists(static_DornenoConfig_sTempPath))
+                        if (!System.IO.Directory.Exists(m_sTempPath))
                         {
                             try
                             {
-                                System.IO.Directory.CreateDirectory(static_DornenoConfig_sTempPath);
+                                System.IO.Directory.CreateDirectory(m_sTempPath);
                             }
                             catch
                             {
                                 try
                                 {
-                                    static_DornenoConfig_sTempPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), EnvironmentKey);
+                                    m_sTempPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), EnvironmentKey);
 
-                                    if (!System.IO.Directory.Exists(static_DornenoConfig_sTempPath))
+                                    if (!System.IO.Directory.Exists(m_sTempPath))
                                     {
-                                        System.IO.Directory.CreateDirectory(static_DornenoConfig_sTempPath);
+                                        System.IO.Directory.CreateDirectory(m_sTempPath);
                                     }
                                 }
                                 catch
                                 {
                                     // Last resort is the system temp folder itself.
-                                    static_DornenoConfig_sTempPath = System.IO.Path.GetTempPath();
+                                    m_sTempPath = System.IO.Path.GetTempPath();
                                 }
                             }
                         }
                     }
 
-                    returnValue = static_DornenoConfig_sTempPath;
+                    returnValue = m_sTempPath;
 
                     break;
                 }
 
             case RegSettingKey.ErrorLogFile:
                 {
-                    if (string.IsNullOrEmpty(static_DornenoConfig_sErrorLogFile))
+                    if (string.IsNullOrEmpty(m_sErrorLogFile))
                     {
-                        static_DornenoConfig_sErrorLogFile = Interaction.GetSetting(this.EnvironmentKey, "Config", "ERRORLOGFILE", "");
+                        m_sErrorLogFile = Interaction.GetSetting(this.EnvironmentKey, "Config", "ERRORLOGFILE", "");
                     }
 
-                    returnValue = static_DornenoConfig_sErrorLogFile;
+                    returnValue = m_sErrorLogFile;
                     break;
                 }
 
             case RegSettingKey.CheckOutByDefault:
                 {
-                    if (string.IsNullOrEmpty(static_DornenoConfig_sCheckOutByDefault))
+                    if (string.IsNullOrEmpty(m_sCheckOutByDefault))
                     {
-                        static_DornenoConfig_sCheckOutByDefault = Interaction.GetSetting(this.EnvironmentKey, "Config", "CHECKOUTBYDEFAULT", "0");
+                        m_sCheckOutByDefault = Interaction.GetSetting(this.EnvironmentKey, "Config", "CHECKOUTBYDEFAULT", "0");
                     }
 
-                    returnValue = static_DornenoConfig_sCheckOutByDefault;
+                    returnValue = m_sCheckOutByDefault;
                     break;
                 }
 
@@ -611,14 +611,14 @@ public class JoinNowEnvironment
                 if (Uri.IsWellFormedUriString(sDornenoWebLocation, UriKind.Absolute))
                 {
                     var url = new Uri(Common.AssembleURL(sDornenoWebLocation, "JoinNowApp.aspx"), UriKind.Absolute); 
-                    var request2 = WebRequest.Create(url) as HttpWebRequest;
+                    var oRequest = WebRequest.Create(url) as HttpWebRequest;
                     // added timeout to check environment
-                    request2.Timeout = 10000;
-                    using (var response2 = request2.GetResponse() as HttpWebResponse)
+                    oRequest.Timeout = 10000;
+                    using (var oResponse = oRequest.GetResponse() as HttpWebResponse)
                     {
                         // Only status 200 counts; GetResponse throws on error statuses, which the
                         // catch below turns into false.
-                        isAccessible = response2.StatusCode == HttpStatusCode.OK;
+                        isAccessible = oResponse.StatusCode == HttpStatusCode.OK;
                     }
                 }
             }

@@ -59,7 +59,7 @@ public class ServerConn
     {
         try
         {
-            string j = string.Empty;
+            string sKey = string.Empty;
 
             User = sUser;
 
@@ -67,7 +67,7 @@ public class ServerConn
             // order matters because ClientId is changed afterwards.
             Header.ClientId = Common.DornenoGetUID();
             Header.SessionId = Common.DornenoEncrypt(Header.ClientId,
-                                              ref j);
+                                              ref sKey);
 
             Header.ClientId += Dorneno.DornenoSec.DornenoEncrypt(sUser);
             Header.UserId = User;
@@ -578,9 +578,7 @@ public class ServerConn
             {
                 try
                 {
-                    // The parameter count is turned into a string and back into a short. The
-                    // result is the same as Length for any real method.
-                    Object[] iParameters = new Object[short.Parse(Server.GetType().GetMethod(sMethodName).GetParameters().Length.ToString())];
+                    Object[] iParameters = new Object[Server.GetType().GetMethod(sMethodName).GetParameters().Length];
                     Server.GetType().GetMethod(sMethodName).Invoke(Server, iParameters);
                     bIsMethodAvailable = true;
                 }
@@ -940,31 +938,21 @@ public class ServerConn
     {
         if (Connected(false) == false) return null;
 
-        DataSet dsBooks = new DataSet();
-
-        dsBooks = Server.GetBooks(sParentKey, sItemTypeKey, sNeededRights);
-
-        return dsBooks;
+        return Server.GetBooks(sParentKey, sItemTypeKey, sNeededRights);
     }
 
     public string GetDocumentBooks(string sNeededRights)
     {
         if (Connected(false) == false) return string.Empty;
 
-        string sDocumentBooks = null;
-        sDocumentBooks = Server.GetDocumentBooks(sNeededRights);
-
-        return sDocumentBooks;
+        return Server.GetDocumentBooks(sNeededRights);
     }
 
     public string GetContacts(string sAddressKey)
     {
         if (Connected(false) == false) return string.Empty;
 
-        string sGetContacts = null;
-        sGetContacts = Server.GetContacts(sAddressKey);
-
-        return sGetContacts;
+        return Server.GetContacts(sAddressKey);
     }
 
     public string GetParentDocument(string sItemKey)

@@ -570,26 +570,24 @@ namespace JoinNow
 
 
                 // 2. Now start the upload. - uploading one file to the selected path. No merging with template here.
-                foreach (KeyValuePair<int, string> offileload in oFilesToUploadList)
+                foreach (KeyValuePair<int, string> oFileToUpload in oFilesToUploadList)
                 {
                     // A missing saved file is only traced and skipped, so it gets no file key and
                     // is never reported as a failed upload.
-                    if (File.Exists(offileload.Value))
+                    if (File.Exists(oFileToUpload.Value))
                     {
-                        JoinNowFileMetaData oMetaData = new JoinNowFileMetaData { FullFilePath = offileload.Value, FileProperties = new Dictionary<string, object>() };
-                        ((Dictionary<string, object>)oMetaData.FileProperties)["index"] = offileload.Key;
+                        JoinNowFileMetaData oMetaData = new JoinNowFileMetaData { FullFilePath = oFileToUpload.Value, FileProperties = new Dictionary<string, object>() };
+                        ((Dictionary<string, object>)oMetaData.FileProperties)["index"] = oFileToUpload.Key;
                         oMetaData.BlobKey = Common.DornenoGetUID();
 
                         // SelectedFiles must be created beforehand, or this Add throws and the
                         // catch below stops the collection.
                         SelectedFiles.Add(oMetaData);
-                        Common.StartUploading(oMetaData.BlobKey, Path.GetFileName(offileload.Value));
+                        Common.StartUploading(oMetaData.BlobKey, Path.GetFileName(oFileToUpload.Value));
                     }
                     else
                     {
-                        var sErrMsg = "File to be uploaded was not found: ";
-                        var offileload1 = offileload;
-                        System.Diagnostics.Trace.WriteLine(sErrMsg + offileload1);
+                        System.Diagnostics.Trace.WriteLine("File to be uploaded was not found: " + oFileToUpload);
 
                     }
                 }
@@ -1347,36 +1345,36 @@ namespace JoinNow
 
                         File.Move(sSourceTemplate, sRenamedTemplate);
                         int i = 0;
-                        System.Text.StringBuilder sName = new System.Text.StringBuilder();
+                        System.Text.StringBuilder sbArgs = new System.Text.StringBuilder();
                         // Builds seven quoted arguments: template, source, three empty ones and
                         // then "1" twice. The argument positions must not move.
                         for (i = 1; i <= 7; i++)
                         {
-                            if (sName.Length > 0)
+                            if (sbArgs.Length > 0)
                             {
-                                sName.Append(" ");
+                                sbArgs.Append(" ");
                             }
 
-                            sName.Append("\"");
+                            sbArgs.Append("\"");
                             switch (i)
                             {
                                 case 1:
-                                    sName.Append(sRenamedTemplate);
+                                    sbArgs.Append(sRenamedTemplate);
                                     break;
                                 case 2:
-                                    sName.Append(sRenamedFile);
+                                    sbArgs.Append(sRenamedFile);
                                     break;
                                 case 6:
-                                    sName.Append("1");
+                                    sbArgs.Append("1");
                                     break;
                                 case 7:
-                                    sName.Append("1");
+                                    sbArgs.Append("1");
                                     break;
                             }
-                            sName.Append("\"");
+                            sbArgs.Append("\"");
                         }
 
-                        sArgs = sName.ToString(); // make sure that this DDMERGE.EXE is in the path ..
+                        sArgs = sbArgs.ToString(); // make sure that this DDMERGE.EXE is in the path ..
 
                         System.Diagnostics.Process p = System.Diagnostics.Process.Start(sCommandPath, sArgs);
                         // The merge runs to completion before the result is moved into place. The

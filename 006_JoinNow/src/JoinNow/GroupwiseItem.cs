@@ -170,7 +170,7 @@ namespace JoinNow
 
                   // Zero from DownloadFile means success. Failed downloads are skipped without
                   // raising an error.
-                  if (jnTransfer != null && jnTransfer.DownloadFile() == 0)
+                  if (jnTransfer != null && jnTransfer.DownloadFile() == (int)Common.ODMA_Download.ODMA_DOWNLD_OK)
                   {
                     sAttachmentName = blob.FileName.Trim();
 
@@ -227,7 +227,7 @@ namespace JoinNow
           if (!string.IsNullOrEmpty(sExtension))
           {
             // The file key is built from a fresh blob item key, so each save gets a new name.
-            sNewFileKey = Common.Dorneno2Odma(Common.GetNewBlobItemKey().ToString(), oJNEnv, string.Empty, sExtension);
+            sNewFileKey = Common.Dorneno2Odma(Common.GetNewBlobItemKey(), oJNEnv, string.Empty, sExtension);
 
             if (!string.IsNullOrEmpty(sNewFileKey))
             {

@@ -92,7 +92,7 @@ namespace JoinNow
                     {
                         // For Excel and PowerPoint, result 6 is passed back without a file key.
                         // Any other failed result leaves DialogResult at its default.
-                        if (iDialogResult == 6)
+                        if (iDialogResult == (int)Common.ResponseCode.ErrorFileNameInUse)
                         {
                             oResponse.DialogResult = iDialogResult;
                         }

@@ -197,7 +197,7 @@ namespace JoinNow
             string sSavePath = null;
             string sExtension = null;
             string sOdmaPath = null;
-            string sVolume = null;
+            string sItemKey = null;
             
 
             try
@@ -211,7 +211,7 @@ namespace JoinNow
                     if (!string.IsNullOrEmpty(sExtension))
                     {
                         // A fresh blob key gives every saved item its own archive path.
-                        sOdmaPath = Common.Dorneno2Odma(Common.GetNewBlobItemKey().ToString(), oEnvironment, string.Empty, sExtension);
+                        sOdmaPath = Common.Dorneno2Odma(Common.GetNewBlobItemKey(), oEnvironment, string.Empty, sExtension);
 
                         if (!string.IsNullOrEmpty(sOdmaPath))
                         {
@@ -236,8 +236,8 @@ namespace JoinNow
 
                             // The file name is the key recovered from the ODMA path, so the local
                             // file lines up with the archive item.
-                            sVolume = Common.Odma2Dorneno(sOdmaPath, oEnvironment);
-                            sSavePath = System.IO.Path.Combine(sSavePath, sVolume + sExtension);
+                            sItemKey = Common.Odma2Dorneno(sOdmaPath, oEnvironment);
+                            sSavePath = System.IO.Path.Combine(sSavePath, sItemKey + sExtension);
 
                             System.Diagnostics.Trace.WriteLine("Saving outlook item to: " + sSavePath);
 
