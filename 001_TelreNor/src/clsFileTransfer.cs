@@ -80,7 +80,7 @@ namespace TelreNor
 
             // The progress window is shown only on NT 5.1 or later, and only when
             // HideProgressWindow is not set to 1.
-            m_bShowInterface = m_bShowInterface && IsWinXp();
+            m_bShowInterface = m_bShowInterface && IsWinXpOrLater();
             m_bShowInterface = m_bShowInterface && !HideProgressWindow();
 
             clsDDCTrace.Trace("clsFileTransfer", "File Transfer Initiated", "Server Path = " + sServerPath);
@@ -104,7 +104,7 @@ namespace TelreNor
 
                     if (regkey == null)
                     {
-                        iBlockSize = (int)DEFAULT_BLOCK_SIZE;
+                        iBlockSize = DEFAULT_BLOCK_SIZE;
                     }
                     else
                     {
@@ -115,7 +115,7 @@ namespace TelreNor
                 }
                 catch
                 {
-                    iBlockSize = (int)DEFAULT_BLOCK_SIZE;
+                    iBlockSize = DEFAULT_BLOCK_SIZE;
                 }
 
                 return iBlockSize;
@@ -182,9 +182,9 @@ namespace TelreNor
 
 
         /// <summary>
-        /// This is true for NT 5.1 or any later version, despite the name.
+        /// This is true for NT 5.1 or any later version.
         /// </summary>
-        private bool IsWinXp()
+        private bool IsWinXpOrLater()
         {
             if (Environment.OSVersion.Platform == PlatformID.Win32NT)
                 if (Environment.OSVersion.Version.Major > 5 || (Environment.OSVersion.Version.Major == 5 && Environment.OSVersion.Version.Minor > 0))
@@ -457,7 +457,7 @@ namespace TelreNor
                         while (iTotalread < iSize)
                         {
                             int iTmpBlock = iBlockSize;
-                            if ((long)(iSize - iTotalread) < iBlockSize)
+                            if ((iSize - iTotalread) < iBlockSize)
                             {
                                 iTmpBlock = Convert.ToInt32(iSize - iTotalread);
                             }
@@ -867,8 +867,7 @@ namespace TelreNor
         /// </summary>
         private static System.DateTime AdjustUTCTime_VBToDotNet(DateTime tVBUTC)
         {
-            var utc = AdjustTime_Win32ToDotNet(tVBUTC);
-            return utc;
+            return AdjustTime_Win32ToDotNet(tVBUTC);
         }
 
         /// <summary>
@@ -1192,8 +1191,7 @@ namespace TelreNor
                 {
                     if (System.IO.File.Exists(m_sClientPath))
                     {
-                        var compResult = CompareClientAndServerVersion();
-                        if (compResult)
+                        if (CompareClientAndServerVersion())
                         {
                             clsDDCTrace.Trace("NonSOAPDownload", "Try to delete existing file", m_sClientPath);
                             System.IO.File.SetAttributes(m_sClientPath, System.IO.FileAttributes.Normal);
@@ -1683,8 +1681,8 @@ namespace TelreNor
                                 int bytesRead = 0;
                                 // Both header words hold buffer.Length (8388608), not the file
                                 // length.
-                                target.Write(BitConverter.GetBytes(System.Convert.ToInt32(buffer.Length)), 0, 4);
-                                target.Write(BitConverter.GetBytes(System.Convert.ToInt32(buffer.Length)), 0, 4);
+                                target.Write(BitConverter.GetBytes(buffer.Length), 0, 4);
+                                target.Write(BitConverter.GetBytes(buffer.Length), 0, 4);
                                 do
                                 {
                                     bytesRead = source.Read(buffer, 0, bufferSize);
@@ -1832,7 +1830,7 @@ namespace TelreNor
                                 while (iRead < iSize)
                                 {
                                     int iTmpBlock = iBlockSize;
-                                    if ((long)(iSize - iRead) < iBlockSize)
+                                    if ((iSize - iRead) < iBlockSize)
                                     {
                                         iTmpBlock = Convert.ToInt32(iSize - iRead);
                                     }
@@ -2225,10 +2223,10 @@ namespace TelreNor
         {
             StringBuilder sb = new StringBuilder();
 
-            var depth = sIn.Length;
-            for (var i = 0; i < depth; i += 76)
+            var iLength = sIn.Length;
+            for (var i = 0; i < iLength; i += 76)
             {
-                if (((depth - i) > 76))
+                if (((iLength - i) > 76))
                 {
                     sb.Append(sIn.Substring(i, 76) + "\r\n");
                 }
@@ -2384,9 +2382,7 @@ namespace TelreNor
                 // at the last URL tried, which on success is the working one.
                 svrConnection.Url = sUrl;
 
-                string sToken = svrConnection.Token(sUnlockCode);
-
-                return sToken;
+                return svrConnection.Token(sUnlockCode);
             }
             catch (Exception e)
             {
@@ -2409,9 +2405,7 @@ namespace TelreNor
         {
             try
             {
-                String sRes = m_ResReader.GetString(sResourceText);
-
-                return sRes;
+                return m_ResReader.GetString(sResourceText);
             }
             catch (Exception e)
             {

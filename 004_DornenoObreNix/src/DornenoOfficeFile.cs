@@ -1021,8 +1021,7 @@ namespace Dorneno.ObreNix
 
                         if (xml.ChildNodes.Count > 0)
                         {
-                            XmlNode node = xml.ChildNodes[0];
-                            return node.InnerXml;
+                            return xml.ChildNodes[0].InnerXml;
                         }
                     }
                 }
@@ -1358,31 +1357,31 @@ namespace Dorneno.ObreNix
                 try
                 {
                     EnvironmentCollection ec = Common.Environments;
-                    XmlNode Node1 = null;
-                    XmlNode Node2 = null;
-                    XmlNode Node3 = null;
-                    XmlNode Node4 = null;
+                    XmlNode EnvironmentNode = null;
+                    XmlNode DescriptionNode = null;
+                    XmlNode OdmaPrefixNode = null;
+                    XmlNode ActiveNode = null;
                     XmlDocument XmlDoc = new XmlDocument();
 
                     XmlNode EnvironmentsNode = XmlDoc.CreateElement("ENVIRONMENTS");
 
                     foreach (JoinNowEnvironment jn in ec)
                     {
-                        Node1 = XmlDoc.CreateElement("ENVIRONMENT");
-                        Node2 = XmlDoc.CreateElement("DESCRIPTION");
-                        Node2.InnerText = jn.EnvironmentDescription;
+                        EnvironmentNode = XmlDoc.CreateElement("ENVIRONMENT");
+                        DescriptionNode = XmlDoc.CreateElement("DESCRIPTION");
+                        DescriptionNode.InnerText = jn.EnvironmentDescription;
 
-                        Node3 = XmlDoc.CreateElement("ODMAPREFIX");
-                        Node3.InnerText = jn.ODMAPrefix;
+                        OdmaPrefixNode = XmlDoc.CreateElement("ODMAPREFIX");
+                        OdmaPrefixNode.InnerText = jn.ODMAPrefix;
 
-                        Node4 = XmlDoc.CreateElement("ACTIVE");
+                        ActiveNode = XmlDoc.CreateElement("ACTIVE");
                         // ACTIVE is written as "1" or "0" instead of a boolean word.
-                        Node4.InnerText = jn.Active ? "1" : "0";
+                        ActiveNode.InnerText = jn.Active ? "1" : "0";
 
-                        Node1.AppendChild(Node2);
-                        Node1.AppendChild(Node3);
-                        Node1.AppendChild(Node4);
-                        EnvironmentsNode.AppendChild(Node1);
+                        EnvironmentNode.AppendChild(DescriptionNode);
+                        EnvironmentNode.AppendChild(OdmaPrefixNode);
+                        EnvironmentNode.AppendChild(ActiveNode);
+                        EnvironmentsNode.AppendChild(EnvironmentNode);
                     }
 
                     XmlDoc.AppendChild(EnvironmentsNode);

@@ -486,8 +486,7 @@ namespace Dorneno.MiraTix
 					}
 
 					// Add the page to be appended
-					PdfImportedPage page = writer.GetImportedPage(this.PDFReader, iPageNumber);
-					writer.AddPage(page);
+					writer.AddPage(writer.GetImportedPage(this.PDFReader, iPageNumber));
 
 					// Close the document
 					document.Close();
@@ -704,9 +703,9 @@ namespace Dorneno.MiraTix
 					iPages = Pages;
 					// Scans every object in the cross-reference table, not just page resources, so
 					// unused images also count toward the maximum size and depth.
-					for (int iTmp = 0; iTmp < PDFReader.XrefSize; iTmp++)
+					for (int iXref = 0; iXref < PDFReader.XrefSize; iXref++)
 					{
-						PdfObject pdfObj = PDFReader.GetPdfObject(iTmp);
+						PdfObject pdfObj = PDFReader.GetPdfObject(iXref);
 						GetImageBitsPerPixel(pdfObj, ref iBitsPerPixel);
 						GetImageDimensions(pdfObj, ref iMaxWidth, ref iMaxHeight);
 					}

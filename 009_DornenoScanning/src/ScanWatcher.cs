@@ -144,15 +144,15 @@ namespace Dorneno.Scanning
                     {
                         // "*.??f" narrows the listing to names like .tif and .pdf. The IndexOf
                         // check below then keeps only .tif (index 0) and .pdf (index 4).
-                        string[] fiFilenames = DornenoFso.GetFiles(sInputDirectory, "*.??f");
-                        if (fiFilenames != null && fiFilenames.Length > 0)
+                        string[] asFilenames = DornenoFso.GetFiles(sInputDirectory, "*.??f");
+                        if (asFilenames != null && asFilenames.Length > 0)
                         {
                             SortFilesByAscendingDate SfByDateSorter = new SortFilesByAscendingDate();
-                            Array.Sort(fiFilenames, SfByDateSorter);
+                            Array.Sort(asFilenames, SfByDateSorter);
 
-                            for (int i = 0; i < fiFilenames.Length; i++)
+                            for (int i = 0; i < asFilenames.Length; i++)
                             {
-                                string sFile = fiFilenames[i];
+                                string sFile = asFilenames[i];
                                 string sExtension = Path.GetExtension(sFile);
                                 int iExtension = ".tif.pdf".IndexOf(sExtension, StringComparison.OrdinalIgnoreCase);
                                 // MayProcessFile delays each file until the monitor delay has
@@ -162,18 +162,18 @@ namespace Dorneno.Scanning
                                 {
                                     if (iExtension == 0)
                                     {
-                                        MultiPageTiff mp = new MultiPageTiff(fiFilenames[i]);
+                                        MultiPageTiff mp = new MultiPageTiff(asFilenames[i]);
                                         if (mp.AddToJobMonitor(sOutputDirectory, this.FaxName, this.ScanJobMonitor, this.BarcodeWatcherConfig))
                                         {
-                                            this.RemoveCrawlFile(fiFilenames[i]);
+                                            this.RemoveCrawlFile(asFilenames[i]);
                                         }
                                     }
                                     else
                                     {
-                                        ScannedPdf sp = new ScannedPdf(fiFilenames[i]);
+                                        ScannedPdf sp = new ScannedPdf(asFilenames[i]);
                                         if (sp.AddToJobMonitor(sOutputDirectory, this.FaxName, this.ScanJobMonitor, this.BarcodeWatcherConfig))
                                         {
-                                            this.RemoveCrawlFile(fiFilenames[i]);
+                                            this.RemoveCrawlFile(asFilenames[i]);
                                         }
                                     }
                                 }
@@ -183,13 +183,13 @@ namespace Dorneno.Scanning
                         // service.
                         if (String.Compare(this.ScanJobMonitor.ProcessName, "DornenoBackgroundService", true) != 0)
                         {
-                            fiFilenames = DornenoFso.GetFiles(sInputDirectory, "*.DSI");
-                            if (fiFilenames != null && fiFilenames.Length > 0)
+                            asFilenames = DornenoFso.GetFiles(sInputDirectory, "*.DSI");
+                            if (asFilenames != null && asFilenames.Length > 0)
                             {
                                 SortFilesByAscendingDate SfByDateSorter = new SortFilesByAscendingDate();
-                                Array.Sort(fiFilenames, SfByDateSorter);
+                                Array.Sort(asFilenames, SfByDateSorter);
 
-                                foreach (string sFile in fiFilenames)
+                                foreach (string sFile in asFilenames)
                                 {
                                     // DAD-503 support MPS (MiraTixSoap.RetrieveDocument)
                                     if (MayProcessFile(sFile))

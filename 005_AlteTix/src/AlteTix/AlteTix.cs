@@ -295,8 +295,7 @@ namespace AlteTix
 					{
 						if (dornenoKey != null)
 						{
-							object l = dornenoKey.GetValue("Language", "EN");
-							return (string) l;
+							return (string)dornenoKey.GetValue("Language", "EN");
 						}
 					}
 				}
