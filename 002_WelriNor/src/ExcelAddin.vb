@@ -76,10 +76,9 @@ Partial Public Class ExcelAddin
     Public Sub ShowDornenoFileOpen()
         Try
             Dim oDorneno As JoinNow.ExcelProcessor
-            Dim g = m_App
             Dim configResponse As JoinNowOpenFileResponse
 
-            oDorneno = New JoinNow.ExcelProcessor(g)
+            oDorneno = New JoinNow.ExcelProcessor(m_App)
             configResponse = oDorneno.OpenFile()
 
             ' A Nothing response leaves the workbook list and the ODMA object unchanged.
@@ -158,9 +157,7 @@ Partial Public Class ExcelAddin
 
                 filenames.Add(metadata)
 
-                Dim newfilenames As String() = New String() {fileName}
-                Dim g = m_App
-                Dim oDorneno As New JoinNow.ExcelProcessor(g)
+                Dim oDorneno As New JoinNow.ExcelProcessor(m_App)
 
                 Dim configResponse As JoinNowSaveFileResponse
                 configResponse = oDorneno.SaveFile(JoinNowAppType.Excel, Extension, filenames)

@@ -64,13 +64,13 @@ Public Class PowerpointAddin
             System.Diagnostics.Trace.Write(ex)
             ' An exception is treated like a result of 6, which falls back to the application's
             ' own open dialog.
-            returnVal = 6
+            returnVal = Common.ResponseCode.ErrorFileNameInUse
             System.Diagnostics.Trace.WriteLine("In catch")
         End Try
 
         m_Global.SetDornenoButtonActive(False)
 
-        If returnVal = 6 Then
+        If returnVal = Common.ResponseCode.ErrorFileNameInUse Then
             'The iResult is interpreted to see if the dialog was canceled.
             System.Diagnostics.Trace.WriteLine("All failed now call ODMA")
             ' Show only displays the dialog. Execute then carries out the open for the chosen
@@ -118,7 +118,7 @@ Public Class PowerpointAddin
                 End If
 
                 ' This is the local folder read from the add-in configuration.
-                sFullFilePath = FenbeTra.mdlGlobal.DornenoConfig(CType(2, FenbeTra.mdlGlobal.RegSettingKey))
+                sFullFilePath = FenbeTra.mdlGlobal.DornenoConfig(FenbeTra.mdlGlobal.RegSettingKey.rsTempDirectory)
                 sBlobKey = JoinNow.Common.GetNewBlobItemKey()
 
                 ' For example, folder "C:\Temp", key "abc" and extension ".pptx" give
@@ -133,25 +133,24 @@ Public Class PowerpointAddin
                 joinNowFile.FullFilePath = sFullFilePath
                 joinNowFiles.Add(joinNowFile)
 
-                Dim miscFiles() As String = {sFullFilePath}
-                Dim wordProcessor As PowerPointProcessor = New PowerPointProcessor(m_App)
-                Dim response As JoinNowSaveFileResponse = DirectCast(wordProcessor, OfficeProcessor).SaveFile(JoinNowAppType.PowerPoint, sFileExt, joinNowFiles)
+                Dim oPowerPointProcessor As PowerPointProcessor = New PowerPointProcessor(m_App)
+                Dim response As JoinNowSaveFileResponse = oPowerPointProcessor.SaveFile(JoinNowAppType.PowerPoint, sFileExt, joinNowFiles)
                 If response IsNot Nothing Then
                     ' The processor's ODMA object is kept, so a later SaveBook calls SaveDoc on
                     ' that same object.
-                    m_DornenoOdmaClass = DirectCast(wordProcessor, OfficeProcessor).JoinNowOdma
-                    If response.DialogResult = 0 And Not String.IsNullOrEmpty(response.FileKey) Then
+                    m_DornenoOdmaClass = oPowerPointProcessor.JoinNowOdma
+                    If response.DialogResult = Common.ResponseCode.Success And Not String.IsNullOrEmpty(response.FileKey) Then
                         ' A WebDAV location is saved to directly and is not recorded, so later
                         ' saves of it do not go through SaveBook.
                         If Common.IsWebDavPath(response.FileKey) Then
                             m_App.ActivePresentation.SaveAs(response.FileKey)
-                            wordProcessor.SetWebDavCaption(response.FileKey)
+                            oPowerPointProcessor.SetWebDavCaption(response.FileKey)
                         Else
                             ' Each entry has the form "localpath;filekey". GetDocId relies on this
                             ' format.
                             m_alOdmaDocuments.Add(response.LocalFilePath + ";" + response.FileKey)
                         End If
-                    ElseIf response.DialogResult = 6 Then
+                    ElseIf response.DialogResult = Common.ResponseCode.ErrorFileNameInUse Then
                         ' A result of 6 opens the application's built-in dialog instead.
                         m_App.Dialogs(5).Show()
 

@@ -121,7 +121,7 @@ Partial Public Class WordAddin
 
         Dim bReturn As Boolean
         Dim iResult As Long
-        Dim iSaveAsResult As Integer
+        Dim iOpenResult As Integer
 
         Try
 
@@ -138,17 +138,17 @@ Partial Public Class WordAddin
 
             Dim response As JoinNowOpenFileResponse = joinNowWordWrapper.OpenFile()
             If response IsNot Nothing Then
-                iSaveAsResult = response.DialogResult
+                iOpenResult = response.DialogResult
             End If
         Catch ex As Exception
             System.Diagnostics.Trace.Write(ex)
             ' An exception is treated like a result of 6 and falls back to Word's open dialog.
-            iSaveAsResult = 6
+            iOpenResult = JoinNow.Common.ResponseCode.ErrorFileNameInUse
         End Try
 
         m_Global.SetDornenoButtonActive(False)
 
-        If iSaveAsResult = 6 Then
+        If iOpenResult = JoinNow.Common.ResponseCode.ErrorFileNameInUse Then
             'The iResult is interpreted to see if the dialog was canceled.
             iResult = m_App.Dialogs(Microsoft.Office.Interop.Word.WdWordDialog.wdDialogFileOpen).Show()            'Show the Dorneno dialog for opening	
 

@@ -140,7 +140,7 @@ Partial Public Class OutlookAddIn
                 oToolbar.Visible = True
 
                 WriteTrace("Adding button")
-                m_Button = DirectCast(oToolbar.Controls.Add(Convert.ToInt16(1), Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value), Microsoft.Office.Core.CommandBarButton)
+                m_Button = DirectCast(oToolbar.Controls.Add(Microsoft.Office.Core.MsoControlType.msoControlButton, Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value), Microsoft.Office.Core.CommandBarButton)
                 WriteTrace("Setting caption")
                 m_Button.Caption = CType(Me.LoadString("save"), String)
 
@@ -224,8 +224,8 @@ Partial Public Class OutlookAddIn
 #Region "Inspector events"
 
     Private Sub m_Inspectors_NewInspector(ByVal Inspector As Microsoft.Office.Interop.Outlook.Inspector) Handles m_Inspectors.NewInspector
-        Dim nIdSend As Integer = 1
-        Dim nIdAttach As Integer = 2
+        Dim nSendIndex As Integer = 1
+        Dim nAttachIndex As Integer = 2
         Dim oStandard As Object
 
         Dim bButtonsAdded As Boolean
@@ -243,7 +243,7 @@ Partial Public Class OutlookAddIn
                     If Not Me.IsNoteItem(Inspector.Caption) Then
                         oStandard = Inspector.CommandBars.Item("Standard")
 
-                        Me.FindButtons(oStandard, nIdSend, nIdAttach, bButtonsAdded)
+                        Me.FindButtons(oStandard, nSendIndex, nAttachIndex, bButtonsAdded)
 
                         If bButtonsAdded Then
                             Me.m_SendButton.Delete(True)
@@ -259,7 +259,7 @@ Partial Public Class OutlookAddIn
 
                 oStandard = Inspector.CommandBars.Item("Standard")
 
-                Me.FindButtons(oStandard, nIdSend, nIdAttach, bButtonsAdded)
+                Me.FindButtons(oStandard, nSendIndex, nAttachIndex, bButtonsAdded)
 
                 ' Takes the major version from the text before the first dot, e.g. "12.0.6423"
                 ' gives 12.
@@ -286,13 +286,13 @@ Partial Public Class OutlookAddIn
 
                 If Not bButtonsAdded And bMailItemFound Then
                     'Send&Save button
-                    m_SendButton = DirectCast(oToolstrip.Controls.Add(Convert.ToInt16(1), Reflection.Missing.Value, Reflection.Missing.Value, nIdSend, False), Microsoft.Office.Core.CommandBarButton)
+                    m_SendButton = DirectCast(oToolstrip.Controls.Add(Microsoft.Office.Core.MsoControlType.msoControlButton, Reflection.Missing.Value, Reflection.Missing.Value, nSendIndex, False), Microsoft.Office.Core.CommandBarButton)
                     m_SendButton.Caption = CType(Me.LoadString("sendandsave"), String)
                     Me.SetPicture(Me.m_SendButton, "TorleVia.SendAndSaveIcon.bmp", "TorleVia.SendAndSaveMask.bmp")
                     m_SendButton.Tag = "Dorneno Send"
 
                     'Attach button
-                    m_AttachButton = DirectCast(oToolstrip.Controls.Add(Convert.ToInt16(1), Reflection.Missing.Value, Reflection.Missing.Value, nIdAttach, False), Microsoft.Office.Core.CommandBarButton)
+                    m_AttachButton = DirectCast(oToolstrip.Controls.Add(Microsoft.Office.Core.MsoControlType.msoControlButton, Reflection.Missing.Value, Reflection.Missing.Value, nAttachIndex, False), Microsoft.Office.Core.CommandBarButton)
                     m_AttachButton.Caption = CType(Me.LoadString("attach"), String)
                     Me.SetPicture(Me.m_AttachButton, "TorleVia.AttachIcon.bmp", "TorleVia.AttachMask.bmp")
                     m_AttachButton.Tag = "Dorneno Attach"
@@ -306,7 +306,7 @@ Partial Public Class OutlookAddIn
             Else
                 oStandard = Inspector.CommandBars.Item("Standard")
 
-                Me.FindButtons(oStandard, nIdSend, nIdAttach, bButtonsAdded)
+                Me.FindButtons(oStandard, nSendIndex, nAttachIndex, bButtonsAdded)
 
                 If bButtonsAdded Then
                     Me.m_SendButton.Delete(True)
@@ -492,18 +492,18 @@ Partial Public Class OutlookAddIn
 
     Private Sub m_SendButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles m_SendButton.Click
         Dim oOutlookItem As Object
-        Dim ns As Object
+        Dim oSentFolder As Object
         Dim nCount As Integer
         Dim dtDateBefore As Date
 
         Dim nTryCount As Integer
 
         Dim dtSentAfter, dtLastSent As Date
-        Dim oStartTime As Object
+        Dim oSentItem As Object
 
 
         Try
-            ns = Me.m_Application.Session.GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderSentMail)
+            oSentFolder = Me.m_Application.Session.GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderSentMail)
             oOutlookItem = Me.m_Application.ActiveInspector.CurrentItem
 
             ' Saving first gives the draft a LastModificationTime taken before sending, which is
@@ -512,14 +512,14 @@ Partial Public Class OutlookAddIn
 
             dtDateBefore = CDate(oOutlookItem.LastModificationTime)
 
-            nCount = ns.Items.Count
+            nCount = oSentFolder.Items.Count
 
             oOutlookItem.Send()
 
             ' Polls for up to 120 × 250 ms = 30 s until the Sent Items count changes, pumping
             ' messages with DoEvents while it waits. A timeout does not stop the filing; the date
             ' checks below decide.
-            Do While nCount = ns.Items.Count And nTryCount < 120
+            Do While nCount = oSentFolder.Items.Count And nTryCount < 120
                 Application.DoEvents()
                 Thread.Sleep(250)
                 nTryCount += 1
@@ -527,16 +527,16 @@ Partial Public Class OutlookAddIn
 
             dtSentAfter = Date.MinValue
             Try
-                oStartTime = ns.Items.GetFirst
-                dtSentAfter = Me.GetSentTime(oStartTime)
+                oSentItem = oSentFolder.Items.GetFirst
+                dtSentAfter = Me.GetSentTime(oSentItem)
             Catch
             End Try
 
             ' The new copy is looked for at both ends of Sent Items. If neither the first nor the
             ' last item is dated at or after the cutoff, nothing is filed.
             If dtSentAfter < dtDateBefore Then
-                oStartTime = ns.Items.GetLast
-                dtLastSent = Me.GetSentTime(oStartTime)
+                oSentItem = oSentFolder.Items.GetLast
+                dtLastSent = Me.GetSentTime(oSentItem)
 
                 If dtLastSent < dtDateBefore Then
                     Me.WriteTrace("Send&Save: The message that was just sent could not be found")
@@ -544,7 +544,7 @@ Partial Public Class OutlookAddIn
                 End If
             End If
 
-            Dim oOutlookMsgItem As New OutlookItem(oStartTime, Me.m_Application)
+            Dim oOutlookMsgItem As New OutlookItem(oSentItem, Me.m_Application)
             oOutlookMsgItem.Save(True)
 
         Catch ex As Exception
