@@ -16,12 +16,12 @@ using JoinNow;
 /// </summary>
 static class GroupwiseHost
 {
-    static Action<WebView> m_oPage;
+    static Action<WebView> m_oPageAction;
 
     [STAThread]
     static void Main(string[] args)
     {
-        Application.Idle += (sender, e) => { var oPage = m_oPage; m_oPage = null; oPage?.Invoke(frmMain.Instance.Controls.OfType<EO.WinForm.WebControl>().Single().WebView); };
+        Application.Idle += (sender, e) => { var oPageAction = m_oPageAction; m_oPageAction = null; oPageAction?.Invoke(frmMain.Instance.Controls.OfType<EO.WinForm.WebControl>().Single().WebView); };
         switch (args[0])
         {
             case "save":
@@ -31,18 +31,18 @@ static class GroupwiseHost
                 oSave["FileDescription"] = "Filed from GroupWise";
                 oSave["SaveAttachments"] = true;
                 oSave["DeleteEmail"] = args.Length > 2 && args[2] == "delete";
-                m_oPage = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSSAVE, oSave);
+                m_oPageAction = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSSAVE, oSave);
                 SaveInDorneno(args[0] == "empty" ? new List<GroupwiseItem>() : new List<GroupwiseItem> {
                     Item("Quarterly figures", "anna@example.org", "bert@example.org", "2026-03-02 09:15", "figures.csv", "notes.txt"),
                     Item("Lunch on Friday", "carl@example.org", "anna@example.org", "2026-03-03 11:40") });
                 break;
             case "cancel":
-                m_oPage = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSCANCEL);
+                m_oPageAction = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSCANCEL);
                 SaveInDorneno(new List<GroupwiseItem> { Item("Not filed", "anna@example.org", "bert@example.org", "2026-03-04 08:00", "draft.txt") });
                 break;
             case "attach":
                 JSObject[] aoPicked = args.Skip(1).Select(s => s.Split('=')).Select(a => { JSObject o = new JSObject(); o["FileKey"] = a[0]; o["FileName"] = a[1]; o["Extension"] = Path.GetExtension(a[1]); o["Selected"] = true; return o; }).ToArray();
-                m_oPage = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSSELECT, aoPicked);
+                m_oPageAction = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSSELECT, aoPicked);
                 GroupwiseItem oReply = new GroupwiseItem { JoinNowForm = frmMain.Instance };
                 Console.WriteLine("attach: \"" + oReply.AddAttachments() + "\"");
                 break;

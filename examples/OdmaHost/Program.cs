@@ -50,7 +50,7 @@ static class Program
 
         Console.WriteLine("new document id: " + odma.NewDoc(ref r, 0, ".txt", ""));
         Console.WriteLine("author: " + odma.GetDocInfo(ref r, id, 1) + " (" + r + ")");
-        Console.WriteLine("name: " + odma.GetDocInfo(ref r, id, 2) + " (" + r + ")");
+        Console.WriteLine("name: " + odma.GetDocInfo(ref r, id, (int)FenbeTra.OdmaProperties.DocumentName) + " (" + r + ")");
         window.Close();
         return 0;
     }

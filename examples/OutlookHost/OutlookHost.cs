@@ -24,12 +24,12 @@ static class OutlookHost
         public string Tag { get; }
     }
 
-    static Action<WebView> m_oPage;
+    static Action<WebView> m_oPageAction;
 
     [STAThread]
     static void Main(string[] args)
     {
-        Application.Idle += (sender, e) => { var oPage = m_oPage; m_oPage = null; oPage?.Invoke(frmMain.Instance.Controls.OfType<EO.WinForm.WebControl>().Single().WebView); };
+        Application.Idle += (sender, e) => { var oPageAction = m_oPageAction; m_oPageAction = null; oPageAction?.Invoke(frmMain.Instance.Controls.OfType<EO.WinForm.WebControl>().Single().WebView); };
         Outlook.Application oApp = new Outlook.Application();
         Outlook.Explorer oExplorer = oApp.ActiveExplorer();
         switch (args[0])
@@ -44,9 +44,9 @@ static class OutlookHost
                 oSave["FileDescription"] = "Filed from Outlook";
                 oSave["SaveAttachments"] = true;
                 oSave["DeleteEmail"] = args.Length > 2 && args[2] == "delete";
-                m_oPage = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSSAVE, oSave);
+                m_oPageAction = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSSAVE, oSave);
                 Click(Connect(oApp, "Microsoft.Outlook.Explorer"), "btnSave", null);
-                Console.WriteLine("JOIN Now window " + (m_oPage == null ? "shown" : "not shown"));
+                Console.WriteLine("JOIN Now window " + (m_oPageAction == null ? "shown" : "not shown"));
                 // Outlook quits: the add-in's uploads still running are waited for. When the filing
                 // has ended, the process ends and tells where each mail is.
                 oApp.Quit();
@@ -58,7 +58,7 @@ static class OutlookHost
                 oNew.Subject = "The documents you asked for";
                 oNew.Display();
                 JSObject[] aoPicked = args.Skip(1).Select(s => s.Split('=')).Select(a => { JSObject o = new JSObject(); o["FileKey"] = a[0]; o["FileName"] = a[1]; o["Extension"] = Path.GetExtension(a[1]); o["Selected"] = true; return o; }).ToArray();
-                m_oPage = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSSELECT, aoPicked);
+                m_oPageAction = oPage => oPage.InvokeJSExtensionFunction(frmMain.JSSELECT, aoPicked);
                 Click(Connect(oApp, "Microsoft.Outlook.Mail.Compose"), "btnAttach", "SingleWindow");
                 for (int i = 1; i <= oNew.Attachments.Count; i++)
                 {
