@@ -576,9 +576,6 @@ public class JoinNowFileTransfer
                         bResult = UploadFileToServer(sFileOnServer, sZipFile);
                     }
                 }
-
-                // The marker is removed in the finally block after every attempt, so a retry does
-                // not wait on this process's own marker.
             }
             else
             {
@@ -608,6 +605,8 @@ public class JoinNowFileTransfer
                 System.IO.File.Delete(sZipFile);
             }
 
+            // The marker is removed after every attempt, so a retry does not wait on this
+            // process's own marker.
             if (bRegistered)
             {
                 UnregisterFileUpload(FileKey);
