@@ -78,7 +78,9 @@ Public Class PowerpointAddin
             iResult = m_App.FileDialog(1).Show        'Show the Dorneno dialog for opening	
 
             System.Diagnostics.Trace.WriteLine("ODMA Succedded:" + iResult.ToString())
-            Me.m_App.FileDialog(1).Execute()
+            If iResult = -1 Then
+                Me.m_App.FileDialog(1).Execute()
+            End If
 
             System.Diagnostics.Trace.WriteLine("Call ODMA second time")
         End If
@@ -182,10 +184,10 @@ Public Class PowerpointAddin
         Try
 
             For i = 0 To m_alOdmaDocuments.Count - 1
-                ' This is a substring match on the presentation name, so the first entry
-                ' containing the name wins.
-                If InStr(m_alOdmaDocuments.Item(i).ToString, sPath) > 0 Then
-                    lPos = InStr(m_alOdmaDocuments.Item(i).ToString, ";")
+                ' The file name of the local path part must equal the presentation name; the
+                ' first such entry wins.
+                lPos = InStr(m_alOdmaDocuments.Item(i).ToString, ";")
+                If lPos > 0 AndAlso String.Equals(Path.GetFileName(Microsoft.VisualBasic.Left(m_alOdmaDocuments.Item(i).ToString, lPos - 1)), sPath, StringComparison.OrdinalIgnoreCase) Then
                     ' Returns the text after the first ";". For example, "C:\T\a.pptx;123" gives
                     ' "123".
                     GetDocId = Microsoft.VisualBasic.Right(m_alOdmaDocuments.Item(i).ToString, m_alOdmaDocuments.Item(i).ToString.Length - lPos)
