@@ -59,8 +59,8 @@ Partial Public Class WordAddin
             ' after Word's own open dialog returns -1.
             If Me.ShowDornenoFileOpen(True) Then
 
-                ' Replace is case sensitive. For example, "Letter.DOC" gives "Letter".
-                sDoc = m_App.ActiveDocument.Name.Replace(".DOC", "")
+                ' The extension is removed whatever its case. For example, "Letter.DOC" gives "Letter".
+                sDoc = System.IO.Path.GetFileNameWithoutExtension(m_App.ActiveDocument.Name)
 
                 If FenbeTra.mdlGlobal.CurrentEnvironment.UploadEmptyFiles = "1" Then
                     FenbeTra.mdlGlobal.CurrentEnvironment.UploadEmptyFiles = "1"
@@ -86,6 +86,7 @@ Partial Public Class WordAddin
             End If
 
         Catch ex As Exception
+            System.Diagnostics.Trace.Write(ex)
         End Try
 
     End Sub

@@ -183,7 +183,7 @@ Partial Public Class ConnectTests
         oApp.Dialogs(Word.WdWordDialog.wdDialogFileOpen).Name = sTemplate
         Click(Connect(oApp), "btnNew")
         Assert.Equal(sTemplate, oApp.ActiveDocument.FullName)
-        Assert.Equal(New String() {"'memo.dotx'!DornenoDirectMerge"}, oApp.MacrosRun)
+        Assert.Equal(New String() {"'memo'!DornenoDirectMerge"}, oApp.MacrosRun)
     End Sub
 
     <Fact>
