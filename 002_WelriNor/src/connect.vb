@@ -58,7 +58,9 @@ Public Class Connect
         Try
             Dim sAppName As String = Application.Name.ToUpper()
             Dim oGlobal As AddinGlobal = New AddinGlobal
+#If DEBUG Then
             EO.WebBrowser.Runtime.RemoteDebugPort = 1234
+#End If
             m_Addin = Nothing
 
             System.Windows.Forms.Application.EnableVisualStyles()
