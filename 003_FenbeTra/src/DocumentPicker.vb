@@ -127,6 +127,21 @@ Public Class DocumentPicker
         ' control.
         Try
 
+            Dim oOldRow As RowPicker
+            ' Rows is Nothing while the collection is empty.
+            If m_colRowPickers.Count > 0 Then
+                For Each oOldRow In m_colRowPickers.Rows
+                    If Not oOldRow Is Nothing Then
+                        RemoveHandler oOldRow.SelectedItemChanged, AddressOf Me.ctlRowPicker_Selected
+                        RemoveHandler oOldRow.CheckStateChanged, AddressOf Me.ctl_CheckStateChangedEvent
+                        Me.Controls.Remove(oOldRow)
+                        oOldRow.Dispose()
+                    End If
+                Next
+            End If
+            Me.Controls.RemoveByKey("lblHeading")
+            m_iRowPickerTopPos = 10
+
             m_colRowPickers.Clear()
 
             ' The heading must be created before the loop, because it advances the top offset that
@@ -506,7 +521,7 @@ Public Class DocumentPickerCollection
     ''' -----------------------------------------------------------------------------
     ReadOnly Property IsSynchronized() As Boolean Implements ICollection.IsSynchronized
         Get
-            Return True
+            Return False
         End Get
     End Property
 
@@ -519,7 +534,7 @@ Public Class DocumentPickerCollection
     ''' -----------------------------------------------------------------------------
     ReadOnly Property SyncRoot() As Object Implements ICollection.SyncRoot
         Get
-            Return Nothing
+            Return Me.innerList.SyncRoot
         End Get
     End Property
 
