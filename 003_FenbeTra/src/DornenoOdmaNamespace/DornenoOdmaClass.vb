@@ -358,6 +358,7 @@ L0:
 
             Catch e As Exception
                 LogError(e, "GetSelectedDoc")
+                lReturn = 2
             End Try
         End Function
         Public Function OpenDoc(ByRef lReturn As Integer, ByVal lFlags As Integer, ByVal sDocId As String, ByVal ClientHwnd As Integer) As String
@@ -671,10 +672,7 @@ L0:
 
             Catch e As Exception
                 LogError(e, "DornenoOdmaClass")
-            Finally
-                ' Finally runs on every path, so the caller always receives 0. This includes the
-                ' not-connected exit and exceptions, and it overrides the 1 set above.
-                lReturn = 0
+                lReturn = 1
             End Try
         End Function
 
@@ -1140,12 +1138,14 @@ L0:
                         FormInitServer.Refresh()
                     End If
 
-                    sUser = frmLogin.DoAutomaticLogin
-
-                    If Not bHidden Then
-                        FormInitServer.Hide()
-                        FormInitServer.Close()
-                    End If
+                    Try
+                        sUser = frmLogin.DoAutomaticLogin
+                    Finally
+                        If Not bHidden Then
+                            FormInitServer.Hide()
+                            FormInitServer.Close()
+                        End If
+                    End Try
 
                     If sUser = "" And Not bHidden Then
                         'No Username Provided?
@@ -1205,6 +1205,7 @@ L0:
                         System.Threading.Thread.Sleep(100)
                     Loop
                     FormInitServer.Hide()
+                    FormInitServer.Close()
                 End If
 
                 If Not CurrentEnvironment.User Is Nothing Then
@@ -1215,7 +1216,8 @@ L0:
                 If sUser = "" Or bForceUI Then
                     DoLogin(iClientHwnd, bForceUI)
                 Else
-                    m_wndSaveAs.Invoke(New frmSaveFile.LoginDoneDelegate(AddressOf m_wndSaveAs.LoginDone), New Object() {sUser})
+                    If Not (m_wndSelect Is Nothing) Then m_wndSelect.Invoke(New frmSaveFile.LoginDoneDelegate(AddressOf m_wndSelect.LoginDone), New Object() {sUser})
+                    If Not (m_wndSaveAs Is Nothing) Then m_wndSaveAs.Invoke(New frmSaveFile.LoginDoneDelegate(AddressOf m_wndSaveAs.LoginDone), New Object() {sUser})
                 End If
             Catch e As Exception
                 LogError(e, "FenbeTra.DoLoginWithInterface")
