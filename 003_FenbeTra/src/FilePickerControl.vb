@@ -100,7 +100,12 @@ Public Class FilePickerControl
             pnlScrollable.BorderStyle = BorderStyle.FixedSingle
             pnlScrollable.AutoScroll = True
 
+            Dim arrOldControls(pnlScrollable.Controls.Count - 1) As Control
+            pnlScrollable.Controls.CopyTo(arrOldControls, 0)
             pnlScrollable.Controls.Clear()
+            For Each ctlOld As Control In arrOldControls
+                ctlOld.Dispose()
+            Next
 
             If Not m_dsDataSource Is Nothing Then
                 If m_dsDataSource.Tables.Count > 0 Then
