@@ -35,7 +35,9 @@ Public Class FilterControl
             ' server again. IncludeFolderTabInItemProfile and UseStrictFilterCondition are read
             ' during that load, so set them before BookKey.
             m_sBookKey = Value
-            If pnlControls.Controls.Count > 0 Then pnlControls.Controls.Clear()
+            For iCtl As Integer = pnlControls.Controls.Count - 1 To 0 Step -1
+                pnlControls.Controls(iCtl).Dispose()
+            Next
             LoadItemProfile(m_sBookKey)
         End Set
     End Property
@@ -69,8 +71,8 @@ Public Class FilterControl
         Dim bProcessFlowControlField As Boolean = True
         Dim sFieldName As String
         Try
-            ' The exception handler below is empty. A missing parent form or a server error leaves
-            ' the panel holding only the fields added before the failure, with no log entry.
+            ' The exception handler below logs the error. A missing parent form or a server error leaves
+            ' the panel holding only the fields added before the failure.
             oServerConn = CObj(ParentForm).Environment.ServerObject
             iDatabaseType = oServerConn.DatabaseType
 
@@ -123,6 +125,7 @@ Public Class FilterControl
                 Next
             End If
         Catch ex As Exception
+            Call LogError(ex, "FilterControl.LoadItemProfile")
         End Try
     End Sub
 
