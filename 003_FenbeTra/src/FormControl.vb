@@ -242,6 +242,7 @@ Public Class FormControl
                 'Controls without names and with multiple instances 'FormField' Issue 10369
                 'Instead of generating places the control in the list
                 fldCtl = New FormFieldControl
+                AddHandler fldCtl.Enter, AddressOf fldCtl_Enter
                 fldCtl.User = m_User
                 fldCtl.Server = m_Server
                 fldCtl.BookKey = m_sBookKey
@@ -274,10 +275,10 @@ Public Class FormControl
 
                 fldCtl.SetLayout(oRow)
 
-                ' This comparison is exact and case-sensitive, unlike the MAILADDRESS and ZIPCODE
+                ' This comparison is case-sensitive, unlike the MAILADDRESS and ZIPCODE
                 ' checks. In this case, the separator and the file description are placed above
                 ' the MEMO field.
-                If ConvertNull(oRow.Item("FIELD")) = "MEMO" Then
+                If ConvertNull(oRow.Item("FIELD")).TrimEnd = "MEMO" Then
                     Dim sep As Label = NewSeparatorControl()
                     sep.Width = Me.Width
                     sep.Top = fTop
@@ -397,6 +398,8 @@ Public Class FormControl
 
             Next
 
+            grFld.Dispose()
+
             If Not oFormFieldCtl Is Nothing Then
                 If Not oFormFieldCtl.lblField Is Nothing Then
                     If Not oFormFieldCtl.PicToolTip Is Nothing Then
@@ -428,10 +431,13 @@ Public Class FormControl
 
         Try
             ' This removes every child, including the designer's lstCombo. The removed controls
-            ' are not disposed.
+            ' are disposed.
             While pnlForm.Controls.Count > 0
                 oCtl = pnlForm.Controls.Item(0)
-                If Not oCtl Is Nothing Then pnlForm.Controls.Remove(oCtl)
+                If Not oCtl Is Nothing Then
+                    pnlForm.Controls.Remove(oCtl)
+                    oCtl.Dispose()
+                End If
             End While
         Catch ex As Exception
             Trace.WriteLine(ex)
@@ -545,6 +551,7 @@ Public Class FormControl
         grFld = m_FileDescControl.txtFileDescription.CreateGraphics()
         ' The text box is as wide as MaxListColumnWidth characters of "N".
         m_FileDescControl.txtFileDescription.Width = grFld.MeasureString("N", m_FileDescControl.txtFileDescription.Font).Width * m_Server.MaxListColumnWidth
+        grFld.Dispose()
         iLastTop = iLastTop + m_FileDescControl.Height
 
         m_FileDescControl.Width = pnlForm.Width - SystemInformation.VerticalScrollBarWidth
@@ -608,12 +615,12 @@ Public Class FormControl
     End Sub
 
     ''' <summary>
-    ''' fldCtl is a WithEvents field, so this handler follows only the control last assigned to it,
-    ''' which is the last field created in UpdateFormLayout.
+    ''' This handler is attached to every field created in UpdateFormLayout, and the sender is the
+    ''' field that was entered.
     ''' </summary>
-    Private Sub fldCtl_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles fldCtl.Enter
-        If Not fldCtl.GetType.Equals(lstCombo.GetType) AndAlso Not m_bInsideListBoxClick Then
-            pnlForm.ScrollControlIntoView(fldCtl)
+    Private Sub fldCtl_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not sender.GetType.Equals(lstCombo.GetType) AndAlso Not m_bInsideListBoxClick Then
+            pnlForm.ScrollControlIntoView(CType(sender, Control))
         End If
 
     End Sub
@@ -897,7 +904,7 @@ Public Class FormControl
         iListBoxRelativeTop = m_ListBox.Top - pnlForm.Top
 
         ' Show the listbox again if it list scrolled back into view
-        m_ListBox.Visible = (iListBoxRelativeTop < iFormPanelBottomEdge AndAlso iListBoxRelativeTop > iFormPanelTop)
+        m_ListBox.Visible = (iListBoxRelativeTop < pnlForm.Height AndAlso iListBoxRelativeTop > 0)
 
 
         '
