@@ -68,6 +68,8 @@ Public Class HierarchicalBookSelector
         Set(ByVal Value As String)
             m_sBookKey = Value
             If Not Value Is Nothing AndAlso Value.Length > 0 Then
+                RemoveDropDowns(0)
+                m_bBookFieldDescSet = False
                 ' This builds the level 0 list at once, so Server and ExclusiveParentFolderKey
                 ' must already be set. Without Server the fetch fails inside a Try and no list
                 ' appears.
@@ -187,8 +189,8 @@ Public Class HierarchicalBookSelector
                 Else
                     data = Server.GetSubBooks(sParentBookKey, String.Empty)
                 End If
-                ' The label is set only once, on the first fetch with a non-empty key. Changing
-                ' MandatorySubBook after that does not update it.
+                ' The label is set once per BookKey, on the first fetch with a non-empty key.
+                ' Changing MandatorySubBook after that does not update it.
                 If Not m_bBookFieldDescSet Then
                     ' The caption comes from the first row of the "SubBookFieldDesc" table, and
                     ' only when the result has more than one table. Otherwise the resource default
@@ -367,6 +369,7 @@ Public Class HierarchicalBookSelector
                 End If
 
             End If
+            frm.Dispose()
         Catch ex As Exception
             Trace.WriteLine(ex)
         End Try
