@@ -79,7 +79,9 @@ Public Class ListControl
 
         ' The width of one "i" in pixels, rounded by CInt. For example, 4.6 rounds to 5, so a
         ' display width of 20 gives 100 pixels.
-        iCharPixelSize = CInt(dgrList.CreateGraphics.MeasureString("i", dgrList.Font).Width)
+        Using g As System.Drawing.Graphics = dgrList.CreateGraphics
+            iCharPixelSize = CInt(g.MeasureString("i", dgrList.Font).Width)
+        End Using
 
         If dsItemProfile.Tables.Count > 0 Then
 
