@@ -148,7 +148,7 @@ Public Class OutlookItem
             sTempPath = ft.TempPath()
 
             ' If creating the folder fails, it is only traced; the export below then fails inside
-            ' SaveOutlookItem and is traced there.
+            ' SaveOutlookItem, is traced there, and nothing is stored.
             If Not Directory.Exists(sTempPath) Then
                 Try
                     Directory.CreateDirectory(sTempPath)
@@ -162,6 +162,10 @@ Public Class OutlookItem
             ' For example, temp folder C:\T, name ABC and ".MSG" give C:\T\ABC.MSG.
             sTempPath = Path.Combine(sTempPath, sFileName & sDocExt)
             SaveOutlookItem(sTempPath, sFileName)
+            If Not File.Exists(sTempPath) Then
+                m_OdmaClass.CloseDoc(sDocId, 0, 0, String.Empty, 0)
+                Return
+            End If
             If m_OdmaClass.StoreCompleteEmail Then
                 m_OdmaClass.SaveDoc(iFuncResult, sDocId)
             End If
@@ -282,7 +286,7 @@ Public Class OutlookItem
         Dim intValue As Integer
         For i As Integer = 0 To Len(sValue) - 1
             chrTemp = sValue.Substring(i, 1)
-            intValue = Asc(chrTemp)
+            intValue = AscW(chrTemp)
             If intValue = 9 Or intValue = 10 Or intValue = 13 Or (intValue >= 32 And intValue <= 55295) Or (intValue >= 57344 And intValue <= 65533) Then
                 sTempStr = sTempStr & chrTemp
             Else
@@ -305,7 +309,7 @@ Public Class OutlookItem
                         If sItemKey.Length > 0 Then
                             Dim sDocumentKey As String = CStr(GetDocumentKey(sItemKey))
                             m_Item.Body += vbCrLf & vbCrLf & sDocumentKey
-                            m_Item.Subject += "     #" & m_OdmaClass.GetDocInfo(iFuncResult, sItemKey, OdmaProperties.DocumentName)
+                            m_Item.Subject += "     #" & m_OdmaClass.GetDocInfo(iFuncResult, mdlGlobal.Dorneno2Odma(sItemKey, "", "", Nothing), OdmaProperties.DocumentName)
                             m_Item.Save()
                         End If
                         ' olMSG
@@ -331,15 +335,22 @@ Public Class OutlookItem
     End Sub
 
     Private Function GetDocumentKey(sItemKey As String) As Object
+        Dim ft As clsFileTransfer = Nothing
         Try
-            Dim ft As New clsFileTransfer(mdlGlobal.Dorneno2Odma(sItemKey, "", "", Nothing), True, CurrentEnvironment.User.UserName, "", Nothing)
+            ft = New clsFileTransfer(mdlGlobal.Dorneno2Odma(sItemKey, "", "", Nothing), True, CurrentEnvironment.User.UserName, "", Nothing)
             ft.GetFileInfo()
             GetDocumentKey = ft.Properties.Url
-            ft.TearDown()
         Catch
             ' Any failure yields an empty key, so only blank lines are added to the appointment
             ' body.
             GetDocumentKey = String.Empty
+        Finally
+            If ft IsNot Nothing Then
+                Try
+                    ft.TearDown()
+                Catch
+                End Try
+            End If
         End Try
     End Function
 
@@ -547,6 +558,9 @@ Public Class OutlookItem
                 If saFiles(i).IndexOf(enDelimiter) > 0 Then
                     sFileNames = saFiles(i).Substring(0, saFiles(i).IndexOf(enDelimiter))
                     sNewFileName = saFiles(i).Substring(saFiles(i).IndexOf(enDelimiter) + 1)
+                Else
+                    sFileNames = saFiles(i)
+                    sNewFileName = String.Empty
                 End If
 
                 m_OdmaClass.LastReturnedKey = sFileNames
@@ -629,8 +643,10 @@ Public Class OutlookItem
                         DeleteFile(sNewAttachmentPath)
                     End If
 
-                Catch
+                Catch ex As Exception
                     ' Catch filename character limit exceptions
+                    Trace.WriteLine(ex)
+                    sDornenoAttachments = sDornenoAttachments & Environment.NewLine & sFileNames
                 End Try
             Next
             saFiles = Nothing
