@@ -362,7 +362,12 @@ Public Class SelectRelItemControl
             Else
                 drDeleteRows = AddRemoveItemKeys(sItemKey)
                 If Not drDeleteRows Is Nothing AndAlso drDeleteRows.Length > 0 Then
-                    SelectedItems.Tables(0).Rows.Remove(drDeleteRows(0))
+                    For Each drSelected As DataRow In SelectedItems.Tables(0).Select()
+                        If drSelected Is drDeleteRows(0) OrElse (drSelected("ITEM_KEY").Equals(drDeleteRows(0)("ITEM_KEY")) AndAlso (Not SelectedItems.Tables(0).Columns.Contains("PARENT_KEY") OrElse drSelected("PARENT_KEY").Equals(drDeleteRows(0)("PARENT_KEY")))) Then
+                            SelectedItems.Tables(0).Rows.Remove(drSelected)
+                            Exit For
+                        End If
+                    Next
                 End If
 
             End If
@@ -587,7 +592,6 @@ Public Class SelectRelItemControl
                             ' "FormatText Event" hands display formatting of this column to
                             ' dgrRelItems_FormatText.
                             dcDatacolumn.NumberFormat = "FormatText Event"
-                            dgrRelItems.Splits(0).DisplayColumns.Item(iColumnIndex).Width = 50
                         End If
 
                         If bIsInputMaskField Then
@@ -598,6 +602,9 @@ Public Class SelectRelItemControl
                         End If
 
                         iColumnIndex = dgrRelItems.Columns.Add(dcDatacolumn)
+                        If mdlFormsGlobal.GetFieldType(dcDatacolumn.DataField) = FieldType.adBoolean Then
+                            dgrRelItems.Splits(0).DisplayColumns.Item(iColumnIndex).Width = 50
+                        End If
                         ' This restores the filter the user typed before the rebuild, as recorded
                         ' by QueryData.
                         dgrRelItems.Columns.Item(iColumnIndex).FilterText = GetPrevFilterText(dcDatacolumn.DataField)
@@ -623,7 +630,9 @@ Public Class SelectRelItemControl
                             If iColumnWidth > 50 Then
                                 iColumnWidth = 50
                             End If
-                            dgrRelItems.Splits(0).DisplayColumns.Item(iColumnIndex).Width = CInt(iColumnWidth * Me.dgrRelItems.CreateGraphics().MeasureString("0", Me.dgrRelItems.Font).Width / 1.5)
+                            Using g As System.Drawing.Graphics = Me.dgrRelItems.CreateGraphics()
+                                dgrRelItems.Splits(0).DisplayColumns.Item(iColumnIndex).Width = CInt(iColumnWidth * g.MeasureString("0", Me.dgrRelItems.Font).Width / 1.5)
+                            End Using
                         End If
                     End If
                 Next
@@ -825,7 +834,7 @@ Public Class SelectRelItemControl
                     ' Besides the item-type check, processed items are left out only when the
                     ' book's handled items are read-only, the user may not edit them, and old
                     ' versions are hidden.
-                    If sRootItemTypes.IndexOf("|" & sItemType.Trim.ToUpper & "|") > 0 AndAlso Server.AreHandledItemReadOnly(BookKey) Then
+                    If sRootItemTypes.IndexOf("|" & sItemType.Trim.ToUpper & "|") >= 0 AndAlso Server.AreHandledItemReadOnly(BookKey) Then
                         If Not User.MayEditProcessedItem Then
                             If bCheckHidingOfOldVersions Then
                                 sSelect = sSelect & " AND (A.PROCESSED='N' OR A.PROCESSED IS NULL)"
@@ -1280,7 +1289,7 @@ Public Class SelectRelItemControl
 
     ''' <summary>
     ''' Returns the stored key that matches sItemKey, or an empty string. Trailing '|' is trimmed
-    ''' from the argument first. A longer stored key matches when it starts with the argument,
+    ''' from the argument first. A longer stored key matches when it starts with the argument and '|',
     ''' compared case-sensitively, so "K1" finds "K1|P9". Otherwise the whole key is compared
     ''' case-insensitively.
     ''' </summary>
@@ -1297,7 +1306,7 @@ Public Class SelectRelItemControl
         ' entry, including any "|parent" suffix.
         For Each sKey As String In m_sSelectedKeys
             If sKey.Length > sItemKey.Length Then
-                bResult = sItemKey.Equals(sKey.Substring(0, sItemKey.Length))
+                bResult = sKey.StartsWith(sItemKey & "|", StringComparison.Ordinal)
             Else
                 bResult = (String.Compare(sKey, sItemKey, True) = 0)
             End If
@@ -1726,7 +1735,7 @@ Public Class SelectRelItemControl
                     ' if the new selected value is None then need to unselect the current row.
                     If dgrRelItems.Columns.Item(e.ColIndex).Value = "None" Then
                         ' remove the current selected folder tab key from the selected collection.
-                        Call SetSelectedFolderTabKey(CStr(dgrRelItems.Columns.Item("ITEM_KEY").Value), sFolderTabKey)
+                        m_sSelectedFolderTabsKeys.Remove(sFolderTabKey)
                     End If
                 End If
 
@@ -2119,7 +2128,7 @@ Public Class SelectRelItemControl
             End If
 
             If (mdlFormsGlobal.GetFieldType(e.Column.DataField) = FieldType.adBoolean) Then
-                If ("1JjYy".IndexOf(e.Value) <> -1) Then ' j/J/y/Y/1
+                If Not String.IsNullOrEmpty(e.Value) AndAlso ("1JjYy".IndexOf(e.Value) <> -1) Then ' j/J/y/Y/1
                     e.Value = "1"
                 Else
                     e.Value = "0"
@@ -2288,7 +2297,7 @@ Public Class SelectRelItemControl
     ''' control through LoadData(path).
     ''' </summary>
     Private Sub ShowSubBookSearchUI(ByVal sParentBookKey As String)
-        Dim frmSearch As frmSelectRelItem
+        Dim frmSearch As frmSelectRelItem = Nothing
 
         Try
 
@@ -2308,6 +2317,10 @@ Public Class SelectRelItemControl
 
         Catch ex As Exception
             Trace.WriteLine(ex)
+        Finally
+            If Not frmSearch Is Nothing Then
+                frmSearch.Dispose()
+            End If
         End Try
     End Sub
 
