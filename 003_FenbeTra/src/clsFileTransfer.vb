@@ -164,7 +164,7 @@ Public Class clsFileTransfer
                 Dim tmpDownloadedTempFile As String = System.IO.Path.GetTempFileName()
                 If System.IO.File.Exists(Path) Then
                     Try
-                        If System.IO.File.GetAttributes(Path) = System.IO.FileAttributes.ReadOnly Then
+                        If (System.IO.File.GetAttributes(Path) And System.IO.FileAttributes.ReadOnly) = System.IO.FileAttributes.ReadOnly Then
                             System.IO.File.SetAttributes(Path, System.IO.FileAttributes.Normal)
                         End If
                         System.IO.File.Delete(Path)
@@ -178,13 +178,16 @@ Public Class clsFileTransfer
                     MsgBox(Replace(LoadString("filealreadyopened"), "%1", Path), MsgBoxStyle.Exclamation, "JOIN Now")
                     iReturnValue = 24
                 Else
+                    Dim stream As System.IO.Stream = Nothing
+                    Dim reader As System.IO.BinaryReader = Nothing
+                    Dim writer As System.IO.FileStream = Nothing
                     Try
 
-                        Dim stream As System.IO.Stream = wc.OpenRead(sUrlToFile)
-                        Dim reader As System.IO.BinaryReader = New System.IO.BinaryReader(stream)
+                        stream = wc.OpenRead(sUrlToFile)
+                        reader = New System.IO.BinaryReader(stream)
                         ' GetTempFileName has already created this file empty, so appending starts
                         ' at offset 0.
-                        Dim writer As System.IO.FileStream = New System.IO.FileStream(tmpDownloadedTempFile, IO.FileMode.Append, IO.FileAccess.Write, IO.FileShare.None)
+                        writer = New System.IO.FileStream(tmpDownloadedTempFile, IO.FileMode.Append, IO.FileAccess.Write, IO.FileShare.None)
 
                         Dim iBytesRead As Long = 0
                         ' Reads exactly the size the server reported, not until end of stream. A
@@ -230,6 +233,10 @@ Public Class clsFileTransfer
                         Else
                             MsgBox(LoadString("generaldownloadfault").Replace("%1", se.ToString), MsgBoxStyle.Critical, "JOIN Now")
                         End If
+                    Finally
+                        If writer IsNot Nothing Then writer.Close()
+                        If reader IsNot Nothing Then reader.Close()
+                        If stream IsNot Nothing Then stream.Close()
                     End Try
 
                     If ShowProgress Then
@@ -434,7 +441,7 @@ Public Class clsFileTransfer
                                 sChunkSize = iTotalFileSize - iBytesRead
                             End If
 
-                            ReDim bBufferArray(sChunkSize)
+                            ReDim bBufferArray(CInt(sChunkSize) - 1)
                             cfsCompressedFile.Read(bBufferArray, 0, CInt(sChunkSize))
 
                             'transport
@@ -567,7 +574,7 @@ Public Class clsFileTransfer
 
                 If oEntry IsNot Nothing Then
                     Dim arrMimeType(CInt(oEntry.Size - 1)) As Byte
-                    oZipFile.Read(arrMimeType, CInt(oEntry.Offset), CInt(oEntry.Size))
+                    oZipFile.Read(arrMimeType, 0, CInt(oEntry.Size))
                     Dim mimeType As String = System.Text.Encoding.ASCII.GetString(arrMimeType)
                     Dim extension = String.Empty
                     ' Unlisted MIME types leave extension empty, and the server extension is then
@@ -637,7 +644,7 @@ Public Class clsFileTransfer
             Dim strZipFile As String = String.Empty
             Try
                 strZipFile = System.IO.Path.ChangeExtension(Path, "ZIP")
-                System.IO.File.Copy(Path, strZipFile)
+                System.IO.File.Copy(Path, strZipFile, True)
                 If Not IsZipCompressed(strZipFile) Then
                     strCorrectFileType = "DOC"
                 Else

@@ -303,8 +303,7 @@ namespace DocumentServerStandIn
         public string UploadPartPath(string token) => PartPath(token);
 
         /// <summary>
-        /// Unpacks a Dz (GZip) container. The client sends each part one byte longer than its data,
-        /// so the container ends in a stray zero byte, which GZipStream passes over.
+        /// Unpacks a Dz (GZip) container.
         /// </summary>
         static void Unpack(string source, string target)
         {
