@@ -41,6 +41,7 @@ Public Class frmFileAttributes
             Exit Sub
         End If
 
+        Try
         file.GetFileInfo()
         'get readonly status
         IsReadOnly = file.IsReadOnly()
@@ -92,8 +93,10 @@ Public Class frmFileAttributes
         ' Tag records the initial state for the change check on OK.
         chkHideDocument.Tag = chkHideDocument.Checked
 
-        'clean up
-        file.TearDown()
+        Finally
+            'clean up
+            file.TearDown()
+        End Try
     End Sub
 
     Private Sub lblDornenoWebLink_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lblDornenoWebLink.LinkClicked
@@ -110,16 +113,18 @@ ErrorHandler:
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
         If IsReadOnly = False Then
-            ' Or evaluates both sides. When either value differs, both the subject and the
-            ' visibility are written.
+            ' Or evaluates both sides. When either value differs, the subject and, if its
+            ' checkbox is shown, the visibility are written.
             If txtSubject.Tag <> txtSubject.Text _
                         Or chkHideDocument.Checked <> chkHideDocument.Tag Then
                 Dim file As New clsFileTransfer(m_sOdmaKey, True, User.UserName, "", Nothing)
 
-                file.SetSubject(txtSubject.Text)
-                SetItemVisible(file.ServerConn, CStr(IIf(chkHideDocument.Checked, "1", "0")))
-
-                file.TearDown()
+                Try
+                    file.SetSubject(txtSubject.Text)
+                    If chkHideDocument.Visible Then SetItemVisible(file.ServerConn, CStr(IIf(chkHideDocument.Checked, "1", "0")))
+                Finally
+                    file.TearDown()
+                End Try
             End If
         End If
 
