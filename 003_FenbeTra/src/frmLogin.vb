@@ -92,10 +92,12 @@ Public Class frmLogin
         End If
 
         Dim sNewList As String
+        Dim iCount As Integer = 0
         For iPtr As Integer = 0 To UBound(aNewList)
-            If iPtr < 6 AndAlso aNewList(iPtr) <> "" Then
+            If iCount < 6 AndAlso aNewList(iPtr) <> "" Then
                 If sNewList <> "" Then sNewList = sNewList & "|"
                 sNewList = sNewList & aNewList(iPtr)
+                iCount += 1
             End If
         Next
 
