@@ -49,7 +49,7 @@ Public Class frmMultiSelect
 			' Make sure element has required attributes
 			' With M-Files, version 19.3, value list definitions can occur more than once for a certain field, therefore 
 			' we need to exclude items which occur more than once from the list, otherwise it may be selected more than once.
-			If (nNode.Attributes(sItemType & "KEY").Value.Trim <> "") AndAlso (sKeyListUnique.IndexOf(nNode.Attributes(sItemType & "KEY").Value) = -1) Then
+			If (nNode.Attributes(sItemType & "KEY").Value.Trim <> "") AndAlso (sKeyListUnique.IndexOf("|" & nNode.Attributes(sItemType & "KEY").Value & "|") = -1) Then
 				' Add value 
 				sKeyListUnique = sKeyListUnique & "|" & nNode.Attributes(sItemType & "KEY").Value & "|"
 				' Get tooltip
@@ -139,6 +139,9 @@ Public Class frmMultiSelect
 
 		' clear the selection
 		chklstItems.ClearSelected()
+		For nIndex As Integer = 0 To chklstItems.Items.Count - 1
+			chklstItems.SetItemChecked(nIndex, False)
+		Next
 		Hide()
 	End Sub
 #End Region
@@ -194,14 +197,14 @@ Public Class frmMultiSelect
 		idx = chklstItems.IndexFromPoint(chklstItems.PointToClient(MousePosition))
 		If idx > -1 Then
 			If curIndex <> idx Then
+				curIndex = idx
 				currListItem = CType(chklstItems.Items(idx), item)
 				currToolTipText = currListItem.ToolTip
-				If currToolTipText.Length > 0 Then
-					ToolTipListBox.SetToolTip(chklstItems, currToolTipText)
-				End If
+				ToolTipListBox.SetToolTip(chklstItems, currToolTipText)
 			End If
 		Else
 			' An empty tip hides the tooltip while the pointer is off every item.
+			curIndex = -1
 			ToolTipListBox.SetToolTip(chklstItems, String.Empty)
 		End If
 	End Sub
