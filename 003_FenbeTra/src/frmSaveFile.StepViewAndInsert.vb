@@ -147,7 +147,7 @@ Partial Public Class frmSaveFile
                         ' The merge page is skipped only when a default template exists. Without
                         ' one, the page is still shown.
                         If Server.SkipTemplateSelection Then
-                            GetTemplates(Convert.ToString(tvBooks.SelectedNode.Tag).TrimEnd)
+                            GetTemplates(sFileBookKey)
                             If m_sDefaultTemplate.Trim.Length > 0 Then
                                 rdbMerge.Checked = True
                                 m_iVisibleStep += 1
@@ -373,6 +373,7 @@ Partial Public Class frmSaveFile
             ftp.FadeIn()
             ' The row count is Length / 4 because the array has four columns (0 to 3). For
             ' example, 12 elements give rows 0 to 2. The loop bound depends on that column count.
+            Try
             For n = 0 To m_FilesAndMetaData.Length / 4 - 1
                 ' Unchecked rows create nothing but still advance the progress bar.
                 If ConvertNullToBool(m_FilesAndMetaData(n, 3)) Then
@@ -393,6 +394,11 @@ Partial Public Class frmSaveFile
                 End If
                 Application.DoEvents()
             Next
+            Catch
+                ftp.FadeOut()
+                Cursor = Cursors.Default
+                Throw
+            End Try
         Else
             If rdbNewItem.Checked Then
                 GenerateDocumentXml(sDocumentItemKey, sbXml, "")
@@ -432,6 +438,8 @@ Partial Public Class frmSaveFile
                         Application.DoEvents()
                     Catch ex As Exception
                         Trace.WriteLine(ex)
+                        ' What a failed row left in the buffer is not sent with the next row.
+                        sbXml.Remove(0, sbXml.Length)
                     End Try
                 Next
             End If
