@@ -137,6 +137,7 @@ Partial Public Class frmSaveFile
 
                     Dim sAttributes As String = oFormFieldControl.FieldAttributes
 
+                    sValue = ""
                     Try
                         Select Case oFormFieldControl.FldType
                             Case FormFieldControl.FieldType.Bol
@@ -344,11 +345,13 @@ Partial Public Class frmSaveFile
             sBookKeySelected = BookKeyFromContentTemplate
             sParent = Server.GetItemParent(sBookKeySelected)
             ' Builds the pipe-separated path from the book up to the root. For example, book B
-            ' under A under DOCUMENT gives "DOCUMENT|A|B". The loop ends only when a returned
-            ' parent equals DOCUMENT, ignoring case.
-            While String.Compare(sParent, "DOCUMENT", True) <> 0
+            ' under A under DOCUMENT gives "DOCUMENT|A|B". The loop ends when a returned
+            ' parent equals DOCUMENT, ignoring case, or is empty.
+            While String.Compare(sParent, "DOCUMENT", True) <> 0 AndAlso Not IsNullOrEmpty(sParent)
                 sBookKeySelected = sParent & "|" & sBookKeySelected
-                sParent = Server.GetItemParent(sParent)
+                Dim sChild As String = sParent
+                sParent = String.Empty
+                sParent = Server.GetItemParent(sChild)
             End While
             sBookKeySelected = "DOCUMENT|" & sBookKeySelected
         End If
@@ -592,6 +595,7 @@ Partial Public Class frmSaveFile
             Dim bookInfo As BookInfo = RetrieveBookInfo(sBookKey, m_htBookItemTypes)
             HierarchicalBookSelector.MetaDataBookKey = bookInfo.MetaDataBookKey
 
+            RemoveHandler HierarchicalBookSelector.SelectedItemChanged, AddressOf BookSelectionChanged
             AddHandler HierarchicalBookSelector.SelectedItemChanged, AddressOf BookSelectionChanged
         Else
             Form.Location = New System.Drawing.Point(0, 0)
