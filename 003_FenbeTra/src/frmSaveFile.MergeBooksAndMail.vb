@@ -398,7 +398,7 @@ Partial Public Class frmSaveFile
                 Form.InsideListBoxClick = True
                 oFFC.InsertValue(lstFormCombo.SelectedIndex, True)
                 oFFC.txtField.Select()
-                Form.InsideListBoxClick = True
+                Form.InsideListBoxClick = False
                 ' Hidden only after the value is inserted and focus returned to the field.
                 lstFormCombo.Visible = False
             Catch ex As Exception
@@ -544,7 +544,7 @@ Partial Public Class frmSaveFile
                             ' Multi Values allowed -> use ADDRESS from sender of emailaddress
                             ' Not allowed -> use first RELITEM for new CASEITEM and Title
                             If nlList.Count > 1 Then ' MessageBox available for selection
-                                Dim dlg As New frmMultiSelect
+                                Using dlg As New frmMultiSelect
                                 dlg.lblHeading.Text = LoadString("MultiSelMsg")
                                 dlg.lblHeading.Text = dlg.lblHeading.Text.Replace("%2", IIf(sEmailAddress.IndexOf(";") = -1, sEmailAddress, LoadString("MultiMailAddressesMsg")))
                                 dlg.lblHeading.Text = dlg.lblHeading.Text.Replace("%1", LoadString(sLabels(iPos)))
@@ -590,6 +590,7 @@ Partial Public Class frmSaveFile
                                 If Not bMultiCon And sRelItemTypes(iPos) = "CONTACT" Then ' Multi Contact set to false!!!
                                     sRelItemKeysFilteredBySelectedAddress = dlg.SelectedItems("ADDRESS")
                                 End If
+                                End Using
                             Else ' Only one value found for field sRelItemTypes(iPos)
                                 ' The key attribute name is the type plus "KEY", e.g.
                                 ' "CONTACTKEY".
