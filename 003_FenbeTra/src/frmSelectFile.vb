@@ -21,6 +21,7 @@ Public Class frmSelectFile
     Private m_nSelectedNode As System.Windows.Forms.TreeNode
     Private m_bComponentsInitialized As Boolean = False
     Private m_bCheckedOut As Boolean = False
+    Private m_bCheckOutOnFinish As Boolean = False
 
     Event DoLogin(ByVal bForceUI As Boolean, ByVal iClientHwnd As Integer)
     Event StartLoginInBackGround()
@@ -209,6 +210,7 @@ Public Class frmSelectFile
                 ' Recomputed on every entry to step 4. On Finish, StepForward reads it to put
                 ' BlobKey on the user's checkout list.
                 m_bCheckedOut = False
+                m_bCheckOutOnFinish = False
                 sSelectedItemKey = oSelectRelItem.Selection.Item(0)
                 iMayCheckInOut = Server.MayCheckInOutItem(sSelectedItemKey)
 
@@ -226,10 +228,10 @@ Public Class frmSelectFile
                             Exit Sub
                         End If
                     Else
-                        'Check out the document if necessary (= not already checked out).
+                        'Check out the document on Finish if necessary (= not already checked out).
                         If iMayCheckInOut <> CheckInOutStatus.checkedOut Then
                             User.UserSetting("DoCheckOut") = "1"
-                            Server.CheckOutDocument(sSelectedItemKey)
+                            m_bCheckOutOnFinish = True
                         End If
                         m_bCheckedOut = True
                     End If
@@ -310,6 +312,8 @@ Public Class frmSelectFile
                 If Not Server.Connected(True) Then
                     Result = 1
                     Me.Hide()
+                    Cursor = Cursors.Arrow
+                    Exit Sub
                 End If
             End If
 
@@ -317,8 +321,9 @@ Public Class frmSelectFile
                 User.UserSetting("DocumentBook.Open") = GetPath(tvBooks.SelectedNode)
                 Result = 0
                 If m_bCheckedOut Then
-                    ' The key added here is the chosen file key in BlobKey, while UpdateWindow
-                    ' checked out the document key.
+                    ' The key added here is the chosen file key in BlobKey, while the document
+                    ' key is the one checked out.
+                    If m_bCheckOutOnFinish Then Server.CheckOutDocument(oSelectRelItem.Selection.Item(0))
                     User.AddToCheckOutList(BlobKey)
                 End If
                 Me.Hide()
@@ -427,6 +432,7 @@ Public Class frmSelectFile
                 End If
 
                 For Each row As Data.DataRow In dtItemtype.Rows
+                    nNode = Nothing
                     sItemType = ConvertNull(row.Item("ITEM_KEY")).Trim
                     sText = ConvertNull(row.Item("DESCRIPTION")).Trim
 
@@ -503,7 +509,13 @@ Public Class frmSelectFile
                     If mdlFormsGlobal.AllowFileNameOverwrite Then
                         dtBlobs = dsBlobs.Tables("ITEM")
                     Else
-                        If dsBlobs.Tables("ITEM").Columns.Contains("BOL1") Then dsBlobs.Tables("ITEM").DefaultView.RowFilter = "BOL1='0' OR BOL1 IS NULL"
+                        If dsBlobs.Tables("ITEM").Columns.Contains("BOL1") Then
+                            dsBlobs.Tables("ITEM").DefaultView.RowFilter = "BOL1='0' OR BOL1 IS NULL"
+                            For Each rowExcluded As DataRow In dsBlobs.Tables("ITEM").Select("NOT (BOL1='0' OR BOL1 IS NULL)")
+                                rowExcluded.Delete()
+                            Next
+                            dsBlobs.Tables("ITEM").AcceptChanges()
+                        End If
                         dtBlobs = dsBlobs.Tables("ITEM").DefaultView.Table
                     End If
 
@@ -520,6 +532,7 @@ Public Class frmSelectFile
             End If
         Catch ex As Exception
             ' Any failure counts as no files, which sends UpdateWindow back to step 2.
+            LogError(ex, "frmSelectFile.GetBlobs()")
             GetBlobs = 0
         End Try
 
@@ -674,7 +687,7 @@ Public Class frmSelectFile
                 nNode.SelectedImageIndex = BookTypeImageIndex(sItemTypeKey2, True)
 
                 'Als het boek tot de te expanden boeken behoord
-                If InStr(sAutoExpandKeys, nNode.Tag) > 0 Then
+                If sAutoExpandKeys.Length > 0 AndAlso InStr("|" & sAutoExpandKeys & "|", "|" & nNode.Tag & "|") > 0 Then
                     AddNodes(nNode.Tag, nNode.Nodes, sAutoExpandKeys)
                 ElseIf drBooks.Item("BOOKPROPERTY") Mod 2 = 1 Then
                     nNode.Nodes.Add("")
@@ -685,7 +698,7 @@ Public Class frmSelectFile
 
                 ' With "DOCUMENT|B1|B2", both B1 and B2 are loaded expanded. B2, the node the path
                 ' ends with, becomes the one ShowBooks selects.
-                If sAutoExpandKeys.EndsWith(nNode.Tag) Then
+                If ("|" & sAutoExpandKeys).EndsWith("|" & nNode.Tag) Then
                     m_nSelectedNode = nNode
                 End If
             Next
@@ -816,6 +829,7 @@ Public Class frmSelectFile
             For Each ctl As Control In frmCtl.Controls
                 If String.Compare(ctl.Name, sControlId, True) = 0 Then
                     frmCtl.Controls.Remove(ctl)
+                    ctl.Dispose()
                 End If
             Next
         Catch ex As Exception
