@@ -343,7 +343,7 @@ Public Class frmSelectRelItem
                                 ElseIf Not String.IsNullOrEmpty(Field) Then
                                     m_sLastSelectedBook = Field.ToUpper
                                 End If
-                                m_sLastSelectedBook &= "LastHierarchyBook"
+                                m_sLastSelectedBook = User.UserSetting(m_sLastSelectedBook & "LastHierarchyBook")
                                 Dim oRes As New System.Resources.ResourceManager(GetType(frmSelectRelItem))
                                 If (m_sLastSelectedBook.Length > 0) Then
                                     btnColExp.Tag = "EXPAND"
@@ -716,7 +716,7 @@ Public Class frmSelectRelItem
 
         If Field = "COMPANY" Then
             sBookName = "ADDRESS"
-        ElseIf Field = "FOLDER" Then
+        ElseIf Field = "TEXT2" Then
             sBookName = "FOLDER"
         ElseIf Len(Field) > 0 Then
             sBookName = Field.ToUpper
