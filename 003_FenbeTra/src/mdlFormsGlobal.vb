@@ -574,7 +574,7 @@ Public Module mdlFormsGlobal
             End If
         ElseIf IsSetInvMacro(sMacro) Then
             sMacro = "1"
-        ElseIf sMacro.Equals("LASTCHANGEDATE()") Or sMacro.Equals("LASTCHANGEDATE()") Then
+        ElseIf sMacro.Equals("LASTCHANGEDATE()") Or sMacro.Equals("LASTCHANGEDDATE()") Then
             sMacro = DateFormat(Date.Now, True, User.GetLanguageAsString)
         Else
             sMacro = ""
@@ -816,6 +816,7 @@ Public Module mdlFormsGlobal
                         Else
                             oFilterText = GetOperatorAndValue(oFilterText, sOperator)
                             dFilterDate = StringToDate(oFilterText, bHasTime)
+                            If dFilterDate = Date.MinValue Then Return "INVALID"
                         End If
 
                         If Not IsDate(dFilterDate, dbType) Then Return "INVALID"
@@ -941,18 +942,18 @@ Public Module mdlFormsGlobal
                         sTemp = sDate.Substring(iPos + 1)
                         If "|AM|PM|".IndexOf("|" & sTemp.Trim.ToUpper & "|") >= 0 Then
                             bPM = sTemp.Trim.ToUpper.Equals("PM")
-                            Int(iPrevPos = sTemp.LastIndexOf(" ", iPos - 1))
-                            sTemp = sTemp.Substring(iPrevPos + 1, iPrevPos - iPos)
-                            sDate = sTemp.Substring(0, iPrevPos)
+                            iPrevPos = sDate.LastIndexOf(" ", iPos - 1)
+                            sTemp = sDate.Substring(iPrevPos + 1, iPos - iPrevPos - 1)
+                            sDate = sDate.Substring(0, iPrevPos)
                         Else
-                            sDate = sTemp
+                            sDate = sDate.Substring(0, iPos)
                         End If
                         sDateParts = sTemp.Split(":".ToCharArray)
                         'add 12 hours if "pm"
                         sTemp = ""
                         For i = 0 To sDateParts.Length - 1
                             iTimePart = Convert.ToInt32("0" & sDateParts(i))
-                            If CStr(bPM) & CStr(i) = 0 Then
+                            If bPM AndAlso i = 0 Then
                                 iTimePart += 12
                             End If
                             sTemp = sTemp & iTimePart.ToString("00") & ":"
@@ -962,7 +963,7 @@ Public Module mdlFormsGlobal
                         'Check if it's constructed correctly!
                         iHour = Convert.ToInt32(sDateParts(0))
                         iMin = Convert.ToInt32(sDateParts(1))
-                        iSec = Convert.ToInt32(sDateParts(2))
+                        If sDateParts.Length > 2 Then iSec = Convert.ToInt32(sDateParts(2))
                         'This really is a time
                         bUsedTime = True
                     End If
@@ -1852,7 +1853,6 @@ Public Module mdlFormsGlobal
             If sInputMask.Length > 0 AndAlso sValue.Length > 0 Then
                 For i As Integer = 0 To sInputMask.Length - 1
                     cMaskChar = sInputMask.Chars(i)
-                    cValueChar = sValue.Chars(i - iDeleted)
 
                     If bAddLiteralChar Then
                         iDeleted += 1
@@ -1869,6 +1869,7 @@ Public Module mdlFormsGlobal
                                 iDeleted += 1
                                 Continue For 'by passes Trailing Optional chars.
                             Case Else
+                                cValueChar = sValue.Chars(i - iDeleted)
                                 sRes &= cValueChar
                         End Select
                     End If
@@ -2133,6 +2134,7 @@ Public Module mdlFormsGlobal
                 If htBookItemTypes IsNot Nothing AndAlso Not htBookItemTypes.ContainsKey(sItemKey) Then
                     htBookItemTypes(sItemKey) = oBookInfo
                 End If
+                If htBookItemTypes Is Nothing Then Return oBookInfo
                 Return CType(htBookItemTypes(sItemKey), BookInfo)
             End If
         Catch ex As Exception
