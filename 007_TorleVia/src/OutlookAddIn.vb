@@ -160,10 +160,14 @@ Partial Public Class OutlookAddIn
     Private Sub SetPicture(ByVal oButton As Microsoft.Office.Core.CommandBarButton, ByVal sResourceName As String, ByVal sMaskResourcename As String)
         Try
             ' Load the image from the resource
-            Dim oPictureStream As System.IO.Stream = Me.GetType().Assembly.GetManifestResourceStream(sResourceName)
-            Dim oMaskStream As System.IO.Stream = Me.GetType().Assembly.GetManifestResourceStream(sMaskResourcename)
-            oButton.Picture = FenbeTra.DornenoOfficeImages.BitmapToIPictureDisp(CType(System.Drawing.Image.FromStream(oPictureStream), System.Drawing.Bitmap))
-            oButton.Mask = FenbeTra.DornenoOfficeImages.BitmapToIPictureDisp(CType(System.Drawing.Image.FromStream(oMaskStream), System.Drawing.Bitmap))
+            Using oPictureStream As System.IO.Stream = Me.GetType().Assembly.GetManifestResourceStream(sResourceName), oMaskStream As System.IO.Stream = Me.GetType().Assembly.GetManifestResourceStream(sMaskResourcename)
+                Using oPicture As System.Drawing.Bitmap = CType(System.Drawing.Image.FromStream(oPictureStream), System.Drawing.Bitmap)
+                    oButton.Picture = FenbeTra.DornenoOfficeImages.BitmapToIPictureDisp(oPicture)
+                End Using
+                Using oMask As System.Drawing.Bitmap = CType(System.Drawing.Image.FromStream(oMaskStream), System.Drawing.Bitmap)
+                    oButton.Mask = FenbeTra.DornenoOfficeImages.BitmapToIPictureDisp(oMask)
+                End Using
+            End Using
         Catch ex As Exception
             Trace.Write(ex)
         End Try
@@ -271,6 +275,10 @@ Partial Public Class OutlookAddIn
                         MsgBox(Me.LoadString("wordinfomessage"), MsgBoxStyle.Information, "JOIN Now")
                         Me.ShouldShowMessage = False
                     End If
+                    If Not Me.DisableComRelease Then
+                        Runtime.InteropServices.Marshal.ReleaseComObject(Inspector)
+                    End If
+                    Inspector = Nothing
                     Exit Sub
                 End If
 
@@ -325,7 +333,9 @@ Partial Public Class OutlookAddIn
             End Try
         End If
         Try
-            Runtime.InteropServices.Marshal.ReleaseComObject(Inspector)
+            If Not Me.DisableComRelease Then
+                Runtime.InteropServices.Marshal.ReleaseComObject(Inspector)
+            End If
             Inspector = Nothing
         Catch
         End Try
