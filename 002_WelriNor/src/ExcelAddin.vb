@@ -260,8 +260,9 @@ Partial Public Class ExcelAddin
     End Function
 
     ''' <summary>
-    ''' Returns the text after the first ";" of the first entry that contains sPath, or "" when none
-    ''' does. Example: "C:\x\a.xlsx;42" has ";" at position 12 of 14, so Right gives "42".
+    ''' Returns the text after the first ";" of the first entry whose path is sPath, ignoring case,
+    ''' or "" when none does. Example: "C:\x\a.xlsx;42" has ";" at position 12 of 14, so Right
+    ''' gives "42".
     ''' </summary>
     Public Function GetDocId(ByVal sPath As String) As String
         Dim Pos As Integer
@@ -270,7 +271,7 @@ Partial Public Class ExcelAddin
 
         Try
             For Pos = 0 To m_alOdmaDocuments.Count - 1
-                If InStr(m_alOdmaDocuments(Pos).ToString, sPath) > 0 Then
+                If m_alOdmaDocuments(Pos).ToString.StartsWith(sPath & ";", StringComparison.OrdinalIgnoreCase) Then
                     SepPos = InStr(m_alOdmaDocuments(Pos).ToString, ";")
                     strID = Right(m_alOdmaDocuments(Pos).ToString, m_alOdmaDocuments(Pos).ToString.Length - SepPos)
                     Exit For

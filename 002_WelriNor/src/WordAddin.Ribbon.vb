@@ -67,10 +67,10 @@ Partial Public Class WordAddin
         End Try
     End Sub
 
-    ''' <summary>The text after the first ";" of the first entry that contains sPath, or "".</summary>
+    ''' <summary>The text after the first ";" of the first entry whose path is sPath, ignoring case, or "".</summary>
     Private Function GetDocId(ByVal sPath As String) As String
         For Each sEntry As String In m_alOdmaDocuments
-            If sPath <> "" AndAlso InStr(sEntry, sPath) > 0 Then Return sEntry.Substring(sEntry.IndexOf(";") + 1)
+            If sPath <> "" AndAlso sEntry.StartsWith(sPath & ";", StringComparison.OrdinalIgnoreCase) Then Return sEntry.Substring(sEntry.IndexOf(";") + 1)
         Next
         Return ""
     End Function
