@@ -49,13 +49,13 @@ Public Class RowPickerCollection
 
     Public ReadOnly Property IsSynchronized() As Boolean Implements System.Collections.ICollection.IsSynchronized
         Get
-            IsSynchronized = True
+            IsSynchronized = False
         End Get
     End Property
 
     Public ReadOnly Property SyncRoot() As Object Implements System.Collections.ICollection.SyncRoot
         Get
-            SyncRoot = Nothing
+            SyncRoot = innerList.SyncRoot
         End Get
     End Property
 
