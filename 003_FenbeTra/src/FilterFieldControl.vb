@@ -130,6 +130,7 @@ Public Class FilterFieldControl
             ' 20 chars at 7.5 px each gives 150 px. The result is then capped at the control's own
             ' width.
             TextPixelWidth = CInt(Value * oGraphics.MeasureString("N", Me.txtFilter.Font).Width) ' Assume 'N' is the widest character
+            oGraphics.Dispose()
 
             Width = CInt(TextPixelWidth)
             If Width > Me.Width Then

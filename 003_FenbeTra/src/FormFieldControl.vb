@@ -749,7 +749,7 @@ Public Class FormFieldControl
         If Me.Width < txtField.Width + txtField.Left Then
             txtField.Width = Me.Width - txtField.Left
         End If
-
+        controlGraphics.Dispose()
 
     End Sub
 
