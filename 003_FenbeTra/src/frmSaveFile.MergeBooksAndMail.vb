@@ -279,9 +279,9 @@ Partial Public Class frmSaveFile
                 End If
                 ' Hierarchical books get no children or placeholder here.
                 If Not oBookInfo.HierachicalBook Then
-                    ' The key is matched as a substring of sAutoExpandKeys; matching nodes are
+                    ' The key is matched as a whole key of sAutoExpandKeys; matching nodes are
                     ' loaded at once with the same key list.
-                    If InStr(sAutoExpandKeys, Convert.ToString(NTVNode.Tag)) > 0 Then
+                    If sAutoExpandKeys.Length > 0 AndAlso InStr("|" & sAutoExpandKeys & "|", "|" & Convert.ToString(NTVNode.Tag) & "|") > 0 Then
                         AddNodes(NTVNode.Tag, NTVNode.Nodes, sAutoExpandKeys)
                     ElseIf (DRBook("BOOKPROPERTY") Mod 2) = 1 Then ' Viewable Node
                         NTVNode.Nodes.Add("")
@@ -292,7 +292,7 @@ Partial Public Class frmSaveFile
                     aReadOnlyContainers.Add(NTVNode.Tag)
                 End If
                 ' The node whose key ends the auto-expand list becomes the node to select.
-                If sAutoExpandKeys.EndsWith(NTVNode.Tag) Then
+                If ("|" & sAutoExpandKeys).EndsWith("|" & NTVNode.Tag) Then
                     m_nSelectedNode = NTVNode
                 End If
             Next
