@@ -21,6 +21,14 @@ Public Class FormsGlobalRulesTests
     End Sub
 
     <Fact>
+    Public Sub DateTextWithATimeKeepsTheTime()
+        Dim bHasTime As Boolean
+        Assert.Equal(New Date(2024, 3, 7, 21, 5, 0), StringToDate("07-03-2024 9:05 PM", bHasTime))
+        Assert.True(bHasTime)
+        Assert.Equal(New Date(2024, 3, 7, 9, 5, 30), StringToDate("07-03-2024 09:05:30", bHasTime))
+    End Sub
+
+    <Fact>
     Public Sub NumericFilterTextTakesOneLeadingOperator()
         Assert.True(IsNumericData(">=10"))
         Assert.True(IsNumericData("<>5"))
@@ -38,6 +46,7 @@ Public Class FormsGlobalRulesTests
     <Fact>
     Public Sub InputMasksAddAndStripTheirLiterals()
         Assert.Equal("12-34", AddInputMaskToValue("99\-99", "1234"))
+        Assert.Equal("12-34", AddInputMaskToValue("99\-99~~", "1234"))
         Assert.Equal("1234", StripInputMaskFromValue("99\-99", "12-34", False))
     End Sub
 
@@ -74,6 +83,7 @@ Public Class FormsGlobalRulesTests
         Assert.Equal("INVALID", GetFilterQuery("12a", "SEQUENCE", DornenoDbType.MSSQL_DB))
         Assert.Equal("DATE1 >= CONVERT(datetime, '2024-03-07', 120) AND DATE1 < CONVERT(datetime, '2024-03-08', 120)",
                      GetFilterQuery(New Date(2024, 3, 7), "DATE1", DornenoDbType.MSSQL_DB, "", "="))
+        Assert.Equal("INVALID", GetFilterQuery("soon", "DATE1", DornenoDbType.MSSQL_DB, "", "="))
         Assert.Equal("<FILTERXML FIELDNAME='BOL3' FILTERVALUE='1 OR Y OR J' />", GetFilterQuery("true", "BOL3", DornenoDbType.MSSQL_DB, "", "", False, True))
     End Sub
 

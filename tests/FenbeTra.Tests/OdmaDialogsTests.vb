@@ -197,6 +197,21 @@ Public Class OdmaDialogsTests
     End Sub
 
     <Fact>
+    Public Sub UntickingARowTakesItOutOfTheLinkedItems()
+        Dim asRows As New List(Of String)
+        Dim oPick As frmSelectRelItem = PickRelatedItems("COMPANY", Sub(oForm)
+                                                                        RelItemGrid.Tick(Grid(oForm), "ADR1")
+                                                                        RelItemGrid.Tick(Grid(oForm), "ADR2")
+                                                                        RelItemGrid.Tick(Grid(oForm), "ADR1")
+                                                                        For Each oRow As DataRow In CType(OdmaUser.Find(oForm, "oSelectRelItem"), SelectRelItemControl).SelectedItems.Tables(0).Rows
+                                                                            asRows.Add(CStr(oRow("ITEM_KEY")).Trim())
+                                                                        Next
+                                                                    End Sub)
+        Assert.Equal(New Object() {"ADR2"}, oPick.Selection.ToArray())
+        Assert.Equal(New String() {"ADR2"}, asRows.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub SubLevelSearchReturnsThePathOfTheSubBookPicked()
         Dim asListed As New List(Of String)
         Dim oSearch As New frmSelectRelItem With {.MaxOneSelection = True, .Server = Environment.ServerObject}

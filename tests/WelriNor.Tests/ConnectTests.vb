@@ -176,6 +176,18 @@ Partial Public Class ConnectTests
     End Sub
 
     <Fact>
+    Public Sub PowerPointSavingAPresentationNamedLikeTheEndOfAStoredOneStoresItApart()
+        Dim oApp As Object = Start("powerpoint", "first")
+        Dim oConnect As Connect = Connect(oApp)
+        Dim sKey As String = SaveNew(oApp, oConnect)
+        Dim sOther As String = Path.Combine(m_sDir, oApp.ActivePresentation.Name.Substring(1))
+        File.WriteAllText(sOther, "second")
+        oApp.Presentations.Open(sOther, MsoTriState.msoFalse, MsoTriState.msoFalse, MsoTriState.msoTrue)
+        Assert.NotEqual(sKey, SaveNew(oApp, oConnect))
+        Assert.Equal("first", Content(sKey))
+    End Sub
+
+    <Fact>
     Public Sub WordNewRunsTheMergeMacroOnTheDocumentPickedInWord()
         Dim oApp As Word.Application = Start("word", Nothing)
         Dim sTemplate As String = Path.Combine(m_sDir, "memo.dotx")
