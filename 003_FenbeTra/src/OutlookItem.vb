@@ -529,7 +529,7 @@ Public Class OutlookItem
     Public Sub AddAttachment()
         Dim sFileNames As String
         Dim sLastDocumentFileName As String
-        Dim sDornenoAttachments As String = String.Empty
+        Dim sFailedAttachments As String = String.Empty
         Dim sRenamedAttachmentPath As String = String.Empty
         Dim sNewFileName As String = String.Empty
         Dim sFileExtension As String
@@ -625,7 +625,7 @@ Public Class OutlookItem
                                 m_Item.Attachments.Add(sRenamedAttachmentPath, 1, , sNewFileName)
                             Catch ex As Exception
                                 Trace.WriteLine(ex)
-                                sDornenoAttachments = sDornenoAttachments & Environment.NewLine & sNewFileName
+                                sFailedAttachments = sFailedAttachments & Environment.NewLine & sNewFileName
                             End Try
 
                             DeleteFile(sRenamedAttachmentPath)
@@ -636,7 +636,7 @@ Public Class OutlookItem
                                 m_Item.Attachments.Add(sNewAttachmentPath, 1)
                             Catch ex As Exception
                                 Trace.WriteLine(ex)
-                                sDornenoAttachments = sDornenoAttachments & Environment.NewLine & sNewAttachmentPath
+                                sFailedAttachments = sFailedAttachments & Environment.NewLine & sNewAttachmentPath
                             End Try
                         End If
 
@@ -646,7 +646,7 @@ Public Class OutlookItem
                 Catch ex As Exception
                     ' Catch filename character limit exceptions
                     Trace.WriteLine(ex)
-                    sDornenoAttachments = sDornenoAttachments & Environment.NewLine & sFileNames
+                    sFailedAttachments = sFailedAttachments & Environment.NewLine & sFileNames
                 End Try
             Next
             saFiles = Nothing
@@ -667,13 +667,13 @@ Public Class OutlookItem
                 End If
             Catch ex As Exception
                 Trace.WriteLine(ex)
-                sDornenoAttachments = sDornenoAttachments & Environment.NewLine & dlgWindow.FileName
+                sFailedAttachments = sFailedAttachments & Environment.NewLine & dlgWindow.FileName
             End Try
         End If
 
         ' Lists each attachment that could not be added on its own line.
-        If sDornenoAttachments.Length > 0 Then
-            MessageBox.Show(mdlGlobal.LoadString("MailAttachmentsSizeLimitErrMsg") & sDornenoAttachments,
+        If sFailedAttachments.Length > 0 Then
+            MessageBox.Show(mdlGlobal.LoadString("MailAttachmentsSizeLimitErrMsg") & sFailedAttachments,
                             "JOIN Now", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
     End Sub
