@@ -893,11 +893,7 @@ Public Class FormControl
 
 
 
-        Dim iNewTop, iFormPanelTop, iFormPanelBottomEdge, iListBoxRelativeTop As Integer
-
-        'get the screen position of the controls inside the panel.Scroll area
-        iFormPanelTop = pnlForm.Top
-        iFormPanelBottomEdge = pnlForm.Top + pnlForm.Height
+        Dim iNewTop, iListBoxRelativeTop As Integer
 
         'determine new Top position of the floating listview 
         '   pnlForm.Top and the Top of the List on the screen
