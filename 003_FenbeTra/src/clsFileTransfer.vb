@@ -220,10 +220,6 @@ Public Class clsFileTransfer
                             writer.Flush()
                         End While
 
-                        writer.Close()
-                        stream.Close()
-                        reader.Close()
-
                         'close current chunk
                         bytesRange = Nothing
 
