@@ -425,6 +425,16 @@ namespace TelreNor
                             {
                                 clsDDCTrace.Trace("Download", "Error Occured when server prepared file for downloading", m_sServerPath + "\t" + sexc.Message);
                                 MessageBox.Show(ActiveWindow.Active, "Error Occurred: " + sexc.Message, "JOIN File Control", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                                if (m_svcDDCServer != null)
+                                {
+                                    m_svcDDCServer.Dispose();
+                                    m_svcDDCServer = null;
+                                }
+                                if (m_bShowInterface)
+                                {
+                                    frmProg.FadeOut();
+                                }
+                                return false;
                             }
                             // Literal percent signs in the server file name are encoded as %25, so
                             // that "a%20b" reaches the server as that text and is not decoded to a
@@ -468,7 +478,8 @@ namespace TelreNor
 
                                 Thread.Sleep(1);
                                 // The write length is the requested block size, not btemp.Length.
-                                // ReadBytes returns fewer bytes only at end of stream.
+                                // ReadBytes returns fewer bytes only at end of stream, and the
+                                // write then throws, which ends the loop.
                                 stream.Write(btemp, 0, iTmpBlock);
                                 iTotalread += Convert.ToInt64(iTmpBlock);
 
@@ -513,6 +524,7 @@ namespace TelreNor
                             catch (Exception ex)
                             {
                                 clsDDCTrace.LogError("Download", ex);
+                                break;
                             }
                         }
 
@@ -521,6 +533,12 @@ namespace TelreNor
                         stream.Flush();
                         stream.Close();
                         datadown.Close();
+
+                        // An incomplete file is not unpacked: without it the download fails below.
+                        if (iTotalread < iSize)
+                        {
+                            System.IO.File.Delete(sTempTargetPath);
+                        }
 
                         // DownloadHasFinished runs only when a command is set and streaming is
                         // off. With no DDCCommand the server is never told the download ended.
@@ -969,7 +987,7 @@ namespace TelreNor
         /// <summary>
         /// This returns true to overwrite the local file and false to keep it. The user is asked
         /// only for edits, not scans, and only when the local file is newer than the server time by
-        /// more than the registry offset. Any exception means overwrite.
+        /// more than the registry offset. Any exception keeps the local file.
         /// </summary>
         private bool CompareClientAndServerVersion()
         {
@@ -1124,7 +1142,7 @@ namespace TelreNor
             }
             catch
             {
-                bRet = true;
+                bRet = false;
             }
 
             return bRet;
@@ -1247,6 +1265,7 @@ namespace TelreNor
                             catch (Exception ex)
                             {
                                 clsDDCTrace.LogError("NonSOAPDownload (Failed to Copy File from Server - DotRoot Folder", ex);
+                                return false;
                             }
 
                             if (bIsOldVersion)
@@ -1484,9 +1503,9 @@ namespace TelreNor
 
 
         /// <summary>
-        /// The current file is PUT uncompressed to the server path. If a backup path is given, a
-        /// compressed copy is PUT there too, and the result then depends only on that second
-        /// upload.
+        /// The current file is PUT uncompressed to the server path. If that succeeds and a backup
+        /// path is given, a compressed copy is PUT there too, and the result then depends on that
+        /// second upload.
         /// </summary>
         private bool WebDAVUpload(string sBackupVersion)
         {
@@ -1499,7 +1518,7 @@ namespace TelreNor
             {
 
                 bRet = WebDAVUploadFile(m_sServerPath, m_sClientPath);
-                if (sBackupVersion.Length > 0)
+                if (bRet && sBackupVersion.Length > 0)
                 {
                     bRet = false;
                     string sTmpFile = Global.TempPath;
@@ -1916,16 +1935,17 @@ namespace TelreNor
 
                             clsDDCTrace.Trace("Upload", "Start unpacking on server", "Backup version = " + sBackupVersion);
 
-                            // The finalize call runs only for non-streaming uploads. In streaming
-                            // mode, disposing the request stream below ends the upload.
-                            if (DDCCommand.ServerSupportsStreaming == false)
+                            // The finalize call runs only for non-streaming uploads whose blocks were
+                            // all sent. In streaming mode, disposing the request stream below ends
+                            // the upload.
+                            if (DDCCommand.ServerSupportsStreaming == false && iRead == iSize)
                             {
                                 FinalizeOldDDCUploadProcess(sBackupVersion, sItemKey, svcDDCServer, sTmp);
                             }
 
-                            // This is set to true even when the block loop threw and the error was
-                            // only logged.
-                            bRet = true;
+                            // A block loop that threw, with the error only logged, sent less than
+                            // the whole file.
+                            bRet = iRead == iSize;
 
                             clsDDCTrace.Trace("Upload", "File unpacked on server");
 

@@ -83,6 +83,19 @@ namespace TelreNor.Tests
             Assert.Equal(sJob == "upload" ? 1 : 0, Directory.GetFiles(sFolder).Length);
         }
 
+        /// <summary>A copy from the share that cannot be written, or a WebDAV PUT the server refuses, fails the job, whatever its backup does.</summary>
+        [Fact]
+        public void ACopyOrPutThatFailsFailsTheJob()
+        {
+            string sFolder = Host.NewFolder(), sName = Path.GetFileName(sFolder), sFile = Path.Combine(sFolder, "doc.bin");
+            File.WriteAllBytes(sFile, Host.Bytes(1000));
+            Assert.False(Transfer(clsDDCCommand.DDCFileTransferProtocol.DDCNonSoap, sFile, Path.Combine(sFile, "back.bin")).Download());
+
+            Directory.CreateDirectory(Path.Combine(Host.Store, "webdav", sName, "doc.bin"));
+            string sUrl = Host.Server + "/webdav/" + sName + "/doc.bin", sBackupUrl = Host.Server + "/webdav/" + sName + "/versions/doc.1.ddz";
+            Assert.False(Transfer(clsDDCCommand.DDCFileTransferProtocol.DDCWebDAV, sUrl, sFile).Upload(sBackupUrl));
+        }
+
         [Fact]
         public void AnEmptyFileOnTheShareIsNotFound()
         {

@@ -57,5 +57,17 @@ namespace TelreNor.Tests
             Assert.Matches(@"BACKUP\d+_report\.txt$", sBackup);
             Assert.Equal("local edit", File.ReadAllText(sBackup));
         }
+
+        [Fact]
+        public void ALocalCopyNewerThanTheSetOffsetIsKeptWhenItsBackupFails()
+        {
+            clsFileTransfer oTransfer = EditOfNewerLocalCopy(200, out string sShare, out string sLocal);
+            oTransfer.DDCCommand.LocalBackupPath = Path.Combine(Path.GetDirectoryName(sLocal), "missing", "report.txt");
+
+            var texts = Host.AnswerMessageBoxes(DialogResult.No, () => Host.WithSetting("DDCVersionCompareOffset", 100, () => oTransfer.Download()));
+
+            Assert.Empty(texts);
+            Assert.Equal("local edit", File.ReadAllText(sLocal));
+        }
     }
 }
