@@ -21,8 +21,8 @@ Partial Public Class ExcelAddin
     Private m_Global As AddinGlobal
     Private m_sExecutable As String
     ''' <summary>
-    ''' Set by any WorkbookBeforeClose. Together with m_bAfterODMASave, it makes the next non-dialog
-    ''' save also close the stored document.
+    ''' Set by the WorkbookBeforeClose of a stored workbook. Together with m_bAfterODMASave, it makes
+    ''' the next non-dialog save also close the stored document.
     ''' </summary>
     Private m_bBeforeClose As Boolean = False
     ''' <summary>
@@ -242,12 +242,11 @@ Partial Public Class ExcelAddin
             Dim sPath As String = GetDocId(CType(Wb, MSExcel._Workbook).FullNameURLEncoded)
             If sPath <> "" Then
                 m_DornenoOdmaClass.CloseDoc(sPath, 0, 0, "", 0)
+                m_bBeforeClose = True
             End If
         Catch ex As System.Exception
             LogError(ex, "WelriNor.ExcelAddin.m_App_WorkbookBeforeClose")
         End Try
-        ' Set for every workbook, whether recorded or not, and even after an error.
-        m_bBeforeClose = True
     End Sub
     Public Function GetGlobal() As AddinGlobal Implements OfficeAddin.GetGlobal
         Return m_Global
@@ -291,8 +290,11 @@ Partial Public Class ExcelAddin
         Dim iErr As Integer
         If m_bBeforeSave Then
             m_bBeforeSave = False
-            CType(Wb, MSExcel._Workbook).Save()
-            m_bBeforeSave = True
+            Try
+                CType(Wb, MSExcel._Workbook).Save()
+            Finally
+                m_bBeforeSave = True
+            End Try
             m_DornenoOdmaClass.SaveDoc(iErr, sDocId)
             ' Set whatever iErr holds.
             m_bAfterODMASave = True

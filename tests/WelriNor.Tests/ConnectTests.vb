@@ -205,6 +205,15 @@ Partial Public Class ConnectTests
         oApp.ActiveWorkbook.Bytes = Encoding.UTF8.GetBytes("saved by the user")
         oApp.ActiveWorkbook.Save()
         Assert.Equal("saved by the user", Content(sKey))
+        ' A save that fails, here where a folder holds the file's name, does not stop the next one checking it in.
+        Dim sFile As String = oApp.ActiveWorkbook.FullName
+        File.Delete(sFile)
+        Directory.CreateDirectory(sFile)
+        Assert.ThrowsAny(Of Exception)(Sub() oApp.ActiveWorkbook.Save())
+        Directory.Delete(sFile)
+        oApp.ActiveWorkbook.Bytes = Encoding.UTF8.GetBytes("saved again")
+        oApp.ActiveWorkbook.Save()
+        Assert.Equal("saved again", Content(sKey))
     End Sub
 
     <Fact>
