@@ -1410,8 +1410,8 @@ Public Class FormFieldControl
     End Sub
 
     ''' <summary>
-    ''' m_sTableValue holds one key per ';'-separated display segment. Segments before the last ';'
-    ''' and after the cursor survive, while the keys between them are blanked and empty entries
+    ''' m_sTableValue holds one key per ';'-separated display segment. Segments before and after
+    ''' the one at the cursor survive, while the keys between them are blanked and empty entries
     ''' dropped.
     ''' </summary>
     Public Sub CheckTableValue(ByVal e As Keys, ByVal iCursorPos As Integer)
@@ -1433,7 +1433,7 @@ Public Class FormFieldControl
             'before we look at the value
             If e = Keys.Delete Then iCursorPos = iCursorPos + 1
 
-            iPos = sText.LastIndexOf(";")
+            iPos = sText.Substring(0, iCursorPos).LastIndexOf(";")
 
             ' How many tablevalues are before the changes?
             If iPos > 0 AndAlso Not sText.Substring(0, iPos) = "" Then
@@ -1441,7 +1441,7 @@ Public Class FormFieldControl
             End If
 
             ' How many tablevalues are still in the textbox after the change?
-            iPos = sText.Substring(iCursorPos).IndexOf(";")
+            iPos = sText.IndexOf(";", iCursorPos)
             If iPos > -1 AndAlso Not sText.Substring(iPos + 1) = "" Then
                 arrNextTableKeys = sText.Substring(iPos + 1).Split(";")
             End If
@@ -2259,9 +2259,10 @@ Public Class FormFieldControl
             btCharBytes = System.Text.Encoding.Default.GetBytes(sChar)
             CopyMemory(iAsciiNum, btCharBytes(0), 2)
             ' VkKeyScanW returns the virtual key in the low byte and the shift state in the high
-            ' byte, for the current keyboard layout.
+            ' byte (1 Shift, 2 Ctrl, 4 Alt), for the current keyboard layout; moved up by 16 bits
+            ' these are Keys.Shift, Keys.Control and Keys.Alt.
             lRet = VkKeyScanW(iAsciiNum)
-            iShiftState = (lRet And &HFF00) / &H100
+            iShiftState = (lRet And &H700) << 8
             iKeyCode = lRet And 255
         Catch ex As Exception
             LogError(ex, "FormFieldControl.ReturnKeycodeForChar")

@@ -371,6 +371,18 @@ Public Class OdmaDialogsTests
         Assert.Equal("ZIPCODE=3511 AB|MAILADDRESS=Oudegracht 40|MAILCITY=Utrecht|", oForm.DoPostalCodeSearch("3511AB40"))
     End Sub
 
+    <Fact>
+    Public Sub BackspaceInAMiddleValueDropsOnlyItsKey()
+        Dim oField As New FormFieldControl With {.Server = Environment.ServerObject}
+        Dim txtField As Control = OdmaUser.Find(oField, "txtField")
+        For Each sValue As String In {"Acme", "Acme;Bakker", "Acme;Bakker;Claes"}
+            txtField.Text = sValue
+            oField.InsertTableValue("ADR" & sValue.Split(";"c).Length)
+        Next
+        oField.CheckTableValue(Keys.Back, "Acme;Bakker".Length)
+        Assert.Equal("ADR1;ADR3", GetType(FormFieldControl).GetField("m_sTableValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oField))
+    End Sub
+
     ' ---- the e-mail pick's selection ----
 
     Private Shared Function RelatedNodes(ByVal sXml As String, ByVal sType As String) As Xml.XmlNodeList
