@@ -460,8 +460,8 @@ public class JoinNowFileTransfer
                 {
                     uploadSuccessful = UploadFileInternally();
                     // Without a message box the first result stands; with one, the user is asked
-                    // to retry until success or Cancel, and Cancel alone sets the failed flag
-                    // passed to OnAfterFileUpload.
+                    // to retry until success or Cancel. Cancel, or an error before the upload
+                    // succeeded, sets the failed flag passed to OnAfterFileUpload.
                     while (!uploadSuccessful && bShowMessageBoxOnFailure)
                     {
                         sMsg = JoinNow.Common.LoadString("ErrorUploading");
@@ -484,6 +484,7 @@ public class JoinNowFileTransfer
         catch (Exception exc)
         {
             JoinNow.Common.LogError(exc, "FileTransfer.UploadFile");
+            failedUpload = !uploadSuccessful;
         }
 
         if (OnAfterFileUpload != null)

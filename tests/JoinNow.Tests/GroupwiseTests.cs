@@ -86,6 +86,16 @@ namespace JoinNow.Tests
         }
 
         [Fact]
+        public void MailMetadataGivesTheCopyAddressFromItsOwnTag()
+        {
+            XmlDocument xmlMetadata = new XmlDocument();
+            xmlMetadata.LoadXml("<ITEM><SUBJECT1>Figures</SUBJECT1><EMAIL1>a@example.org</EMAIL1><EMAIL2>b@example.org</EMAIL2><EMAIL3>c@example.org</EMAIL3><RECEIVED_DATE>2026-03-02 09:15</RECEIVED_DATE></ITEM>");
+            GroupwiseItem oItem = new GroupwiseItem { ItemMetadata = xmlMetadata };
+            Assert.Equal("b@example.org", oItem.ToEmail);
+            Assert.Equal("c@example.org", oItem.CCEmail);
+        }
+
+        [Fact]
         public void SaveInDornenoFilesEachMailWithItsAttachmentsAndRaisesTheDeletion()
         {
             string sFolder = DocumentServer.NewFolder();

@@ -122,6 +122,7 @@ namespace JoinNow
             catch (Exception ex)
             {
                 System.Diagnostics.Trace.WriteLine(ex);
+                m_DictFailedFileKeys[sFileKey] = sFileDescription;
             }
         }
 
@@ -460,20 +461,19 @@ namespace JoinNow
                     OutlookItem oEmail = null;
                     GroupwiseItem oGWEmail = null;
                     int iFileIndex = 0;
-                    // The list is read with iFileIndex and not with i. In MailAndAttachments mode
-                    // iFileIndex moves up once per saved file, so it can run past the list and
-                    // throw, and the catch then ends the whole collection.
+                    // The list is read with i. iFileIndex is the file id: in MailAndAttachments
+                    // mode it moves up once per saved file.
                     for (int i = 0; i < iTotal; i++)
                     {
                         bool itemSelected = false;
 
                         if (bGWEmails)
                         {
-                            oGWEmail = m_lstGroupwiseItems[iFileIndex];
+                            oGWEmail = m_lstGroupwiseItems[i];
                         }
                         else
                         {
-                            oEmail = m_lstOutlookItems[iFileIndex];
+                            oEmail = m_lstOutlookItems[i];
                         }
 
                         if ((bGWEmails && oGWEmail != null) || (!bGWEmails && oEmail != null))

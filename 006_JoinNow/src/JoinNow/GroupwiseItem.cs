@@ -67,7 +67,8 @@ namespace JoinNow
 
     /// <summary>
     /// Setting metadata also fills Subject, the email fields and the dates from fixed tag names. A
-    /// missing tag makes the [0] lookup throw in this setter.
+    /// missing tag makes the [0] lookup throw in this setter, except the CC (EMAIL3), which a mail
+    /// without CC leaves out.
     /// </summary>
     public XmlDocument ItemMetadata 
     {
@@ -84,7 +85,7 @@ namespace JoinNow
           this.Subject = ItemMetadata.GetElementsByTagName("SUBJECT1")[0].InnerText;
           this.SenderEmail = ItemMetadata.GetElementsByTagName("EMAIL1")[0].InnerText;
           this.ToEmail = ItemMetadata.GetElementsByTagName("EMAIL2")[0].InnerText;
-          this.CCEmail = ItemMetadata.GetElementsByTagName("EMAIL2")[0].InnerText;
+          this.CCEmail = ItemMetadata.GetElementsByTagName("EMAIL3")[0]?.InnerText;
           this.SentOn = Convert.ToDateTime(ItemMetadata.GetElementsByTagName("RECEIVED_DATE")[0].InnerText);
           this.ReceivedDate = Convert.ToDateTime(ItemMetadata.GetElementsByTagName("RECEIVED_DATE")[0].InnerText);
           // Start and End are stamped with the time the metadata was assigned, not with values
